@@ -1,0 +1,57 @@
+Partial Class frmInputs
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As MenuStrip
+    Friend WithEvents OpenFileDialog2 As OpenFileDialog
+    Friend WithEvents Label11 As Label
+    Friend WithEvents CloseToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents txtNumberIterations As TextBox
+    Friend WithEvents StatusStrip1 As StatusStrip
+    Friend WithEvents ToolStripStatusLabel1 As ToolStripStatusLabel
+    Friend WithEvents txtOutputInterval As TextBox
+    Friend WithEvents Label17 As Label
+    Friend WithEvents Chart1 As DataVisualization.Charting.Chart
+    Friend WithEvents NumericUpDown1 As NumericUpDown
+    Friend WithEvents CloseGraphsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripStatusLabel2 As ToolStripStatusLabel
+    Friend WithEvents NumericUpDownRoom As NumericUpDown
+    Friend WithEvents Label18 As Label
+    Friend WithEvents Label19 As Label
+    Friend WithEvents Chart2 As DataVisualization.Charting.Chart
+    Friend WithEvents Chart3 As DataVisualization.Charting.Chart
+    Friend WithEvents ToolStripProgressBar1 As ToolStripProgressBar
+    Friend WithEvents HelpProvider1 As HelpProvider
+    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents PrintDialog1 As PrintDialog
+    Friend WithEvents PrintDocument1 As Drawing.Printing.PrintDocument
+    Friend WithEvents PrintPreviewDialog1 As PrintPreviewDialog
+    Friend WithEvents ToolStrip1 As ToolStrip
+    Friend WithEvents OpenToolStripButton As ToolStripButton
+    Friend WithEvents SaveToolStripButton As ToolStripButton
+    Friend WithEvents toolStripSeparator As ToolStripSeparator
+    Friend WithEvents StopToolStripButton1 As ToolStripButton
+    Friend WithEvents txtSeed As TextBox
+    Friend WithEvents Label27 As Label
+    Friend WithEvents StartToolStripLabel1 As ToolStripLabel
+    Friend WithEvents tabcontrol As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents Label28 As Label
+    Friend WithEvents txtBaseName As TextBox
+    Friend WithEvents ToolStripStatusLabel3 As ToolStripStatusLabel
+    Friend WithEvents IterationUpDown As NumericUpDown
+    Friend WithEvents Label40 As Label
+    Friend WithEvents NumericUpDown_Bins As NumericUpDown
+    Friend WithEvents Label45 As Label
+    Friend WithEvents SprinklersToolStripMenuItem2 As ToolStripMenuItem
+    Friend WithEvents FileToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents OpenBaseModelToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents SaveBaseModelToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents PageToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PrintPreviewToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PrintToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents PopulateRoomObjectsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As ToolStripMenuItem
+End Class
