@@ -552,22 +552,39 @@ Partial Module MAIN
                         sprink_mode = reader("id")
                         'sprinklers
                         reader.ReadStartElement("sprinklers")
+                        Dim sprvalues As New List(Of Double())
                         Do While reader.Name = "sprinkler"
                             ID = reader("id")
                             reader.ReadStartElement("sprinkler")
 
-                            ' The eight sprinkler child elements are consumed to reach the end
-                            ' tag; their values are not stored here.
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
+                            ' The eight sprinkler values: RTI, C-factor, activation temperature (C),
+                            ' water spray density (mm/min), radial distance and depth below the
+                            ' ceiling (m), then two the model does not use. They are kept as the
+                            ' first iteration of the mc_ sprinkler arrays that the run reads.
+                            Dim sv(7) As Double
+                            For p As Integer = 0 To 7
+                                sv(p) = reader.ReadElementString()
+                            Next p
+                            sprvalues.Add(sv)
                             reader.ReadEndElement()
                         Loop
+                        NumSprinklers = sprvalues.Count
+                        If NumSprinklers > 0 Then
+                            ReDim mc_RTI(NumSprinklers - 1, 0)
+                            ReDim mc_cfactor(NumSprinklers - 1, 0)
+                            ReDim mc_acttemp(NumSprinklers - 1, 0)
+                            ReDim mc_waterdensity(NumSprinklers - 1, 0)
+                            ReDim mc_RadialDist(NumSprinklers - 1, 0)
+                            ReDim mc_dist(NumSprinklers - 1, 0)
+                            For i = 0 To CShort(NumSprinklers - 1)
+                                mc_RTI(i, 0) = sprvalues(i)(0)
+                                mc_cfactor(i, 0) = sprvalues(i)(1)
+                                mc_acttemp(i, 0) = sprvalues(i)(2)
+                                mc_waterdensity(i, 0) = sprvalues(i)(3)
+                                mc_RadialDist(i, 0) = sprvalues(i)(4)
+                                mc_dist(i, 0) = sprvalues(i)(5)
+                            Next i
+                        End If
 
                         If reader.Name = "sprinklers" Then reader.ReadEndElement()
 
@@ -624,25 +641,33 @@ Partial Module MAIN
 
                         'fans
                         reader.ReadStartElement("fans")
+                        Dim fanvalues As New List(Of Double())
                         Do While reader.Name = "fan"
                             ID = CShort(reader("id"))
                             Room = CShort(reader("room"))
                             reader.ReadStartElement("fan")
 
-                            ' The nine fan child elements are consumed to reach the end tag; their
-                            ' values are not stored here.
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
-                            reader.ReadElementString()
+                            ' The nine fan values become columns 1 to 9 of fandata, as mech_vent2
+                            ' reads them: 1 flow rate (m3/s), 2 maximum pressure (Pa), 3 start time
+                            ' (s), 4 room, 5 -1 to use the fan curve, 6 elevation (m), 7 -1 for
+                            ' extraction, 8 and 9 not used by the model.
+                            Dim fv(9) As Double
+                            For p As Integer = 1 To 9
+                                fv(p) = reader.ReadElementString()
+                            Next p
+                            fanvalues.Add(fv)
 
                             reader.ReadEndElement()
                         Loop
+                        NumFans = fanvalues.Count
+                        ReDim fandata(NumFans, 9)
+                        ReDim FANactive(NumFans)
+                        For i = 1 To CShort(NumFans)
+                            For k = 1 To 9
+                                fandata(i, k) = fanvalues(i - 1)(k)
+                            Next k
+                            FANactive(i) = True
+                        Next i
                         If reader.Name = "fans" Then reader.ReadEndElement()
 
                         ' This closes the simulation root element.
