@@ -14,8 +14,8 @@ Partial Module MAIN
 
 
             MaxNumberCVents = 0
-            Dim ii As Short
-            Dim j As Short
+            Dim ii As Integer
+            Dim j As Integer
 
             ' The bound includes index NumberRooms + 1 as well as the rooms, so vents counted
             ' there also set the maximum.

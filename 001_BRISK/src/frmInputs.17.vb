@@ -476,11 +476,11 @@ Partial Public Class frmInputs
                 Chart1.Titles("Title1").Text = title
                 Chart1.Series.Clear()
                 Chart1.Series.Add("Series1")
-                For tim = 0 To IterationsCompleted - 1
+                For it As Integer = 0 To IterationsCompleted - 1
                     ' The indices are (room, counter, iteration). Room is fixed at 1 and counter
                     ' keeps its last value, so each histogram shows one room at one counter value
                     ' across all completed iterations.
-                    Chart1.Series("Series1").Points.AddY(mc_ULTemp(room, counter, tim))
+                    Chart1.Series("Series1").Points.AddY(mc_ULTemp(room, counter, it))
                 Next
                 NumericUpDown1.Minimum = 0
                 show_histogram_output()
@@ -520,8 +520,8 @@ Partial Public Class frmInputs
                 Chart1.Titles("Title1").Text = title
                 Chart1.Series.Clear()
                 Chart1.Series.Add("Series1")
-                For tim = 0 To IterationsCompleted - 1
-                    Chart1.Series("Series1").Points.AddY(mc_LLTemp(room, counter, tim))
+                For it As Integer = 0 To IterationsCompleted - 1
+                    Chart1.Series("Series1").Points.AddY(mc_LLTemp(room, counter, it))
                 Next
                 NumericUpDown1.Minimum = 0
                 show_histogram_output()

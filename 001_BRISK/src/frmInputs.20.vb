@@ -109,7 +109,7 @@ Partial Public Class frmInputs
 
             ' Sort returns the ordered array, so the result must be assigned back. The empirical
             ' CDF needs ascending x values.
-            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Increasing)
+            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Ascending)
 
 
             ' The plotting position is index2 / (n - 1), so the sorted samples run from 0 to 1
@@ -277,7 +277,7 @@ Partial Public Class frmInputs
                 tempdatain(index1) = mc_HoC_fuel(index1)
             Next
 
-            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Increasing)
+            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Ascending)
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
@@ -403,7 +403,7 @@ Partial Public Class frmInputs
                 tempdatain(index1) = mc_RadialDist(j, index1)
             Next
 
-            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Increasing)
+            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Ascending)
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
@@ -478,7 +478,7 @@ Partial Public Class frmInputs
                 tempdatain(index1) = mc_RTI(j, index1)
             Next
 
-            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Increasing)
+            tempdatain = CenterSpace.NMath.Stats.StatsFunctions.Sort(tempdatain, CenterSpace.NMath.Stats.SortingType.Ascending)
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1

@@ -1,0 +1,3 @@
+Public Class MDIFrmMain
+
+End Class

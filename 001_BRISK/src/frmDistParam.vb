@@ -1,0 +1,3 @@
+Public Class frmDistParam
+
+End Class

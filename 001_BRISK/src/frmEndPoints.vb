@@ -1,0 +1,3 @@
+Public Class frmEndPoints
+
+End Class

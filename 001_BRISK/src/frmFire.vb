@@ -1,0 +1,3 @@
+Public Class frmFire
+
+End Class

@@ -1,0 +1,3 @@
+Public Class frmGraph
+
+End Class

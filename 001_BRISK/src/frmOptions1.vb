@@ -1,0 +1,3 @@
+Public Class frmOptions1
+
+End Class

@@ -1,0 +1,3 @@
+Public Class frmPlot
+
+End Class

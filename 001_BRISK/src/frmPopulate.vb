@@ -1,0 +1,3 @@
+Public Class frmPopulate
+
+End Class

@@ -1,0 +1,3 @@
+Public Class frmQuintiere
+
+End Class

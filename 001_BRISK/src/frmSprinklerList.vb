@@ -1,0 +1,3 @@
+Public Class frmSprinklerList
+
+End Class

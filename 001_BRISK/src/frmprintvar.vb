@@ -1,0 +1,3 @@
+Public Class frmprintvar
+
+End Class
