@@ -16,10 +16,10 @@ namespace CenterSpace.NMath.Analysis
   public class TrustRegionMinimizer : ICloneable
   {
     /// <summary>The tolerance used when none is given.</summary>
-    public const double DefaultTolerance = 1e-10;
+    private const double DefaultTolerance = 1e-10;
 
     /// <summary>The iteration limit used when none is given.</summary>
-    public const int DefaultMaxIterations = 1000;
+    private const int DefaultMaxIterations = 1000;
 
     public TrustRegionMinimizer() : this( DefaultTolerance, DefaultMaxIterations ) { }
 
@@ -38,7 +38,7 @@ namespace CenterSpace.NMath.Analysis
     }
 
     /// <summary>Tolerance on the gradient, the step and the sum of squares.</summary>
-    public double Tolerance { get; set; }
+    private double Tolerance { get; }
 
     public int MaxIterations { get; set; }
 

@@ -54,7 +54,7 @@ namespace CenterSpace.NMath.Analysis
     /// </summary>
     public class Solution<TY>
     {
-      public Solution( DoubleVector t, TY y )
+      internal Solution( DoubleVector t, TY y )
       {
         T = t;
         Y = y;

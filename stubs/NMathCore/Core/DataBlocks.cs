@@ -25,9 +25,6 @@ namespace CenterSpace.NMath.Core
       Offset = offset;
     }
 
-    public DoubleDataBlock( double[] data ) : this( data, 0 ) { }
-
-    public int Length => Data.Length;
   }
 
   /// <summary>Single-precision counterpart of <see cref="DoubleDataBlock"/>.</summary>
@@ -47,7 +44,5 @@ namespace CenterSpace.NMath.Core
       Data = data ?? throw new ArgumentNullException( nameof( data ) );
       Offset = offset;
     }
-
-    public int Length => Data.Length;
   }
 }

@@ -34,12 +34,6 @@ namespace CenterSpace.NMath.Core
       }
     }
 
-    /// <summary>The determinant of the factored matrix.</summary>
-    public double Determinant()
-    {
-      return lu_.Determinant;
-    }
-
     /// <summary>The inverse of the factored matrix; throws SingularMatrixException if it has none.</summary>
     public DoubleMatrix Inverse()
     {

@@ -49,21 +49,13 @@ namespace CenterSpace.NMath.Core
     }
 
     /// <summary>A view with the given strides over existing storage.</summary>
-    public DoubleMatrix( DoubleDataBlock data, int rows, int cols, int rowStride, int colStride )
+    internal DoubleMatrix( DoubleDataBlock data, int rows, int cols, int rowStride, int colStride )
     {
       block_ = data ?? throw new InvalidArgumentException( "Data block must not be null." );
       rows_ = rows;
       cols_ = cols;
       rowStride_ = rowStride;
       colStride_ = colStride;
-    }
-
-    /// <summary>A matrix holding a copy of a two-dimensional array ([row, column]).</summary>
-    public DoubleMatrix( double[,] values ) : this( values.GetLength( 0 ), values.GetLength( 1 ) )
-    {
-      for ( int r = 0; r < rows_; r++ )
-        for ( int c = 0; c < cols_; c++ )
-          this[r, c] = values[r, c];
     }
 
     public DoubleDataBlock DataBlock => block_;
@@ -266,7 +258,6 @@ namespace CenterSpace.NMath.Core
       return m;
     }
 
-    public static DoubleMatrix operator +( DoubleMatrix a, DoubleMatrix b ) => Zip( a, b, ( x, y ) => x + y );
     public static DoubleMatrix operator -( DoubleMatrix a, DoubleMatrix b ) => Zip( a, b, ( x, y ) => x - y );
 
     /// <summary>The matrix product.</summary>
@@ -275,8 +266,6 @@ namespace CenterSpace.NMath.Core
     /// <summary>The matrix-vector product.</summary>
     public static DoubleVector operator *( DoubleMatrix a, DoubleVector x ) => NMathFunctions.Product( a, x );
 
-    public static DoubleMatrix operator *( double a, DoubleMatrix b ) => ( (DoubleMatrix)b.Clone() ).Scale( a );
-    public static DoubleMatrix operator *( DoubleMatrix a, double b ) => ( (DoubleMatrix)a.Clone() ).Scale( b );
 
     private static DoubleMatrix Zip( DoubleMatrix a, DoubleMatrix b, Func<double, double, double> f )
     {
@@ -304,11 +293,6 @@ namespace CenterSpace.NMath.Core
         sb.Append( Environment.NewLine );
       }
       return sb.ToString();
-    }
-
-    public string ToTabDelimited()
-    {
-      return ToTabDelimited( "G" );
     }
 
     public override string ToString()

@@ -51,7 +51,7 @@ namespace CenterSpace.NMath.Core
     }
 
     /// <summary>A view of length elements of the block, from its offset, stride apart.</summary>
-    public DoubleVector( DoubleDataBlock data, int length, int stride )
+    internal DoubleVector( DoubleDataBlock data, int length, int stride )
     {
       block_ = data ?? throw new InvalidArgumentException( "Data block must not be null." );
       length_ = length;
@@ -269,15 +269,12 @@ namespace CenterSpace.NMath.Core
     public static DoubleVector operator *( DoubleVector a, DoubleVector b ) => Zip( a, b, ( x, y ) => x * y );
     public static DoubleVector operator /( DoubleVector a, DoubleVector b ) => Zip( a, b, ( x, y ) => x / y );
 
-    public static DoubleVector operator +( DoubleVector a, double b ) => Map( a, x => x + b );
     public static DoubleVector operator +( double a, DoubleVector b ) => Map( b, x => a + x );
     public static DoubleVector operator -( DoubleVector a, double b ) => Map( a, x => x - b );
-    public static DoubleVector operator -( double a, DoubleVector b ) => Map( b, x => a - x );
     public static DoubleVector operator *( DoubleVector a, double b ) => Map( a, x => x * b );
     public static DoubleVector operator *( double a, DoubleVector b ) => Map( b, x => a * x );
     public static DoubleVector operator /( DoubleVector a, double b ) => Map( a, x => x / b );
     public static DoubleVector operator /( double a, DoubleVector b ) => Map( b, x => a / x );
-    public static DoubleVector operator -( DoubleVector a ) => Map( a, x => -x );
 
     #endregion
   }

@@ -8,7 +8,6 @@ namespace CenterSpace.NMath.Core
   [Serializable]
   public class NMathException : Exception
   {
-    public NMathException() { }
     public NMathException( string message ) : base( message ) { }
     public NMathException( string message, Exception inner ) : base( message, inner ) { }
   }
@@ -54,7 +53,6 @@ namespace CenterSpace.NMath.Core
   public class IndexOutOfRangeException : NMathException
   {
     public IndexOutOfRangeException( string message ) : base( message ) { }
-    public IndexOutOfRangeException( string message, Exception inner ) : base( message, inner ) { }
   }
 
   /// <summary>A matrix that has no inverse where one is needed.</summary>
@@ -69,6 +67,5 @@ namespace CenterSpace.NMath.Core
   public class NMathFormatException : NMathException
   {
     public NMathFormatException( string message ) : base( message ) { }
-    public NMathFormatException( string message, Exception inner ) : base( message, inner ) { }
   }
 }

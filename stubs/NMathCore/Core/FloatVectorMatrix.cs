@@ -5,7 +5,7 @@ using System;
 namespace CenterSpace.NMath.Core
 {
   /// <summary>A vector of floats: a strided view over a <see cref="FloatDataBlock"/>.</summary>
-  public class FloatVector : ICloneable
+  public class FloatVector
   {
     private FloatDataBlock block_;
     private int length_;
@@ -20,14 +20,7 @@ namespace CenterSpace.NMath.Core
       stride_ = 1;
     }
 
-    public FloatVector( params float[] data )
-    {
-      block_ = new FloatDataBlock( (float[])data.Clone(), 0 );
-      length_ = data.Length;
-      stride_ = 1;
-    }
-
-    public FloatVector( FloatDataBlock data, int length, int stride )
+    internal FloatVector( FloatDataBlock data, int length, int stride )
     {
       block_ = data;
       length_ = length;
@@ -59,17 +52,12 @@ namespace CenterSpace.NMath.Core
           "Index {0} is outside a vector of length {1}.", i, length_ ) );
     }
 
-    public float[] ToArray()
+    internal float[] ToArray()
     {
       var a = new float[length_];
       for ( int i = 0; i < length_; i++ )
         a[i] = this[i];
       return a;
-    }
-
-    public object Clone()
-    {
-      return new FloatVector( ToArray() );
     }
 
     public static FloatVector operator *( FloatVector a, FloatVector b )
@@ -92,7 +80,7 @@ namespace CenterSpace.NMath.Core
   }
 
   /// <summary>A column-major matrix of floats; columns taken with slices are views.</summary>
-  public class FloatMatrix : ICloneable
+  public class FloatMatrix
   {
     private readonly FloatDataBlock block_;
     private readonly int rows_;
@@ -110,8 +98,6 @@ namespace CenterSpace.NMath.Core
 
     public int Rows => rows_;
     public int Cols => cols_;
-    public FloatDataBlock DataBlock => block_;
-
     public float this[int r, int c]
     {
       get { return block_.Data[Index( r, c )]; }
@@ -144,13 +130,6 @@ namespace CenterSpace.NMath.Core
         for ( int r = 0; r < rows_; r++ )
           t[c, r] = this[r, c];
       return t;
-    }
-
-    public object Clone()
-    {
-      var m = new FloatMatrix( rows_, cols_ );
-      Array.Copy( block_.Data, m.block_.Data, block_.Data.Length );
-      return m;
     }
   }
 }

@@ -38,9 +38,7 @@ namespace CenterSpace.NMath.Core
       function_ = function ?? throw new InvalidArgumentException( "The function must not be null." );
     }
 
-    public double Evaluate( double x ) => function_( x );
-
-    public Func<double, double> Function => function_;
+    internal Func<double, double> Function => function_;
   }
 
   /// <summary>
@@ -51,8 +49,8 @@ namespace CenterSpace.NMath.Core
   {
     public RombergIntegrator() { }
 
-    /// <summary>The relative accuracy aimed for.</summary>
-    public double Tolerance { get; set; } = 1e-10;
+    // The relative accuracy aimed for.
+    private const double Tolerance = 1e-10;
 
     public double Integrate( OneVariableFunction f, double a, double b )
     {
@@ -77,22 +75,14 @@ namespace CenterSpace.NMath.Core
       YDimension = yDimension;
     }
 
-    public int XDimension { get; }
+    internal int XDimension { get; }
 
-    public int YDimension { get; }
+    internal int YDimension { get; }
 
     /// <summary>Writes f(x) into y, which the caller has sized to YDimension.</summary>
     public virtual void Evaluate( DoubleVector x, ref DoubleVector y )
     {
       throw new NMathException( GetType().Name + " does not define Evaluate." );
-    }
-
-    /// <summary>f(x) as a new vector.</summary>
-    public DoubleVector Evaluate( DoubleVector x )
-    {
-      var y = new DoubleVector( YDimension );
-      Evaluate( x, ref y );
-      return y;
     }
   }
 
@@ -115,9 +105,9 @@ namespace CenterSpace.NMath.Core
       IntervalType = type;
     }
 
-    public double Min { get; }
-    public double Max { get; }
-    public Type IntervalType { get; }
+    private double Min { get; }
+    private double Max { get; }
+    private Type IntervalType { get; }
 
     public override string ToString()
     {

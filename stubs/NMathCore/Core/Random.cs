@@ -54,9 +54,6 @@ namespace CenterSpace.NMath.Core
       upper_ = upper;
     }
 
-    public double LowerBound => lower_;
-    public double UpperBound => upper_;
-
     /// <summary>The next uniform double between the bounds.</summary>
     public double Next()
     {

@@ -70,7 +70,7 @@ namespace CenterSpace.NMath.Core
     }
 
     /// <summary>The last index selected from something of the given length.</summary>
-    public int End( int length )
+    internal int End( int length )
     {
       return start_ + ( Length( length ) - 1 ) * stride_;
     }

@@ -143,7 +143,7 @@ namespace CenterSpace.NMath.Matrix
   /// A symmetric square matrix. Setting element (i, j) also sets (j, i). The packed constructor
   /// takes the upper triangle column by column: a00, a01, a11, a02, a12, a22, ...
   /// </summary>
-  public class DoubleSymmetricMatrix : ICloneable
+  public class DoubleSymmetricMatrix
   {
     private readonly DoubleMatrix m_;
 
@@ -194,19 +194,9 @@ namespace CenterSpace.NMath.Matrix
     }
 
     /// <summary>The full square matrix (a copy).</summary>
-    public DoubleMatrix ToGeneralMatrix()
+    internal DoubleMatrix ToGeneralMatrix()
     {
       return (DoubleMatrix)m_.Clone();
-    }
-
-    public object Clone()
-    {
-      return new DoubleSymmetricMatrix( m_ );
-    }
-
-    public override string ToString()
-    {
-      return m_.ToString();
     }
   }
 
@@ -215,7 +205,7 @@ namespace CenterSpace.NMath.Matrix
   {
     private readonly DoubleMatrix m_;
 
-    public DoubleUpperTriMatrix( DoubleMatrix m )
+    internal DoubleUpperTriMatrix( DoubleMatrix m )
     {
       if ( m.Rows != m.Cols )
         throw new MismatchedSizeException( "A triangular matrix must be square.", m.Rows, m.Cols );
@@ -224,12 +214,6 @@ namespace CenterSpace.NMath.Matrix
         for ( int i = j + 1; i < m_.Rows; i++ )
           m_[i, j] = 0.0;
     }
-
-    public int Order => m_.Rows;
-    public int Rows => m_.Rows;
-    public int Cols => m_.Cols;
-
-    public double this[int i, int j] => m_[i, j];
 
     internal DoubleMatrix Matrix => m_;
   }
@@ -270,11 +254,6 @@ namespace CenterSpace.NMath.Matrix
     public static DoubleMatrix ToGeneralMatrix( DoubleUpperTriMatrix m )
     {
       return (DoubleMatrix)m.Matrix.Clone();
-    }
-
-    public static DoubleMatrix ToGeneralMatrix( DoubleSymmetricMatrix m )
-    {
-      return m.ToGeneralMatrix();
     }
   }
 }
