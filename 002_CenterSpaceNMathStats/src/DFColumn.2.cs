@@ -107,6 +107,7 @@ namespace CenterSpace.NMath.Stats
     {
       get { return typeof( Int32 ); }
     }
+    private const string INT_FORMAT = "IntegerFormat";
 
     /// <summary>
     /// The format string used to display the elements of the column.
@@ -755,6 +756,7 @@ namespace CenterSpace.NMath.Stats
           NumericFormat = "F" + value.ToString();
       }
     }
+    private const string NUM_FORMAT = "NumericFormat";
 
     /// <summary>
     /// The format string used to display the elements of the column.

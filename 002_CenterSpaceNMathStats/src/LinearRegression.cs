@@ -35,7 +35,6 @@ namespace CenterSpace.NMath.Stats {
       get { return regressionCalculator_; }
       set { regressionCalculator_ = value; }
     }
-    private static int RegressionInitialized = PolynomialQPSolver.Solve(4);
     /// <summary>
     /// Constructs a default regression.
     /// </summary>

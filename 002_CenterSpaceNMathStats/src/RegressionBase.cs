@@ -260,7 +260,7 @@ namespace CenterSpace.NMath.Stats
 
       if( numberToKeep < 0 )
       {
-        throw new IndexOutOfRangeException( string.Format
+        throw new CenterSpace.NMath.Core.IndexOutOfRangeException( string.Format
             ( NMathStatsResources.CantRemovePredictors,
               startIndex, numberToRemove ) );
       }
@@ -440,7 +440,7 @@ namespace CenterSpace.NMath.Stats
 
       if( numberToKeep < 0 )
       {
-        throw new IndexOutOfRangeException( string.Format
+        throw new CenterSpace.NMath.Core.IndexOutOfRangeException( string.Format
             ( NMathStatsResources.CantRemoveObservations,
               startRow, numberToRemove ) );
       }

@@ -14,10 +14,6 @@ namespace CenterSpace.NMath.Stats
   /// </summary>
   public partial class StatsFunctions : NMathFunctions
   {
-    /// <summary>
-    /// Passed to DataConversionException so the error names this class as the source.
-    /// </summary>
-    private static Type statsFunctionsType = typeof(StatsFunctions);
 
     /// <summary>
     /// Computes the order'th central moment of this statistical data sample,

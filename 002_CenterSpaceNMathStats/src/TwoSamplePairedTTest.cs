@@ -348,7 +348,7 @@ namespace CenterSpace.NMath.Stats
         /// </value>
         public double S
         {
-            get { return test_.S; }
+            get { return test_.SampleStdDev; }
         }
 
         /// <summary>
@@ -359,7 +359,7 @@ namespace CenterSpace.NMath.Stats
         /// </value>
         public int N
         {
-            get { return test_.N; }
+            get { return test_.SampleSize; }
         }
         
         /// <summary>
@@ -470,7 +470,7 @@ namespace CenterSpace.NMath.Stats
         /// </value>
         public double P 
         {
-            get { return test_.P; }
+            get { return test_.PValue; }
         }
 
         /// <summary>
@@ -613,8 +613,8 @@ namespace CenterSpace.NMath.Stats
             results.Append( NMathStatsResources.NormallyDistributedPop + line );
             results.Append( line );
             results.Append( NMathStatsResources.SampleMean + test_.Xbar.ToString() + line );
-            results.Append( NMathStatsResources.SampleStd + test_.S.ToString() + line );
-            results.Append( NMathStatsResources.SampleSize + test_.N.ToString() + line );
+            results.Append( NMathStatsResources.SampleStd + test_.SampleStdDev.ToString() + line );
+            results.Append( NMathStatsResources.SampleSize + test_.SampleSize.ToString() + line );
             results.Append( NMathStatsResources.TStatistic + test_.Statistic.ToString() + 
                 NMathStatsResources.DegreesOfFreedom + test_.DegreesOfFreedom.ToString() + line);
             results.Append( line );
@@ -642,7 +642,7 @@ namespace CenterSpace.NMath.Stats
                     throw new InvalidArgumentException( NMathStatsResources.InvalidArgAlt );
             }
 
-            results.Append( NMathStatsResources.PValue + test_.P.ToString() + line );
+            results.Append( NMathStatsResources.PValue + test_.PValue.ToString() + line );
             // The decision text comes from the same Reject flag that callers see, which keeps the
             // report consistent with the property.
             results.Append( this.Reject ? NMathStatsResources.RejectHyp : NMathStatsResources.AcceptHyp );

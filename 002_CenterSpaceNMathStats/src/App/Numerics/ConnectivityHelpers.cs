@@ -30,7 +30,7 @@ namespace App.Numerics {
         internal static void TileVectorIntoMatrixRows(CenterSpace.NMath.Core.DoubleVector vector, int rowCopies, int colCopies,CenterSpace.NMath.Core.DoubleMatrix result) {
             if (result.Rows != rowCopies * vector.Length
                    || result.Cols != colCopies) {
-                throw new CenterSpace.NMath.Core.MismatchedSizeException(string.Format(Messages.ca36b37105da04e7d992f910f7f40cf7e(18802), 
+                throw new CenterSpace.NMath.Core.MismatchedSizeException(string.Format(Messages.GetString(18802), 
                                                                 rowCopies * vector.Length, 
                                                                 colCopies,
                                                                 result.Rows, 
@@ -39,7 +39,7 @@ namespace App.Numerics {
             // The flat copy below relies on column-major, gap-free storage: consecutive columns
             // follow each other in the data array and the vector's elements are adjacent.
             if (result.RowStride != 1 || result.ColStride != result.Rows || vector.Stride != 1) {
-                throw new CenterSpace.NMath.Core.InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(18936));
+                throw new CenterSpace.NMath.Core.InvalidArgumentException(Messages.GetString(18936));
             }
             int position = 0;
             int length = vector.Length;
@@ -59,7 +59,7 @@ namespace App.Numerics {
         internal static void TileVectorIntoMatrixColumns(CenterSpace.NMath.Core.DoubleVector vector, int rowCopies, int colCopies,CenterSpace.NMath.Core.DoubleMatrix result) {
             if (result.Rows != rowCopies || result.Cols != colCopies
                    * vector.Length) {
-                throw new CenterSpace.NMath.Core.MismatchedSizeException(string.Format(Messages.ca36b37105da04e7d992f910f7f40cf7e(19037), 
+                throw new CenterSpace.NMath.Core.MismatchedSizeException(string.Format(Messages.GetString(19037), 
                                                 rowCopies, 
                                                 colCopies
                                                     * vector.Length,
@@ -120,7 +120,7 @@ namespace App.Numerics {
         /// </summary>
         internal static CenterSpace.NMath.Stats.ConnectivityMatrix BuildConnectivityMatrix(int[][] first, int[][] second) {
             if (first.GetLength(0) != second.GetLength(0)) {
-                throw new CenterSpace.NMath.Core.MismatchedSizeException(Messages.ca36b37105da04e7d992f910f7f40cf7e(19199), first.GetLength(0), second.GetLength(0));
+                throw new CenterSpace.NMath.Core.MismatchedSizeException(Messages.GetString(19199), first.GetLength(0), second.GetLength(0));
             }
             CenterSpace.NMath.Stats.ConnectivityMatrix connectivity = new CenterSpace.NMath.Stats.ConnectivityMatrix(first.GetLength(0));
             for (int row = 0; row < first.GetLength(0); row++) {
@@ -151,7 +151,7 @@ namespace App.Numerics {
         internal static int[][] CompareLabelMatrices(int[][] first, int[][] second) {
             
             if (first.GetLength(0) != second.GetLength(0)) {
-                throw new CenterSpace.NMath.Core.MismatchedSizeException(Messages.ca36b37105da04e7d992f910f7f40cf7e(19228));
+                throw new CenterSpace.NMath.Core.MismatchedSizeException(Messages.GetString(19228));
             }
             int[][] result = new int[first.GetLength(0)][];
             for (int row = 0; row < first.GetLength(0); row++) {

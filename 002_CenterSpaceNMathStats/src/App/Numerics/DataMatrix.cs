@@ -64,7 +64,7 @@ namespace App.Numerics
             // Any failure while splitting or adding a line, including a width mismatch from
             // ValidateCollection, is rethrown as a format error naming the line number; the
             // original exception is discarded.
-            throw new NMathFormatException(Messages.ca36b37105da04e7d992f910f7f40cf7e(20916) + num.ToString() + Messages.ca36b37105da04e7d992f910f7f40cf7e(21060));
+            throw new NMathFormatException(Messages.GetString(20916) + num.ToString() + Messages.GetString(21060));
          }
       }
       //
@@ -284,11 +284,11 @@ namespace App.Numerics
             default:
                // Only the six placements above are accepted; any other Direction8 value is
                // rejected here before Add or InsertAt runs.
-               throw new InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21065));
+               throw new InvalidArgumentException(Messages.GetString(21065));
          }
          if (!flag)
          {
-            throw new NMathException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21102) + num.ToString() + Messages.ca36b37105da04e7d992f910f7f40cf7e(21189) + (flag2 ? Messages.ca36b37105da04e7d992f910f7f40cf7e(21225) : Messages.ca36b37105da04e7d992f910f7f40cf7e(21210)) + num2.ToString() + Messages.ca36b37105da04e7d992f910f7f40cf7e(14982));
+            throw new NMathException(Messages.GetString(21102) + num.ToString() + Messages.GetString(21189) + (flag2 ? Messages.GetString(21225) : Messages.GetString(21210)) + num2.ToString() + Messages.GetString(14982));
          }
       }
 
@@ -330,7 +330,7 @@ namespace App.Numerics
                // the end of each row.
                break;
             default:
-               throw new InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21065));
+               throw new InvalidArgumentException(Messages.GetString(21065));
          }
          EnsureRows(items.Count);
          IEnumerator enumerator3 = items.GetEnumerator();
@@ -389,7 +389,7 @@ namespace App.Numerics
                   break;
                }
             default:
-               throw new InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21065));
+               throw new InvalidArgumentException(Messages.GetString(21065));
          }
          return result;
       }
@@ -410,7 +410,7 @@ namespace App.Numerics
             case Direction8.SouthWest:
                break;
             default:
-               throw new InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21065));
+               throw new InvalidArgumentException(Messages.GetString(21065));
          }
          EnsureRows(items.Count);
          IEnumerator enumerator = items.GetEnumerator();
@@ -448,7 +448,7 @@ namespace App.Numerics
                }
                break;
             default:
-               throw new InvalidArgumentException(Messages.ca36b37105da04e7d992f910f7f40cf7e(21065));
+               throw new InvalidArgumentException(Messages.GetString(21065));
          }
          return result;
       }
@@ -579,7 +579,7 @@ namespace App.Numerics
       {
          foreach (ArrayList row in rows)
          {
-            writer.WriteLine(CollectionFormatter.cd0fdfb9e9ac731786fcee41fc99cf16a(row, delimiter));
+            writer.WriteLine(CollectionFormatter.Join(row, delimiter));
          }
       }
 
@@ -737,7 +737,7 @@ namespace App.Numerics
       public override string ToString()
       {
          string rowSeparator = Environment.NewLine;
-         return ToDelimitedText(rowSeparator, Messages.ca36b37105da04e7d992f910f7f40cf7e(14119));
+         return ToDelimitedText(rowSeparator, Messages.GetString(14119));
       }
 
       /// <summary>
@@ -748,7 +748,7 @@ namespace App.Numerics
          string[] array = new string[RowCount];
          for (int i = 0; i < RowCount; i++)
          {
-            array[i] = CollectionFormatter.cd0fdfb9e9ac731786fcee41fc99cf16a(GetRow(i), delimiter);
+            array[i] = CollectionFormatter.Join(GetRow(i), delimiter);
          }
          return array;
       }
