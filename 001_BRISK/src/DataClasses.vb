@@ -29,21 +29,50 @@ Public Class oSprinkler
     Public Property spry As Double
     Public Property sprz As Double
     Public Property responsetime As Double
+    ' Base values of the sampled parameters (base file).
+    Public Property rti As Double
+    Public Property cfactor As Double
+    Public Property acttemp As Double
+    Public Property sprdensity As Double
+    Public Property sprr As Double
 End Class
 
 ''' <summary>A smoke detector and its response time.</summary>
 Public Class oSmokeDet
     Public Property sdid As Integer
     Public Property responsetime As Double
+    ' Room, position and base values of the sampled parameters (base file).
+    Public Property room As Integer
+    Public Property OD As Double
+    Public Property sdr As Double
+    Public Property sdz As Double
+    Public Property sdx As Double
+    Public Property sdy As Double
+    Public Property charlength As Double
 End Class
 
 ''' <summary>A fan.</summary>
 Public Class oFan
     Public Property fanid As Integer
+    ' Room and the values of fandata columns 1 to 7 (base file); fancurve and fanextract are -1
+    ' for yes.
+    Public Property room As Integer
+    Public Property fanflowrate As Double
+    Public Property fanpressurelimit As Double
+    Public Property fanstarttime As Double
+    Public Property fancurve As Integer
+    Public Property fanelevation As Double
+    Public Property fanextract As Integer
+    Public Property fanreliability As Double
 End Class
 
 ''' <summary>A wall vent.</summary>
 Public Class oVent
+    ' Position in VentDB.GetVents, the room pair and the vent number of the pair.
+    Public Property id As Integer
+    Public Property room1 As Integer
+    Public Property room2 As Integer
+    Public Property ventno As Integer
 End Class
 
 ''' <summary>A ceiling vent between an upper and a lower room, with its opening triggers.</summary>
@@ -78,4 +107,6 @@ End Class
 
 ''' <summary>An item (fire object) of the base model.</summary>
 Public Class oItem
+    Public Property id As Integer
+    Public Property description As String
 End Class
