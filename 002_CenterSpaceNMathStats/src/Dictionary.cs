@@ -151,7 +151,7 @@ namespace CenterSpace.NMath.Stats
     /// <param name="key">index into the dictionary </param>
     /// <param name="dft"> return value if null or no such key</param>
     /// <returns> the value at the key location, or the default if null </returns>
-    internal object GetOrDefault(object key, object dft)
+    internal object PropertyValue(object key, object dft)
     {
         // A missing key and a key whose stored value is null both give dft; the two cases are not
         // told apart.
