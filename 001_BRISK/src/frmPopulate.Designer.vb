@@ -24,6 +24,9 @@ Partial Class frmPopulate
     Private Sub InitializeComponent()
         Me.RadioButton1 = New System.Windows.Forms.RadioButton()
         Me.RadioButton2 = New System.Windows.Forms.RadioButton()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.Label3 = New System.Windows.Forms.Label()
         Me.txtGridSize = New System.Windows.Forms.TextBox()
         Me.txtVentClearance = New System.Windows.Forms.TextBox()
         Me.updown_itcounter = New System.Windows.Forms.NumericUpDown()
@@ -48,23 +51,47 @@ Partial Class frmPopulate
         Me.RadioButton2.TabIndex = 1
         Me.RadioButton2.Name = "RadioButton2"
         '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(12, 67)
+        Me.Label1.Size = New System.Drawing.Size(0, 13)
+        Me.Label1.Text = "Grid size"
+        Me.Label1.Name = "Label1"
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(12, 93)
+        Me.Label2.Size = New System.Drawing.Size(0, 13)
+        Me.Label2.Text = "Vent clearance"
+        Me.Label2.Name = "Label2"
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Location = New System.Drawing.Point(12, 119)
+        Me.Label3.Size = New System.Drawing.Size(0, 13)
+        Me.Label3.Text = "Iteration"
+        Me.Label3.Name = "Label3"
+        '
         'txtGridSize
         '
-        Me.txtGridSize.Location = New System.Drawing.Point(12, 64)
+        Me.txtGridSize.Location = New System.Drawing.Point(140, 64)
         Me.txtGridSize.Size = New System.Drawing.Size(100, 20)
         Me.txtGridSize.TabIndex = 2
         Me.txtGridSize.Name = "txtGridSize"
         '
         'txtVentClearance
         '
-        Me.txtVentClearance.Location = New System.Drawing.Point(12, 90)
+        Me.txtVentClearance.Location = New System.Drawing.Point(140, 90)
         Me.txtVentClearance.Size = New System.Drawing.Size(100, 20)
         Me.txtVentClearance.TabIndex = 3
         Me.txtVentClearance.Name = "txtVentClearance"
         '
         'updown_itcounter
         '
-        Me.updown_itcounter.Location = New System.Drawing.Point(12, 116)
+        Me.updown_itcounter.Location = New System.Drawing.Point(140, 116)
         Me.updown_itcounter.Size = New System.Drawing.Size(100, 20)
         Me.updown_itcounter.TabIndex = 4
         Me.updown_itcounter.Name = "updown_itcounter"
@@ -85,6 +112,9 @@ Partial Class frmPopulate
         Me.ClientSize = New System.Drawing.Size(320, 200)
         Me.Controls.Add(Me.RadioButton1)
         Me.Controls.Add(Me.RadioButton2)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.txtGridSize)
         Me.Controls.Add(Me.txtVentClearance)
         Me.Controls.Add(Me.updown_itcounter)
@@ -99,6 +129,9 @@ Partial Class frmPopulate
 
     Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents txtGridSize As System.Windows.Forms.TextBox
     Friend WithEvents txtVentClearance As System.Windows.Forms.TextBox
     Friend WithEvents updown_itcounter As System.Windows.Forms.NumericUpDown
