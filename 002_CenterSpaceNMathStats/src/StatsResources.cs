@@ -5,6 +5,8 @@ namespace CenterSpace.NMath.Stats
 {
   // The library's named string resources. Their texts are written here from each member's
   // name and its callers; format strings keep the placeholders their callers fill.
+  // ResourceStrings.Messages is a stand-in for a hidden numbered string table: it returns a
+  // neutral text for each id and reproduces none of the original texts.
 
   /// <summary>
   /// Report texts and messages of the hypothesis tests and the regression.

@@ -1,3 +1,5 @@
+// Stand-in for the library's hidden numbered string table (App.Numerics.Messages): it returns a
+// neutral text for each id and reproduces none of the original texts.
 using System;
 
 namespace App.Numerics
