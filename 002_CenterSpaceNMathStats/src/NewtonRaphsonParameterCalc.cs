@@ -474,7 +474,7 @@ namespace CenterSpace.NMath.Stats
                 leftVecs.Col( i ).Scale( (sv < tol) ? 0d : 1d / sv );
             }
             NMathFunctions.Product( svd.RightVectors, leftVecs, workingXTWX,
-                ProductTransposeOption.TransposeBoth );
+                ProductTransposeOption.TransposeSecond );
             // The result is the minimum-norm least squares step for (X'WX) delta = X'(Y - p).
             NMathFunctions.Product( workingXTWX, XT_s, Xb_change );
 
