@@ -76,10 +76,10 @@ Namespace Branzfire.System.Windows.Forms.DataVisualization.Charting.Utilities
             Dim area As ChartArea = If(String.IsNullOrEmpty(data.ChartArea), chartControl.ChartAreas(0), chartControl.ChartAreas(data.ChartArea))
             area.AxisX.Minimum = start
             area.AxisX.Maximum = start + number * width
-            If ShowPercentOnSecondaryYAxis Then
-                ' The chart has one Y axis, so it carries the percentage.
-                area.AxisY.Title = "Percent of samples (%)"
-            End If
+            area.AxisY.Minimum = 0
+            area.AxisY.Maximum = Double.NaN
+            ' The chart has one Y axis, so it carries the percentage when that is asked for.
+            area.AxisY.Title = If(ShowPercentOnSecondaryYAxis, "Percent of samples (%)", "Frequency")
         End Sub
 
     End Class

@@ -196,7 +196,7 @@ Partial Public Class frmInputs
         Label5.Text = "Current project folder is: " & RiskDataDirectory
     End Sub
 
-    Private Sub SaveBaseModelToolStripMenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBaseModelToolStripMenuItem1.Click
+    Private Sub SaveBaseModelToolStripMenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBaseModelToolStripMenuItem1.Click, SaveToolStripButton.Click
         'Save button
         Try
             MDIFrmMain.SaveBaseToolStripMenuItem.PerformClick()

@@ -265,7 +265,7 @@ Partial Public Class frmInputs
         End If
     End Sub
 
-    Private Sub CloseGraphsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CloseGraphsToolStripMenuItem.Click
+    Private Sub CloseGraphsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CloseGraphsToolStripMenuItem.Click, CloseGraphToolStripMenuItem.Click
         Chart1.Hide()
         Chart2.Hide()
         Chart3.Hide()

@@ -87,7 +87,7 @@ Partial Public Class frmInputs
         End Try
     End Sub
 
-    Private Sub SprinklerActivationTimToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SprinklerActivationTimToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem60.Click
         Dim i, j As Integer
         Dim chartTitle As String = "", asize, xsize As Double
         Dim Istart, Iend As Double, hack As Integer
@@ -145,7 +145,7 @@ Partial Public Class frmInputs
         'necessary -- sub with Handles or AddHandle keyword -- cannot be shared
         If Chart3.Visible Then Update_timeseries(1, 0)
     End Sub
-    Private Sub HeatReleaseRateToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HeatReleaseRateToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem68.Click
         Dim chartTitle As String = ""
         Dim j As Integer
         Dim i, steps As Integer 'indexes
@@ -278,7 +278,7 @@ Partial Public Class frmInputs
         End Try
     End Sub
 
-    Private Sub HeatReleaseRateToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HeatReleaseRateToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem59.Click
         Dim chartTitle As String = ""
         Dim i, j, hack As Integer
         Dim xsize, Istart, Iend As Double
@@ -410,6 +410,36 @@ Partial Public Class frmInputs
                 PressureLimitToolStripMenuItem.PerformClick()
             Case "Mechanical Ventilation System Reliability (-)"
                 SystemReliabilityToolStripMenuItem.PerformClick()
+            Case " Fan Reliability (-)"
+                FanReliabilityToolStripMenuItem1.PerformClick()
+            Case " Room length (m)"
+                LengthToolStripMenuItem.PerformClick()
+            Case " Room width (m)"
+                WidthToolStripMenuItem.PerformClick()
+            Case " Time Equivalence (VM2) (min)"
+                TimeEquivVM2ToolStripMenuItem.PerformClick()
+            Case " Time Equivalence (NHL ceiling) (min)"
+                TimeEquivNHLCeilingToolStripMenuItem.PerformClick()
+            Case " Time Equivalence (NHL wall) (min)"
+                TimeEquivNHLWallToolStripMenuItem1.PerformClick()
+            Case " Time Equivalence (NHL floor) (min)"
+                TimeEquivNHLFloorToolStripMenuItem1.PerformClick()
+            Case "Soot Preflashover Yield (g/g)"
+                ToolStripMenuItem21.PerformClick()
+            Case "CO Preflashover Yield (g/g)"
+                ToolStripMenuItem22.PerformClick()
+            Case "Sprinkler Reliability (-)"
+                ReliabilityToolStripMenuItem.PerformClick()
+            Case "Sprinkler Suppression Probability (g/g)"
+                SuppressionProbabilityToolStripMenuItem1.PerformClick()
+            Case "Sprinkler Cooling Coefficient (-)"
+                SprinklerCoolingCoefficientToolStripMenuItem.PerformClick()
+            Case "Fire Growth Alpha Coefficient (kW/s2)"
+                PowerLawDesignFireAlphaToolStripMenuItem.PerformClick()
+            Case "Power Law Design Fire - Peak HRR (kW)"
+                PowerLawDesignFirePeakHRRToolStripMenuItem.PerformClick()
+            Case "Smoke Detector Reliability (-)"
+                ReliabilityToolStripMenuItem2.PerformClick()
         End Select
 
     End Sub

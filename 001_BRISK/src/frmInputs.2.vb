@@ -11,7 +11,7 @@ Partial Public Class frmInputs
     ''' Lets the user pick a base model file, loads it and its distributions, then loads run results
     ''' when sampledata.dat is present in the same folder.
     ''' </summary>
-    Private Sub OpenBaseModelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenBaseModelToolStripMenuItem.Click
+    Private Sub OpenBaseModelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenBaseModelToolStripMenuItem.Click, OpenToolStripButton.Click
 
         Try
 

@@ -10,7 +10,7 @@ Imports Microsoft.Win32
 Partial Public Class frmInputs
 	Inherits System.Windows.Forms.Form
 
-	Private Sub ExportFromDump()
+	Private Sub ExportFromDump() Handles ExportFromDumpFileToolStripMenuItem.Click
 
 		Try
 
@@ -90,7 +90,7 @@ Partial Public Class frmInputs
 			saveFileDialog1.FileName = VB.Mid(OutFileName, 1, Len(OutFileName))
 
 
-			If FileInUse((saveFileDialog1.FileName)) = True Then
+			If myFileInUse((saveFileDialog1.FileName)) = True Then
 				MsgBox("That file is in use. Please close it and try again.", MsgBoxStyle.Exclamation)
 				ToolStripStatusLabel1.Text = "" '
 				Exit Sub

@@ -228,6 +228,10 @@ Partial Public Class frmInputs
                     OpeningTimeToolStripMenuItem.PerformClick()
                 Case " Vent open duration (sec)"
                     OpeningDurationToolStripMenuItem.PerformClick()
+                Case " Room length (m)"
+                    LengthToolStripMenuItem.PerformClick()
+                Case " Room width (m)"
+                    WidthToolStripMenuItem.PerformClick()
             End Select
         End If
 
@@ -247,6 +251,10 @@ Partial Public Class frmInputs
                     OpeningTimeToolStripMenuItem1.PerformClick()
                 Case " Vent open duration (sec)"
                     OpeningDurationToolStripMenuItem1.PerformClick()
+                Case " Room length (m)"
+                    LengthToolStripMenuItem1.PerformClick()
+                Case " Room width (m)"
+                    WidthToolStripMenuItem1.PerformClick()
 
             End Select
         End If
