@@ -91,13 +91,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
 
     public void SaveImage(string imageFileName, ChartImageFormat format)
     {
-      SaveImage(imageFileName, ToImageFormat(format));
-    }
-
-    public void SaveImage(string imageFileName, ImageFormat format)
-    {
       using (Bitmap bitmap = DrawBitmap())
-        bitmap.Save(imageFileName, format);
+        bitmap.Save(imageFileName, ToImageFormat(format));
     }
 
     public void SaveImage(Stream imageStream, ChartImageFormat format)
@@ -154,7 +149,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
       using (var titleFont = new Font(Font.FontFamily, Font.Size + 1.5f, FontStyle.Bold))
       {
         foreach (Title title in Titles)
-          rest = DrawTitle(g, title, title.Font ?? titleFont, rest);
+          rest = DrawTitle(g, title, titleFont, rest);
       }
       foreach (Legend legend in Legends)
         rest = DrawLegend(g, legend, rest);
@@ -488,8 +483,8 @@ namespace System.Windows.Forms.DataVisualization.Charting
           hi = lo + widen;
       }
       int labels = Math.Max(2, (int)(lengthPx / pxPerLabel));
-      double step = axis.Interval > 0 ? axis.Interval : NiceStep((hi - lo) / labels);
-      if (wholeSteps && !(axis.Interval > 0))
+      double step = NiceStep((hi - lo) / labels);
+      if (wholeSteps)
         step = Math.Max(1.0, Math.Round(step));
       if (round)
       {
@@ -696,7 +691,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
             double x = XOf(s, i, indexed), y = YOf(s.Points[i]);
             if (!IsFinite(x) || !IsFinite(y))
               continue;
-            using (var brush = new SolidBrush(s.Points[i].Color.IsEmpty ? color : s.Points[i].Color))
+            using (var brush = new SolidBrush(color))
               g.FillEllipse(brush, Px(x) - 3.5f, Py(y) - 3.5f, 7, 7);
           }
           break;
@@ -745,7 +740,7 @@ namespace System.Windows.Forms.DataVisualization.Charting
             float left = Px(x - width / 2), right = Px(x + width / 2), top = Py(y);
             var bar = RectangleF.FromLTRB(left, Math.Min(top, baseline), Math.Max(right, left + 1),
               Math.Max(top, baseline));
-            using (var brush = new SolidBrush(s.Points[i].Color.IsEmpty ? color : s.Points[i].Color))
+            using (var brush = new SolidBrush(color))
               g.FillRectangle(brush, bar);
             if (bar.Width > 3)
               using (var edge = new Pen(ControlPaint.Dark(color)))

@@ -97,7 +97,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
             "A chart element with the name '{0}' could not be found in the '{1}'.", name, GetType().Name));
         return item;
       }
-      set => this[IndexOf(this[name])] = value;
     }
 
     public T FindByName(string name)
@@ -227,7 +226,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     private string title_ = "";
     private double minimum_ = double.NaN;
     private double maximum_ = double.NaN;
-    private double interval_ = double.NaN;
     private bool isMarginVisible_ = true;
 
     internal Axis(ChartArea area)
@@ -270,16 +268,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
       }
     }
 
-    public double Interval
-    {
-      get => interval_;
-      set
-      {
-        interval_ = value;
-        Changed();
-      }
-    }
-
     /// <summary>When true, an axis chosen from the data is widened to round numbers.</summary>
     public bool IsMarginVisible
     {
@@ -302,11 +290,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
       AxisX = new Axis(this);
       AxisY = new Axis(this);
-    }
-
-    public ChartArea(string name) : this()
-    {
-      Name = name;
     }
 
     public Axis AxisX { get; }
@@ -341,13 +324,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     private Color backColor_ = Color.Empty;
     private int borderWidth_ = 1;
     private ChartDashStyle borderDashStyle_ = ChartDashStyle.NotSet;
-
-    public Legend() { }
-
-    public Legend(string name)
-    {
-      Name = name;
-    }
 
     public bool Enabled
     {
@@ -407,14 +383,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     private Docking docking_ = Docking.Top;
     private ContentAlignment alignment_ = ContentAlignment.MiddleCenter;
     private bool isDockedInsideChartArea_ = true;
-    private Font font_;
-
-    public Title() { }
-
-    public Title(string text)
-    {
-      Text = text;
-    }
 
     public string Text
     {
@@ -457,125 +425,26 @@ namespace System.Windows.Forms.DataVisualization.Charting
         Changed();
       }
     }
-
-    /// <summary>The title's font; when none is set the chart draws it in bold.</summary>
-    public Font Font
-    {
-      get => font_;
-      set
-      {
-        font_ = value;
-        Changed();
-      }
-    }
-  }
-
-  /// <summary>
-  /// Colour and named custom properties (such as "PointWidth" or the "BoxPlot..." settings) shared by a
-  /// series and its points. The string indexer reads and writes one custom property; CustomProperties
-  /// holds them all as "Name=Value, Name=Value".
-  /// </summary>
-  public abstract class DataPointCustomProperties : ChartNamedElement
-  {
-    private readonly Dictionary<string, string> custom_ = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-    private Color color_ = Color.Empty;
-
-    public Color Color
-    {
-      get => color_;
-      set
-      {
-        color_ = value;
-        Changed();
-      }
-    }
-
-    public string this[string name]
-    {
-      get => custom_.TryGetValue(name, out string value) ? value : "";
-      set
-      {
-        if (value == null)
-          custom_.Remove(name);
-        else
-          custom_[name] = value;
-        Changed();
-      }
-    }
-
-    public string CustomProperties
-    {
-      get => string.Join(", ", custom_.Select(p => p.Key + "=" + p.Value));
-      set
-      {
-        custom_.Clear();
-        foreach (string part in (value ?? "").Split(','))
-        {
-          int eq = part.IndexOf('=');
-          if (eq > 0)
-            custom_[part.Substring(0, eq).Trim()] = part.Substring(eq + 1).Trim();
-        }
-        Changed();
-      }
-    }
-
-    internal double CustomDouble(string name, double fallback)
-    {
-      return double.TryParse(this[name], NumberStyles.Float, CultureInfo.InvariantCulture, out double v) ? v : fallback;
-    }
-
-    internal bool CustomBool(string name, bool fallback)
-    {
-      return bool.TryParse(this[name], out bool v) ? v : fallback;
-    }
   }
 
   /// <summary>One point: an X value and one or more Y values.</summary>
-  public class DataPoint : DataPointCustomProperties
+  public class DataPoint
   {
-    private double xValue_;
-    private double[] yValues_;
-
-    public DataPoint()
-    {
-      yValues_ = new double[] { 0.0 };
-    }
-
     public DataPoint(double xValue, double yValue)
     {
-      xValue_ = xValue;
-      yValues_ = new[] { yValue };
+      XValue = xValue;
+      YValues = new[] { yValue };
     }
 
     public DataPoint(double xValue, double[] yValues)
     {
-      xValue_ = xValue;
-      yValues_ = yValues ?? new double[] { 0.0 };
+      XValue = xValue;
+      YValues = yValues ?? new double[] { 0.0 };
     }
 
-    internal Series Series;
+    public double XValue { get; }
 
-    internal override Chart OwnerChart => Series?.OwnerChart;
-
-    public double XValue
-    {
-      get => xValue_;
-      set
-      {
-        xValue_ = value;
-        Changed();
-      }
-    }
-
-    public double[] YValues
-    {
-      get => yValues_;
-      set
-      {
-        yValues_ = value ?? new double[] { 0.0 };
-        Changed();
-      }
-    }
+    public double[] YValues { get; }
   }
 
   /// <summary>
@@ -597,21 +466,9 @@ namespace System.Windows.Forms.DataVisualization.Charting
       return Count - 1;
     }
 
-    public int AddXY(object xValue, params object[] yValue)
-    {
-      Add(new DataPoint(ToDouble(xValue), ToDoubles(yValue)));
-      return Count - 1;
-    }
-
     public int AddY(double yValue)
     {
       Add(new DataPoint(0.0, yValue));
-      return Count - 1;
-    }
-
-    public int AddY(params object[] yValue)
-    {
-      Add(new DataPoint(0.0, ToDoubles(yValue)));
       return Count - 1;
     }
 
@@ -631,7 +488,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
       if (item == null)
         throw new ArgumentNullException(nameof(item));
-      item.Series = series_;
       base.InsertItem(index, item);
       series_.OwnerChart?.Redraw();
     }
@@ -640,7 +496,6 @@ namespace System.Windows.Forms.DataVisualization.Charting
     {
       if (item == null)
         throw new ArgumentNullException(nameof(item));
-      item.Series = series_;
       base.SetItem(index, item);
       series_.OwnerChart?.Redraw();
     }
@@ -665,18 +520,16 @@ namespace System.Windows.Forms.DataVisualization.Charting
         return date.ToOADate();
       return Convert.ToDouble(value, CultureInfo.CurrentCulture);
     }
-
-    private static double[] ToDoubles(object[] values)
-    {
-      if (values == null || values.Length == 0)
-        return new double[] { 0.0 };
-      return values.Select(ToDouble).ToArray();
-    }
   }
 
-  /// <summary>A named sequence of points drawn in one colour and one chart type.</summary>
-  public class Series : DataPointCustomProperties
+  /// <summary>
+  /// A named sequence of points drawn in one colour and one chart type. The string indexer reads and
+  /// writes a named custom property (such as "PointWidth" or the "BoxPlot..." settings).
+  /// </summary>
+  public class Series : ChartNamedElement
   {
+    private readonly Dictionary<string, string> custom_ = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+    private Color color_ = Color.Empty;
     private SeriesChartType chartType_ = SeriesChartType.Column;
     private string chartArea_ = "";
     private string legend_ = "";
@@ -694,6 +547,40 @@ namespace System.Windows.Forms.DataVisualization.Charting
     }
 
     public DataPointCollection Points { get; }
+
+    /// <summary>The series' colour; Color.Empty lets the chart pick one.</summary>
+    public Color Color
+    {
+      get => color_;
+      set
+      {
+        color_ = value;
+        Changed();
+      }
+    }
+
+    public string this[string name]
+    {
+      get => custom_.TryGetValue(name, out string value) ? value : "";
+      set
+      {
+        if (value == null)
+          custom_.Remove(name);
+        else
+          custom_[name] = value;
+        Changed();
+      }
+    }
+
+    internal double CustomDouble(string name, double fallback)
+    {
+      return double.TryParse(this[name], NumberStyles.Float, CultureInfo.InvariantCulture, out double v) ? v : fallback;
+    }
+
+    internal bool CustomBool(string name, bool fallback)
+    {
+      return bool.TryParse(this[name], out bool v) ? v : fallback;
+    }
 
     public SeriesChartType ChartType
     {

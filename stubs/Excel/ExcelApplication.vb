@@ -14,7 +14,7 @@ Public Class ExcelApplication
     Private ReadOnly _workbooks As ExcelWorkbooks
 
     Public Sub New()
-        _workbooks = New ExcelWorkbooks(Me)
+        _workbooks = New ExcelWorkbooks()
     End Sub
 
     Public ReadOnly Property Workbooks As ExcelWorkbooks
@@ -43,40 +43,17 @@ End Class
 
 ''' <summary>The open workbooks.</summary>
 Public Class ExcelWorkbooks
-    Implements IEnumerable
-
-    Private ReadOnly _application As ExcelApplication
     Private ReadOnly _books As New List(Of ExcelWorkbook)
-    Private _created As Integer
 
-    Friend Sub New(application As ExcelApplication)
-        _application = application
+    Friend Sub New()
     End Sub
 
     ''' <summary>A new workbook with one empty sheet, "Sheet1".</summary>
     Public Function Add() As ExcelWorkbook
-        _created += 1
-        Dim book As New ExcelWorkbook(_application, Me, "Book" & _created)
+        Dim book As New ExcelWorkbook(Me)
         _books.Add(book)
         Return book
     End Function
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return _books.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(Index As Object) As ExcelWorkbook
-        Get
-            If TypeOf Index Is String Then
-                Dim book = _books.Find(Function(b) String.Equals(b.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                If book Is Nothing Then Throw New ArgumentException("No open workbook is named '" & CStr(Index) & "'.")
-                Return book
-            End If
-            Return _books(CInt(Index) - 1)
-        End Get
-    End Property
 
     Friend Sub Remove(book As ExcelWorkbook)
         _books.Remove(book)
@@ -85,34 +62,19 @@ Public Class ExcelWorkbooks
     Friend Sub CloseAll()
         _books.Clear()
     End Sub
-
-    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return _books.ToArray().GetEnumerator()
-    End Function
 End Class
 
 ''' <summary>A workbook: its worksheets, the active one, and where it was saved.</summary>
 Public Class ExcelWorkbook
-    Private ReadOnly _application As ExcelApplication
     Private ReadOnly _owner As ExcelWorkbooks
     Private ReadOnly _sheets As ExcelSheets
     Private _savedAs As String
 
-    Friend Sub New(application As ExcelApplication, owner As ExcelWorkbooks, name As String)
-        _application = application
+    Friend Sub New(owner As ExcelWorkbooks)
         _owner = owner
-        Me.Name = name
         _sheets = New ExcelSheets(Me)
-        ActiveSheet = _sheets.Add()
+        _sheets.Add()
     End Sub
-
-    Public ReadOnly Property Application As ExcelApplication
-        Get
-            Return _application
-        End Get
-    End Property
-
-    Public Property Name As String
 
     Public ReadOnly Property Worksheets As ExcelSheets
         Get
@@ -146,7 +108,6 @@ Public Class ExcelWorkbook
             File.WriteAllText(basePath & "_" & safeName.ToString() & ".csv", sheet.ToCsv(), New UTF8Encoding(False))
         Next
         _savedAs = Filename
-        Name = Path.GetFileName(basePath)
     End Sub
 
     ''' <summary>Closes the workbook; with SaveChanges True it is first saved again where it was saved.</summary>
@@ -160,7 +121,7 @@ Public Class ExcelWorkbook
     End Function
 End Class
 
-''' <summary>The worksheets of a workbook, in tab order, by 1-based position or by name.</summary>
+''' <summary>The worksheets of a workbook, in tab order, by 1-based position.</summary>
 Public Class ExcelSheets
     Implements IEnumerable
 
@@ -178,39 +139,21 @@ Public Class ExcelSheets
         End Get
     End Property
 
-    Default Public ReadOnly Property Item(Index As Object) As ExcelWorksheet
+    Default Public ReadOnly Property Item(Index As Integer) As ExcelWorksheet
         Get
-            If TypeOf Index Is String Then
-                Dim sheet = Find(CStr(Index))
-                If sheet Is Nothing Then Throw New ArgumentException("No worksheet is named '" & CStr(Index) & "'.")
-                Return sheet
-            End If
-            Return _list(CInt(Index) - 1)
+            Return _list(Index - 1)
         End Get
     End Property
 
-    ''' <summary>
-    ''' Adds a new sheet, "Sheet&lt;n&gt;", before the given sheet, after it, or (given neither) before the
-    ''' active sheet, and makes it the active sheet.
-    ''' </summary>
-    Public Function Add(Optional Before As Object = Nothing, Optional After As Object = Nothing) As ExcelWorksheet
+    ''' <summary>Adds a new sheet, "Sheet&lt;n&gt;", before the active sheet and makes it the active sheet.</summary>
+    Public Function Add() As ExcelWorksheet
         Dim name As String
         Do
             _created += 1
             name = "Sheet" & _created
         Loop While Find(name) IsNot Nothing
         Dim sheet As New ExcelWorksheet(_book, name)
-        Dim position As Integer
-        If ExcelWorkbook.IsGiven(After) Then
-            position = _list.IndexOf(DirectCast(After, ExcelWorksheet)) + 1
-        ElseIf ExcelWorkbook.IsGiven(Before) Then
-            position = _list.IndexOf(DirectCast(Before, ExcelWorksheet))
-        ElseIf _book.ActiveSheet IsNot Nothing Then
-            position = _list.IndexOf(_book.ActiveSheet)
-        Else
-            position = _list.Count
-        End If
-        _list.Insert(Math.Max(0, position), sheet)
+        _list.Insert(If(_book.ActiveSheet Is Nothing, _list.Count, _list.IndexOf(_book.ActiveSheet)), sheet)
         _book.ActiveSheet = sheet
         Return sheet
     End Function
@@ -227,6 +170,7 @@ Public Class ExcelSheets
     End Sub
 
     Friend Sub MoveTo(sheet As ExcelWorksheet, Before As Object, After As Object)
+        If Before Is sheet OrElse After Is sheet Then Return
         _list.Remove(sheet)
         If ExcelWorkbook.IsGiven(After) Then
             _list.Insert(_list.IndexOf(DirectCast(After, ExcelWorksheet)) + 1, sheet)
@@ -270,18 +214,11 @@ Public Class ExcelWorksheet
         End Set
     End Property
 
-    ''' <summary>A range by its address: one cell ("A1") or a block ("A1:C10").</summary>
+    ''' <summary>The one-cell range at an address such as "A1".</summary>
     Public Function Range(Cell1 As String) As ExcelRange
-        Dim parts As String() = Cell1.Split(":"c)
-        Dim row1, col1, row2, col2 As Integer
-        ParseAddress(parts(0), row1, col1)
-        If parts.Length > 1 Then
-            ParseAddress(parts(1), row2, col2)
-        Else
-            row2 = row1
-            col2 = col1
-        End If
-        Return New ExcelRange(Me, Math.Min(row1, row2), Math.Min(col1, col2), Math.Abs(row2 - row1) + 1, Math.Abs(col2 - col1) + 1)
+        Dim row, column As Integer
+        ParseAddress(Cell1, row, column)
+        Return New ExcelRange(Me, row, column, 1, 1)
     End Function
 
     ''' <summary>Removes the sheet from its workbook.</summary>
@@ -381,11 +318,9 @@ Public Class ExcelRange
     End Sub
 
     ''' <summary>The block of that many rows and columns from the same top-left cell.</summary>
-    Public Function Resize(Optional RowSize As Object = Nothing, Optional ColumnSize As Object = Nothing) As ExcelRange
-        Dim rows As Integer = If(ExcelWorkbook.IsGiven(RowSize), CInt(RowSize), _rows)
-        Dim columns As Integer = If(ExcelWorkbook.IsGiven(ColumnSize), CInt(ColumnSize), _columns)
-        If rows < 1 OrElse columns < 1 Then Throw New ArgumentException("A range needs at least one row and one column.")
-        Return New ExcelRange(_sheet, _row, _column, rows, columns)
+    Public Function Resize(RowSize As Integer, ColumnSize As Integer) As ExcelRange
+        If RowSize < 1 OrElse ColumnSize < 1 Then Throw New ArgumentException("A range needs at least one row and one column.")
+        Return New ExcelRange(_sheet, _row, _column, RowSize, ColumnSize)
     End Function
 
     ''' <summary>
