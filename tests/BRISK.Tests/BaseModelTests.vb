@@ -81,6 +81,13 @@ Public Class BaseModelTests
 
             MAIN.Save_BaseFile_xml(second)
             Assert.Equal(File.ReadAllText(first), File.ReadAllText(second))
+
+            ' The model written as an input file reads back the same through Read_File_xml.
+            Dim input = Path.Combine(dir, "input1.xml")
+            MAIN.Save_InputFile_xml(input)
+            MAIN.Read_File_xml(input, True)
+            MAIN.Save_BaseFile_xml(second)
+            Assert.Equal(File.ReadAllText(first), File.ReadAllText(second))
         Finally
             Global.BRISK.My.MyProject.Forms.MDIFrmMain.SaveBaseFileName = ""
             Directory.Delete(dir, True)
