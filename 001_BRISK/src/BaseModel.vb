@@ -31,13 +31,13 @@ Partial Module MAIN
 
         ' The first seven settings are read by position, as Read_OutputFile_xml reads them:
         ' version, VM2, TalkToEVACNZ, units, description, NumberIterations, OutputInterval.
-        Dim vm As Boolean = settings(1).Value
         Dim evac As Boolean = settings(2).Value
         Dim iterations As Integer = settings(5).Value
         Dim interval As Integer = settings(6).Value
 
         ' The model is the base file with the general settings of an input file (version, "input",
-        ' description, VM2, then the rest) and without the distributions.
+        ' description, VM2, then the rest) and without the distributions. Read_File_xml reads it in
+        ' batch mode, as the console reports the load itself.
         Dim model As New XDocument(doc)
         model.Root.Elements("distributions").Remove()
         model.Root.Element("general_settings").ReplaceNodes(settings(0), <title>input</title>, settings(4), settings(1), settings.Skip(7))
@@ -49,7 +49,6 @@ Partial Module MAIN
             File.Delete(modelfile)
         End Try
 
-        VM2 = vm
         TalkToEVACNZ = evac
         BaseFileUnits = settings(3).Value
         NumberIterations = iterations
