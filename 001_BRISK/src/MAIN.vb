@@ -269,7 +269,7 @@ line:
         FEDSum_CO = 0
         FEDSum_CO2_O2 = 0
         ' CO FED contribution, including the effect of O2 and CO2 on ventilation.
-        For i = 1 To NumberTimeSteps + 1
+        For i = 1 To NumberTimeSteps
             If tim(i, 1) >= StartOccupied And tim(i, 1) <= EndOccupied Then
                 ' Index 1 is the upper layer and 2 the lower. The occupant is in the upper layer
                 ' when the interface is at or below the monitor height.
