@@ -5,8 +5,9 @@ Option Explicit On
 ''' The program's global variables (the VB6 module Global, renamed GLOBAL_Renamed on upgrade
 ''' because Global is a reserved word). The code reads them bare or qualified by the module
 ''' name. Arrays are sized where the code sizes them: Size_Arrays, Resize_Rooms, Resize_Vents,
-''' Resize_Objects, Resize_CVents, ceilingventarrays and Read_InputFile_dat. Room-pair tables
-''' that are filled directly keep the fixed 13 by 13 bounds that the vent arrays use.
+''' Resize_Objects, Resize_CVents, ceilingventarrays and Read_InputFile_dat. Tables that are
+''' filled or read without being sized keep the bounds their uses show: the room-pair vent counts
+''' 13 by 13 like the vent arrays, FEDPath 3 by 3, roomcolor one colour for each of up to 12 rooms.
 ''' </summary>
 Public Module GLOBAL_Renamed
 
@@ -118,7 +119,7 @@ Public Module GLOBAL_Renamed
     Public FanElevation() As Double
     Public FanReliability As Double
     Public FEDEndPoint As Double
-    Public FEDPath(,) As Double
+    Public FEDPath(2, 2) As Double
     Public FEDRadSum(,) As Double
     Public FEDSum(,) As Double
     Public FireDatabaseName As String
@@ -376,7 +377,7 @@ Public Module GLOBAL_Renamed
     Public RiskDataDirectory As String
     Public RoomAbsX() As Double
     Public RoomAbsY() As Double
-    Public roomcolor() As System.Drawing.Color
+    Public roomcolor(11) As System.Drawing.Color
     Public RoomDescription() As String
     Public RoomFloorArea() As Double
     Public RoomHeight() As Double
