@@ -1,0 +1,281 @@
+Imports System.Reflection
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Windows.Forms.DataVisualization.Charting
+Imports BRISK
+
+' The console's plots and exports, after a small run filled in by hand: 5 iterations, 1 room,
+' output every 10 s to 30 s. Modal boxes (MsgBox, InputBox) are answered by Dialogs, which
+' records what they said (the message text is read from Mono's message box).
+Public Class ConsoleTests
+    Implements IDisposable
+
+    Private f As frmInputs
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "brisk_console_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+
+    Public Sub New()
+        OnUi(AddressOf Fill)
+    End Sub
+
+    Private Sub Fill()
+        f = New frmInputs
+        Directory.CreateDirectory(dir)
+        RiskDataDirectory = dir : ProjectDirectory = dir
+        NumberRooms = 1 : fireroom = 1 : OutputInterval = 10 : SimTime = 30 : NumberTimeSteps = 4
+        NumberIterations = 5 : IterationsCompleted = 5 : NumSprinklers = 2
+        mc_ULTemp = New Double(1, 4, 4) {} : mc_visi = New Double(1, 4, 4) {} : mc_LayerHeight = Nothing
+        mc_acttemp = Nothing : mc_RTI = Nothing : mc_room_length = Nothing : mc_room_width = Nothing
+        f.mc_HRR = New Double(1, 4, 4) {}
+        f.mc_FLED = {600, 200, 400, 800, 1000}
+        f.mc_InteriorTemp = {293, 293, 293, 293, 293}
+        For i = 0 To 4
+            For k = 0 To 4
+                ' Iteration i heats up at a rate that follows its fire load: peak = 20 + FLED / 10.
+                mc_ULTemp(1, k, i) = 20 + k * f.mc_FLED(i) / 40
+                mc_visi(1, k, i) = 10 - k - i
+                f.mc_HRR(1, k, i) = 100 * k * (i + 1)
+            Next
+        Next
+        timeequiv = New Double(4, 4) {}
+        For i = 0 To 4 : timeequiv(1, i) = 10 * (i + 1) : Next
+        f.mc_sat = {{30, 50, 10, 20, 40}, {60, 70, 80, 90, 100}}
+        f.tempdata = New Double(1, 4, 4) {} : f.cdftempdata = New Double(1, 3, 4) {} : f.tempdatain = New Double(4) {}
+        For Each g In DistributionClass.Groups : DistributionClass.Lists(g).Clear() : Next
+        DistributionClass.Lists("global").Add(New oDistribution With {.id = 1, .varname = "Soot Preflashover Yield", .distribution = "Uniform", .lbound = 0, .ubound = 0.1})
+        DistributionClass.Lists("global").Add(New oDistribution With {.id = 2, .varname = "Sprinkler Reliability", .distribution = "None"})
+        Global.BRISK.My.MyProject.Forms.MDIFrmMain.Show()
+        f.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Hidden, not closed: Mono's MDI window manager goes on sending messages to a disposed child.
+        OnUi(Sub() f.Hide())
+        Directory.Delete(dir, True)
+        Assert.Empty(uiErrors)
+    End Sub
+
+    ' All the forms live on one thread with a message loop, as in the program, whichever thread
+    ' runs the test. An exception that escapes to that loop fails the test.
+    Private Shared ui As Form
+    Private Shared ReadOnly uiErrors As New List(Of Exception)
+
+    Private Shared Sub OnUi(ByVal act As Action)
+        If ui Is Nothing Then
+            Dim ready As New Threading.ManualResetEvent(False)
+            Dim th As New Threading.Thread(Sub()
+                                               ui = New Form
+                                               Dim h = ui.Handle
+                                               ready.Set()
+                                               AddHandler Application.ThreadException, Sub(o, e) uiErrors.Add(e.Exception)
+                                               Application.Run()
+                                           End Sub)
+            th.SetApartmentState(Threading.ApartmentState.STA)
+            th.IsBackground = True
+            th.Start()
+            ready.WaitOne()
+        End If
+        ui.Invoke(act)
+    End Sub
+
+    ' Runs act, answering each modal box: an InputBox gets the next of answers (its default when
+    ' none is left), a message box is closed. Returns the texts shown.
+    Private Shared Function Dialogs(ByVal act As Action, ParamArray answers() As String) As List(Of String)
+        Dim shown As New List(Of String), queue As New Queue(Of String)(answers)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    For Each o In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                        Dim msg = o.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                        Dim box = o.Controls.OfType(Of TextBox)().FirstOrDefault()
+                        shown.Add(If(msg IsNot Nothing, CStr(msg.GetValue(o)), o.Text))
+                        If box IsNot Nothing AndAlso queue.Count > 0 Then box.Text = queue.Dequeue()
+                        Dim ok = o.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "OK")
+                        If ok IsNot Nothing Then ok.PerformClick() Else o.Close()
+                    Next
+                End Sub
+            t.Start()
+            act()
+        End Using
+        Return shown
+    End Function
+
+    Private Shared Function Ys(ByVal s As Series) As Double()
+        Return s.Points.Select(Function(p) p.YValues(0)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Histogram_of_an_input_counts_the_samples_and_rebins()
+        OnUi(Sub()
+                 f.ToolStripMenuItem9.PerformClick() ' FLED: distribution not listed, plotted all the same
+                 Assert.True(f.Chart1.Visible)
+                 Dim hist = f.Chart1.Series("Histogram")
+                 Assert.Equal({1.0, 0, 1, 0, 0, 1, 0, 1, 0, 1}, Ys(hist)) ' 10 bins from 200 to 1000
+                 f.NumericUpDown_Bins.Value = 5
+                 Assert.Equal({1.0, 1, 1, 1, 1}, Ys(f.Chart1.Series("Histogram")))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Histogram_of_a_sampled_input_through_graph_histogram_and_a_None_distribution()
+        OnUi(Sub()
+                 f.mc_presoot = {0.01, 0.02, 0.05, 0.08, 0.09}
+                 f.ToolStripMenuItem21.PerformClick()
+                 Assert.Equal(5.0, Ys(f.Chart1.Series("Histogram")).Sum())
+                 Assert.Contains("Uniform distribution", f.Chart1.Titles("Title1").Text)
+                 Assert.False(f.Chart1.Series("Series1").Enabled)
+
+                 f.mc_SprReliability = {1, 1, 0, 1, 1}
+                 f.Chart1.Series.Clear()
+                 Assert.Equal({"No data distribution"}, Dialogs(Sub() f.ReliabilityToolStripMenuItem.PerformClick()))
+                 Assert.Equal(0, f.Chart1.Series.Count)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Cdf_of_an_input_draws_sample_and_theory()
+        OnUi(Sub()
+                 f.mc_presoot = {0.05, 0.01, 0.09, 0.02, 0.08}
+                 f.ToolStripMenuItem50.PerformClick()
+                 Assert.True(f.Chart2.Visible)
+                 Dim sample = f.Chart2.Series("Room 1")
+                 Assert.Equal({0.01, 0.02, 0.05, 0.08, 0.09}, sample.Points.Select(Function(p) p.XValue))
+                 Assert.Equal({0, 0.25, 0.5, 0.75, 1.0}, Ys(sample))
+                 Assert.Equal(101, f.Chart2.Series("theory").Points.Count)
+                 Assert.StartsWith("90-percentile for sample = ", f.Chart2.Titles("Title2").Text)
+                 Assert.StartsWith("Kolmogorov-Smirnov", f.Chart2.Titles("Title3").Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Cdf_of_an_output_follows_the_time_selector()
+        OnUi(Sub()
+                 f.ToolStripMenuItem53.PerformClick()
+                 Assert.True(f.Chart2.Visible)
+                 Assert.Equal({25.0, 30, 35, 40, 45}, f.Chart2.Series("Room 1").Points.Select(Function(p) p.XValue))
+                 f.NumericUpDown1.Value = 30
+                 Assert.Equal({35.0, 50, 65, 80, 95}, f.Chart2.Series("Room 1").Points.Select(Function(p) p.XValue))
+                 Assert.Contains("at 30 sec", f.Chart2.ChartAreas(0).AxisX.Title)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Outputs_before_a_run_or_without_data_say_so()
+        OnUi(Sub()
+                 mc_LayerHeight = Nothing
+                 Assert.Equal({"No data"}, Dialogs(Sub() f.ToolStripMenuItem64.PerformClick()))
+                 NumberTimeSteps = 0
+                 Dim said = Dialogs(Sub()
+                                        f.ToolStripMenuItem58.PerformClick()
+                                        f.ToolStripMenuItem62.PerformClick()
+                                        f.TimeEquivVMToolStripMenuItem.PerformClick()
+                                    End Sub)
+                 Assert.Equal(3, said.Count)
+                 Assert.All(said, Sub(s) Assert.StartsWith("There is no data to plot", s))
+                 Assert.False(f.Chart2.Visible Or f.Chart3.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Time_series_draws_each_iteration_or_the_one_chosen()
+        OnUi(Sub()
+                 f.ToolStripMenuItem67.PerformClick()
+                 Assert.True(f.Chart3.Visible)
+                 Assert.Equal(5, f.Chart3.Series.Count)
+                 Assert.Equal({10.0, 9, 8, 7}, Ys(f.Chart3.Series("0")))
+                 f.IterationUpDown.Value = 3
+                 Assert.Equal({"2"}, f.Chart3.Series.Select(Function(s) s.Name))
+                 Assert.Equal({8.0, 7, 6, 5}, Ys(f.Chart3.Series("2")))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Percentile_time_series_of_the_heat_release_rate()
+        OnUi(Sub()
+                 f.RateOfHeatReleaseToolStripMenuItem1.PerformClick()
+                 Assert.Equal({0.0, 300, 600, 900}, Ys(f.Chart3.Series("1")))
+                 f.PercentileUpDown.Value = 100
+                 Assert.Equal({0.0, 500, 1000, 1500}, Ys(f.Chart3.Series("100")))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Time_equivalence_histogram_and_cdf()
+        OnUi(Sub()
+                 f.TimeEquivNHLCeilingToolStripMenuItem.PerformClick()
+                 Assert.Equal(5.0, Ys(f.Chart1.Series("Histogram")).Sum())
+                 Assert.Contains("NHL ceiling", f.Chart1.ChartAreas(0).AxisX.Title)
+                 f.TimeEquivNHLCeilingToolStripMenuItem1.PerformClick()
+                 Assert.Equal({10.0, 20, 30, 40, 50}, f.Chart2.Series("Room 1").Points.Select(Function(p) p.XValue))
+                 Assert.Equal("90-percentile for sample = 46.0", f.Chart2.Titles("Title2").Text)
+                 Assert.False(f.NumericUpDown1.Visible)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Sensitivity_ranks_the_inputs_that_vary()
+        OnUi(Sub()
+                 f.SensitivityNewToolStripMenuItem.PerformClick()
+                 Assert.True(f.Chart1.Visible)
+                 ' The peak upper layer temperature follows the fire load; the fixed interior temperature is left out.
+                 Assert.Equal({"FLED"}, f.Chart1.Series.Select(Function(s) s.Name))
+                 Assert.Equal(1.0, f.Chart1.Series("FLED").Points(0).YValues(0), 6)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Print_draws_the_chart_on_screen_within_the_margins()
+        OnUi(Sub()
+                 f.TimeEquivVM2ToolStripMenuItem.PerformClick()
+                 Using page As New Bitmap(400, 300), g = Graphics.FromImage(page)
+                     g.Clear(Color.White)
+                     Dim margins As New Rectangle(50, 50, 300, 200)
+                     ' What PrintDocument1.Print() raises for each page.
+                     GetType(PrintDocument).GetMethod("OnPrintPage", BindingFlags.NonPublic Or BindingFlags.Instance).
+                         Invoke(f.PrintDocument1, {New PrintPageEventArgs(g, margins, New Rectangle(0, 0, 400, 300), Nothing)})
+                     Dim inked = Function(r As Rectangle) Aggregate x In Enumerable.Range(r.X, r.Width), y In Enumerable.Range(r.Y, r.Height)
+                                                          Where page.GetPixel(x, y).ToArgb() <> Color.White.ToArgb() Into Count()
+                     Assert.True(inked(margins) > 500)
+                     Assert.Equal(0, inked(New Rectangle(0, 0, 400, 45)))
+                 End Using
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Export_to_Excel_writes_a_sheet_per_room_and_the_sprinkler_times()
+        OnUi(Sub()
+                 f.txtBaseName.Text = "t"
+                 Dim said = Dialogs(Sub()
+                                        f.VisibilityToolStripMenuItem.PerformClick()
+                                        f.SprinklerResponseTimeToolStripMenuItem.PerformClick()
+                                    End Sub)
+                 Assert.Equal(2, said.Count)
+                 Dim visi = File.ReadAllLines(dir & "excel_Visi_t_Room 1.csv")
+                 Assert.StartsWith("0,10,9,8,7,6", visi(2))
+                 Dim srt = File.ReadAllLines(dir & "excel_SRT_t_Sheet1.csv")
+                 Assert.StartsWith("1,30,50,10,20,40", srt(2))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Export_all_from_the_dump_file_and_a_non_numeric_room()
+        OnUi(Sub()
+                 Using w As New BinaryWriter(File.Create(dir & "dumpdata.dat"))
+                     For it = 1 To 2
+                         w.Write("book") : w.Write("run") : w.Write(0) : w.Write(1) : w.Write(1) : w.Write(1)
+                         For s = 0 To 1
+                             For v = 0 To 51 : w.Write(If(v = 0, 10.0 * s, it + 273.0)) : Next
+                         Next
+                     Next
+                 End Using
+                 IterationsCompleted = 2
+                 f.txtBaseName.Text = "t"
+                 Dim said = Dialogs(Sub() f.ExportFromDumpFileToolStripMenuItem.PerformClick())
+                 Assert.Equal(4, said.Count) ' room, from, to, "Data saved in ..."
+                 Dim sheet2 = File.ReadAllLines(dir & "excel_dump_R1_1_2_t_2.csv")
+                 Assert.StartsWith("10,", sheet2(2))
+
+                 Assert.Equal("You have not entered a valid room number.", Dialogs(Sub() f.ExportFromDumpFileToolStripMenuItem.PerformClick(), "abc").Last())
+                 End Sub)
+    End Sub
+
+End Class
