@@ -440,10 +440,10 @@ Partial Public Class frmInputs
             Chart1.ChartAreas("ChartArea1").AxisX.Title = "Sampled input"
             Chart1.ChartAreas("ChartArea1").AxisX.Minimum = 0.5
             Chart1.ChartAreas("ChartArea1").AxisX.Maximum = x + 0.5
-            Chart1.ChartAreas("ChartArea1").AxisY.Title = "Rank correlation with " & peak & ytitle
+            Chart1.ChartAreas("ChartArea1").AxisY.Title = "Spearman rank correlation"
             Chart1.ChartAreas("ChartArea1").AxisY.Minimum = -1
             Chart1.ChartAreas("ChartArea1").AxisY.Maximum = 1
-            Chart1.Titles("Title1").Text = "Sensitivity Analysis - Spearman Rank Correlation, Room 1: " & n & " iterations"
+            Chart1.Titles("Title1").Text = "Sensitivity Analysis - correlation with the " & peak & ytitle & ", Room 1: " & n & " iterations"
             Chart1.Legends("Legend1").Enabled = True
             Chart1.Dock = DockStyle.Fill
 
