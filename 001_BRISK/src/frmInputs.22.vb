@@ -381,9 +381,6 @@ Partial Public Class frmInputs
 
                         Next
 
-                        If jRoomNumber = iRoomNo Then
-                            Exit For
-                        End If
 
                     Next
                     ' After the loop iRowNumber is iNumber + 3, equal to the row count of strData,

@@ -395,6 +395,12 @@ Partial Public Class frmInputs
                 Next
             Next
 
+            Dim peak As String = If(lowest, "lowest ", "peak ")
+            If outdata.Min() = outdata.Max() Then
+                MsgBox("The " & peak & ytitle & " in room 1 is the same in every iteration.")
+                Exit Sub
+            End If
+
             Dim inputs As New List(Of KeyValuePair(Of String, Array)) From {
                 New KeyValuePair(Of String, Array)("Interior Temp", mc_InteriorTemp),
                 New KeyValuePair(Of String, Array)("Exterior Temp", mc_ExteriorTemp),
@@ -424,7 +430,7 @@ Partial Public Class frmInputs
                     indata(i) = If(item.Value.Rank = 1, item.Value.GetValue(i), item.Value.GetValue(0, i))
                 Next
                 ' A constant input (not sampled) has no rank correlation.
-                If indata.Min() = indata.Max() Or outdata.Min() = outdata.Max() Then Continue For
+                If indata.Min() = indata.Max() Then Continue For
                 x += 1
                 Chart1.Series.Add(item.Key)
                 Chart1.Series(item.Key).ChartType = SeriesChartType.Column
@@ -436,7 +442,6 @@ Partial Public Class frmInputs
             End If
 
             xtitle = " Sensitivity"
-            Dim peak As String = If(lowest, "lowest ", "peak ")
             Chart1.ChartAreas("ChartArea1").AxisX.Title = "Sampled input"
             Chart1.ChartAreas("ChartArea1").AxisX.Minimum = 0.5
             Chart1.ChartAreas("ChartArea1").AxisX.Maximum = x + 0.5

@@ -261,9 +261,12 @@ Public Class ConsoleTests
         OnUi(Sub()
                  Using w As New BinaryWriter(File.Create(dir & "dumpdata.dat"))
                      For it = 1 To 2
-                         w.Write("book") : w.Write("run") : w.Write(0) : w.Write(1) : w.Write(1) : w.Write(1)
-                         For s = 0 To 1
-                             For v = 0 To 51 : w.Write(If(v = 0, 10.0 * s, it + 273.0)) : Next
+                         ' 1 step (2 rows), 2 rooms, the FED room (7 more values a row) is room 1.
+                         w.Write("book") : w.Write("run") : w.Write(0) : w.Write(1) : w.Write(2) : w.Write(1)
+                         For r = 1 To 2
+                             For s = 0 To 1
+                                 For v = 0 To If(r = 1, 51, 44) : w.Write(If(v = 0, 10.0 * s, it + 273.0)) : Next
+                             Next
                          Next
                      Next
                  End Using
@@ -272,7 +275,7 @@ Public Class ConsoleTests
                  Dim said = Dialogs(Sub() f.ExportFromDumpFileToolStripMenuItem.PerformClick())
                  Assert.Equal(4, said.Count) ' room, from, to, "Data saved in ..."
                  Dim sheet2 = File.ReadAllLines(dir & "excel_dump_R1_1_2_t_2.csv")
-                 Assert.StartsWith("10,", sheet2(2))
+                 Assert.StartsWith("10,", sheet2(2)) ' read past room 2 of iteration 1
 
                  Assert.Equal("You have not entered a valid room number.", Dialogs(Sub() f.ExportFromDumpFileToolStripMenuItem.PerformClick(), "abc").Last())
                  End Sub)
