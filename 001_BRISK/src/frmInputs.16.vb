@@ -305,8 +305,8 @@ Partial Public Class frmInputs
             cdf_include_output(xtitle, chartTitle, Istart, Iend, xsize, counter, room)
             xsize = 1
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0"
-            ' Each pass clears and refills the same "Room 1" series, so the plot and the
-            ' 90-percentile title show the last room and time step the loops reach.
+            ' Each pass clears and refills the same "Room 1" series; Update_cdf below then draws
+            ' the room and time that the selectors name.
             For hack = 1 To NumberRooms
                 For j = 1 To counter
                     For i = 0 To IterationsCompleted - 1
@@ -325,6 +325,7 @@ Partial Public Class frmInputs
             Dim z As String = " " & String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample =" & z
             Chart2.Titles("Title3").Text = String.Empty
+            Update_cdf()
         Catch ex As Exception
             MsgBox(Err.Description, , "Exception in HeatReleaseRateToolStripMenuItem1_Click")
         End Try
