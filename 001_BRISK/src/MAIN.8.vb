@@ -36,6 +36,7 @@ Partial Module MAIN
             room = room + 1
         Next j
 
+        frmGraph.Show_Data(graphdata)
         frmGraph.Text = Title
         frmGraph.Show()
     End Sub

@@ -76,34 +76,40 @@ Partial Class MDIFrmMain
     Friend Sub Show_Report(ByVal filename As String)
         View_output(filename)
         If Not File.Exists(filename) Then Exit Sub
-        Dim report As New TextBox With {.Multiline = True, .ReadOnly = True, .WordWrap = False, .ScrollBars = ScrollBars.Both, .Dock = DockStyle.Fill, .Font = New Font(FontFamily.GenericMonospace, 9), .Text = File.ReadAllText(filename)}
+        Dim report As New TextBox With {.Multiline = True, .ReadOnly = True, .WordWrap = False, .ScrollBars = ScrollBars.Both, .Dock = DockStyle.Fill, .Font = New Font(FontFamily.GenericMonospace, 9), .Text = File.ReadAllText(filename), .SelectionStart = 0}
         Dim viewer As New Form With {.Text = Path.GetFileName(filename), .MdiParent = Me, .Size = New Size(800, 560)}
         viewer.Controls.Add(report)
         viewer.Show()
     End Sub
 
+    ''' <summary>Draws a graph of the last run in its window (frmPlot or frmGraph), as a window of this one.</summary>
+    Private Sub Plot(ByVal window As Form, ByVal graph As Action)
+        window.MdiParent = Me
+        graph()
+    End Sub
+
     Private Sub PlumeFlowToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlumeFlowToolStripMenuItem.Click
-        Graph_Data_2D_reverse(fireroom, "Plume Mass Flow (kg/s)", massplumeflow, 0, 1, 1)
+        Plot(frmPlot, Sub() Graph_Data_2D_reverse(fireroom, "Plume Mass Flow (kg/s)", massplumeflow, 0, 1, 1))
     End Sub
 
     Private Sub VentFireToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VentFireToolStripMenuItem.Click
-        Graph_data_ventfire(1, "Vent Fire HRR (kW)", ventfire, 0, 1, 0, 0)
+        Plot(frmGraph, Sub() Graph_data_ventfire(1, "Vent Fire HRR (kW)", ventfire, 0, 1, 0, 0))
     End Sub
 
     Private Sub CeilingJetToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CeilingJetToolStripMenuItem.Click
-        Graph_Data_3D_CJET(2, "Ceiling Jet Temperature (C)", CJetTemp, -273, 1)
+        Plot(frmPlot, Sub() Graph_Data_3D_CJET(2, "Ceiling Jet Temperature (C)", CJetTemp, -273, 1))
     End Sub
 
     Private Sub NHLToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NHLToolStripMenuItem.Click
-        Graph_Data_NHL(1, "Normalised Heat Load (s1/2 K)", NHL, 0, 1)
+        Plot(frmPlot, Sub() Graph_Data_NHL(1, "Normalised Heat Load (s1/2 K)", NHL, 0, 1))
     End Sub
 
     Private Sub NHLSurfacesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NHLSurfacesToolStripMenuItem.Click
-        Graph_Data_NHLmulti(0, "Normalised Heat Load (s1/2 K)", NHL, 0, 1, 1 / 60)
+        Plot(frmPlot, Sub() Graph_Data_NHLmulti(0, "Normalised Heat Load (s1/2 K)", NHL, 0, 1, 1 / 60))
     End Sub
 
     Private Sub mnuQuintiereGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuQuintiereGraph.Click
-        Graph_Data_3D(1, "Wall Pyrolysis Area (m2)", pyrolarea, 0, 1)
+        Plot(frmPlot, Sub() Graph_Data_3D(1, "Wall Pyrolysis Area (m2)", pyrolarea, 0, 1))
     End Sub
 
     ''' <summary>
@@ -117,7 +123,7 @@ Partial Class MDIFrmMain
             For i As Integer = 1 To n
                 If tig(i) > 0 Then y(i) = (1 / tig(i)) ^ Walln(fireroom)
             Next i
-            Graph_Ign_Data(" - wall", "Cone Data", n, "(1/tig)^n", flux, y, 0, 1, 0)
+            Plot(frmPlot, Sub() Graph_Ign_Data(" - wall", "Cone Data", n, "(1/tig)^n", flux, y, 0, 1, 0))
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Exception in mnuConeHRR_Click")
         End Try
