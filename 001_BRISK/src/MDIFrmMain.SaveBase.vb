@@ -13,7 +13,7 @@ Partial Class MDIFrmMain
 
     ''' <summary>
     ''' Saves the loaded base model (Save_BaseFile_xml) to a base*.xml file, which becomes the
-    ''' current base file.
+    ''' current base file and, as on opening one, its folder the project folder.
     ''' </summary>
     Private Sub SaveBaseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBaseToolStripMenuItem.Click
         Try
@@ -32,6 +32,7 @@ Partial Class MDIFrmMain
             Save_BaseFile_xml(filename)
             basefile = filename
             RiskDataDirectory = Path.GetDirectoryName(filename) & "\"
+            ProjectDirectory = RiskDataDirectory
             frmInputs.ToolStripStatusLabel1.Text = Path.GetFileName(filename) & " saved"
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Exception in SaveBaseToolStripMenuItem_Click")
