@@ -21,11 +21,15 @@ Partial Class MDIFrmMain
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then Open_Input_File(OpenFileDialog1.FileName, False)
     End Sub
 
+    ''' <summary>The input file last opened (Open_Input_File).</summary>
+    Friend InputFile As String = ""
+
     ''' <summary>
     ''' Reads an input file as the model to run (Read_File_xml; batch hides its message). Its name
     ''' becomes DataFile, which names the run's output XML, report and Smokeview files.
     ''' </summary>
     Friend Sub Open_Input_File(ByVal filename As String, ByVal batch As Boolean)
+        InputFile = filename
         DataFile = Path.GetFileName(filename)
         Read_File_xml(filename, batch)
         ToolStripStatusLabel3.Text = DataFile & " loaded"
@@ -130,7 +134,11 @@ Partial Class MDIFrmMain
     End Sub
 
     Private Sub ExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcelToolStripMenuItem.Click
+        ' Create_excel names the workbook after the base model, and with none loaded after the input file.
+        Dim base As String = basefile
+        If String.IsNullOrEmpty(base) Then basefile = InputFile
         Create_excel()
+        basefile = base
     End Sub
 
     Private Sub OutputXMLToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OutputXMLToolStripMenuItem.Click

@@ -82,13 +82,14 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Results_to_Excel_saves_a_sheet_per_room_and_outside()
         Run_Short()
-        basefile = dir & "base_room.xml"
-        File.WriteAllText(basefile, "")
+        ' With no base model loaded, the workbook is named after the input file.
+        basefile = ""
         mdi.ExcelToolStripMenuItem.PerformClick()
-        Dim rows = File.ReadAllLines(dir & "base_room_results_Room 1.csv")
+        Dim rows = File.ReadAllLines(dir & "room_fire_results_Room 1.csv")
         Assert.StartsWith("Time (sec),Layer (m),Upper Layer Temp (C)", rows(0))
         Assert.StartsWith("20,", rows.Last())
-        Assert.True(File.Exists(dir & "base_room_results_Outside.csv"))
+        Assert.True(File.Exists(dir & "room_fire_results_Outside.csv"))
+        Assert.Equal("", basefile)
     End Sub
 
     <Fact>
