@@ -16,7 +16,7 @@ Public Class ModelProcedureTests
         InteriorTemp = 293
         NumberObjects = 1
         Resize_Objects()
-        FireHeight(1) = 0 : FireLocation(1) = 0
+        FireHeight(1) = 0 : FireLocation(1) = 0 : ObjLength(1) = 0 : ObjWidth(1) = 0
     End Sub
 
     <Fact>
