@@ -113,6 +113,7 @@ Partial Class MDIFrmMain
         'ResultsToolStripMenuItem
         '
         Me.ResultsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TextReportToolStripMenuItem, Me.GraphsToolStripMenuItem, Me.ExcelToolStripMenuItem, Me.OutputXMLToolStripMenuItem, Me.SmokeviewToolStripMenuItem})
+        Me.ResultsToolStripMenuItem.Enabled = False
         Me.ResultsToolStripMenuItem.Name = "ResultsToolStripMenuItem"
         Me.ResultsToolStripMenuItem.Text = "Re&sults"
         '

@@ -52,6 +52,7 @@ Partial Class MDIFrmMain
     ''' <summary>
     ''' Runs one simulation of the loaded model (Run_Simulation), showing the simulated time on
     ''' the status bar while it runs, and keeps the computer run time for the report and output.
+    ''' The Results menu opens after a run of an input file, whose name (DataFile) the outputs take.
     ''' </summary>
     Friend Sub Run_Model()
         Dim clock As Stopwatch = Stopwatch.StartNew()
@@ -62,6 +63,7 @@ Partial Class MDIFrmMain
         RunTimer.Stop()
         runtime = clock.Elapsed.TotalSeconds
         RunToolStripMenuItem.Enabled = True
+        ResultsToolStripMenuItem.Enabled = DataFile <> ""
         ToolStripStatusLabel3.Text = If(flagstop = 1, "Simulation stopped", "Simulation finished")
         RunTimer_Tick(Nothing, Nothing)
     End Sub
