@@ -5,8 +5,8 @@ Imports CenterSpace.NMath.Analysis
 Partial Module STIFFsolv
 
     ''' <summary>
-    ''' Indexed (room, variable) from 1. Rigid reads the state from here, so it must hold the
-    ''' current state before the solver runs.
+    ''' Indexed (room, variable) from 1. Rigid unpacks the solver's state vector into it before
+    ''' evaluating the derivatives.
     ''' </summary>
     Dim Y_stiff(,) As Double
     Dim DYDX_stiff(,) As Double
@@ -17,6 +17,14 @@ Partial Module STIFFsolv
         nvar = 19
         j = nvar * NumberRooms
         work1.Resize(j)
+
+        k = 0
+        For i = 1 To NumberRooms
+            For balt = 1 To nvar
+                Y_stiff(i, balt) = Y.Item(k)
+                k = k + 1
+            Next balt
+        Next i
 
         'first do the original method
         diff_eqns(T, Y_stiff, DYDX_stiff)
