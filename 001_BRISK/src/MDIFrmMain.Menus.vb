@@ -18,6 +18,7 @@ Partial Class MDIFrmMain
 
     Private Sub OpenInputFileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenInputFileToolStripMenuItem.Click
         OpenFileDialog1.InitialDirectory = RiskDataDirectory
+        OpenFileDialog1.FileName = ""
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then Open_Input_File(OpenFileDialog1.FileName, False)
     End Sub
 
