@@ -54,6 +54,8 @@ Partial Module MAIN
         NumberIterations = iterations
         OutputInterval = interval
         Read_Components_xml(doc.Root)
+        ' Read_OutputFile_xml sizes the detectors' response times by this count.
+        NumSmokeDetectors = SmokeDetDB.smokedets.Count
         DistributionClass.Read_Distributions(doc.Root)
 
         If Not batch Then

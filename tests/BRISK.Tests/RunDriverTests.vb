@@ -30,9 +30,9 @@ Public Class RunDriverTests
         Directory.Delete(dir, True)
     End Sub
 
-    ' Clicks Start and closes any message box the run shows (one would block the test); returns
-    ' their texts.
-    Private Function Start() As List(Of String)
+    ' Runs act (by default a click on Start) and closes any message box it shows (one would block
+    ' the test); returns their texts.
+    Private Function Start(Optional ByVal act As Action = Nothing) As List(Of String)
         Dim shown As New List(Of String)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
@@ -43,7 +43,7 @@ Public Class RunDriverTests
                                    Next
                                End Sub
             t.Start()
-            f.StartToolStripLabel1.PerformClick()
+            If act Is Nothing Then f.StartToolStripLabel1.PerformClick() Else act()
         End Using
         Return shown
     End Function
@@ -67,6 +67,17 @@ Public Class RunDriverTests
         Assert.Equal(20.0, f.mc_Time(1, 2, 2))
         Assert.True(f.mc_HRR(1, 2, 2) > 0 And mc_ULTemp(1, 2, 2) > mc_ULTemp(1, 0, 2))
         Assert.Equal(293.0, InteriorTemp) ' the base model again
+
+        ' Opening the base model again (in a new session) reads the same results.
+        Dim ult = mc_ULTemp.Clone(), temps = f.mc_InteriorTemp.Clone()
+        NumSmokeDetectors = 0
+        Assert.Empty(Start(Sub()
+                               MAIN.Read_BaseFile_xml(basefile, False)
+                               f.Read_OutputFile_xml(basefile)
+                               f.Read_InputFile_dat()
+                           End Sub))
+        Assert.Equal(ult, mc_ULTemp)
+        Assert.Equal(temps, f.mc_InteriorTemp)
 
         ' sampledata.dat as Read_InputFile_dat read it agrees with each iteration's input file,
         ' from the first scalar to the last item value.
