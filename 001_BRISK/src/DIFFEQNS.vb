@@ -128,7 +128,7 @@ Module DIFFEQNS
         Dim cp As Double = SpecificHeat_air
         Dim mwair As Double = MW_air
         Dim gamma As Double = cp / (cp - 8.3145 / mwair)
-        Dim rhoExt As Double = 101.325 / (8.3145 / mwair) / ExteriorTemp
+        Dim rhoExt As Double = Gas_Density(0.0, Layer_MW(O2MassFraction(nr + 1, 1, 2), COMassFraction(nr + 1, 1, 2), CO2MassFraction(nr + 1, 1, 2), H2OMassFraction(nr + 1, 1, 2), HCNMassFraction(nr + 1, 1, 2)), ExteriorTemp)
 
         ReDim VentToUpper(nr)
         ReDim VentToLower(nr)

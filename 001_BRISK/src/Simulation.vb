@@ -133,7 +133,6 @@ Partial Module MAIN
         Dim psat As Double = 611.2 * Exp(17.67 * Tc / (Tc + 243.5))
         Dim xh2o As Double = Min(Max(RelativeHumidity, 0.0), 100.0) / 100.0 * psat / 101325.0
         Dim yh2o As Double = xh2o * 18.0 / (xh2o * 18.0 + (1.0 - xh2o) * 28.95)
-        Dim rhoExt As Double = 101.325 / (8.3145 / MW_air) / ExteriorTemp
 
         tim(1, 1) = 0.0
         For room = 1 To NumberRooms + 1
@@ -142,6 +141,8 @@ Partial Module MAIN
                 H2OMassFraction(room, 1, k) = yh2o
             Next k
         Next room
+        ' Outside air has the humidity of the inside air.
+        Dim rhoExt As Double = DIFFEQNS.Gas_Density(0.0, DIFFEQNS.Layer_MW(0.2314 * (1.0 - yh2o), 0, 0, yh2o, 0), ExteriorTemp)
         ReDim surfaceNodes(NumberRooms, 4, UBound(NodeSpacing, 3))
         For room = 1 To NumberRooms
             UpperVolume(room, 1) = 0.001 * RoomVolume(room)
