@@ -201,4 +201,48 @@ Public Class ModelProcedureTests
         Assert.Equal(6 * 10 * Sigma * 1000.0 ^ 4 / 1000, te, 6)
     End Sub
 
+    <Fact>
+    Public Sub Cone_data_give_the_ignition_properties_and_the_lining_ignites_on_time()
+        One_Room(3, 4, 2.4)
+        IgnCorrelation = 0
+        BRISK.My.MyProject.Forms.frmQuintiere.optUseOneCurve.Checked = False
+        ' Janssens' form q = qcr (1 + 0.73 (k rho c / (h^2 t))^0.547) for a surface igniting at
+        ' 350 C (emissivity 1, convection 0.015 kW/m2 K from 293 K) with k rho c = 0.5.
+        Dim qcr As Double = Sigma * (623.0 ^ 4 - 293.0 ^ 4) / 1000 + 0.015 * 330
+        Dim h As Double = qcr / 330
+        Dim file As String = Path.GetTempFileName()
+        Dim lines As New List(Of String) From {"# test cone data"}
+        For Each flux As Double In {25.0, 35.0, 50.0}
+            Dim t As Double = ((flux / qcr - 1) / (0.73 * (0.5 / h ^ 2) ^ 0.547)) ^ (-1 / 0.547)
+            lines.Add(String.Format(Globalization.CultureInfo.InvariantCulture, "test,{0},{1},15", flux, t))
+            lines.AddRange({"0," & 6 * flux, "100," & 6 * flux, "200,0"})
+        Next flux
+        IO.File.WriteAllLines(file, lines)
+
+        Dim TI, Tig, ehc, hog, area, ftp, qc As Double, n As Single
+        Flame_Spread_Props(1, 1, 0.0F, file, 1.0, TI, Tig, ehc, hog, area, ftp, qc, n)
+        IO.File.Delete(file)
+        Assert.Equal(qcr, qc, 2)
+        Assert.Equal(350.0, Tig, 1)
+        Assert.Equal(0.5, TI, 2)
+        Assert.Equal(1 / 0.547, n, 2)
+        ' Energy of the 50 kW/m2 curve: 300 kW/m2 for 100 s, then down to 0 over 100 s.
+        Assert.Equal(45.0, area, 6)
+
+        ' The burner flame (50 kW/m2) ignites the wall after (pi/4) k rho c ((Tig - T0)/q)^2.
+        ThermalInertiaWall(1) = 0.5 : IgTempW(1) = 350 : WallQCrit(1) = qcr
+        WallHeatFlux = 50 : BurnerWidth = 0.17 : FlameAreaConstant = 0 : FlameLengthPower = 0
+        NumberDataPoints(1) = 2 : ObjectIgnTime(1) = 0
+        HeatReleaseData(1, 1, 1) = 0 : HeatReleaseData(2, 1, 1) = 100
+        HeatReleaseData(1, 2, 1) = 1000 : HeatReleaseData(2, 2, 1) = 100
+        Dim ignition As Double = Math.PI / 4 * 0.5 * (330 / 50.0) ^ 2
+        Dim Qt, Qb, Qf, Qw, Qceil As Double
+        For t As Integer = 0 To CInt(Math.Ceiling(ignition))
+            Dim total As Double = HRR_Quintiere2(1, t, Qt, Qb, Qf, Qw, Qceil)
+            Assert.Equal(100.0, Qb)
+            Assert.Equal(Qb + Qf + Qw + Qceil, total, 9)
+            If t < ignition Then Assert.Equal(0.0, Qw) Else Assert.True(Qw > 0)
+        Next t
+    End Sub
+
 End Class
