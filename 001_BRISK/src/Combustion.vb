@@ -90,13 +90,14 @@ Partial Module MAIN
     ''' </summary>
     Public Function MassLoss_ObjectwithFuelResponse(ByVal id As Integer, ByVal T As Double, ByRef Qburner As Double, ByVal O2lower As Double, ByVal ambT As Double, ByVal plumeflow As Double, ByVal incidentflux As Double, ByRef burningrate As Double, ByVal mrate_wall As Double, ByVal mrate_ceiling As Double) As Double
         Static pyrolysed As Double
-        Dim d1, d2, d3 As Double
         Dim free, area, mlua, extra, factor, xO2, rate, oxygenlimited As Double
 
-        free = MassLoss_Object(id, T, Qburner, d1, d2, d3)
+        ' Get_HRR returns the fed-back burning rate in this mode, so the free-burning rate comes
+        ' from the object's own heat release table.
         If Flashover And g_post Then
-            rate = free
+            rate = If(id = 1, MassLoss_Total(T), 0)
         Else
+            free = Table_HRR(id, T) / (ObjectHeatOfCombustion(id) * 1000)
             ' The burning area follows from the free-burning rate and the rate per unit area.
             mlua = ObjectMLUA(0, id)
             If mlua > 0 And ObjectLHoG(id) > 0 And incidentflux > 0 Then

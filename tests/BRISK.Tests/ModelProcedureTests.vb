@@ -245,4 +245,28 @@ Public Class ModelProcedureTests
         Next t
     End Sub
 
+    <Fact>
+    Public Sub Fuel_response_to_vitiated_air_and_the_plume_oxygen()
+        One_Room(3, 4, 2.4)
+        Flashover = False
+        EnergyYield(1) = 20 : ReDim NewEnergyYield(1) : NewEnergyYield(1) = 20
+        NumberDataPoints(1) = 2 : ObjectIgnTime(1) = 0 : ObjectMLUA(0, 1) = 0 : ObjectLHoG(1) = 0
+        HeatReleaseData(1, 1, 1) = 0 : HeatReleaseData(2, 1, 1) = 1000
+        HeatReleaseData(1, 2, 1) = 1000 : HeatReleaseData(2, 2, 1) = 1000
+        Dim Qb, burnt As Double
+        ' In fresh air the table's 1000 kW at 20 MJ/kg, 0.05 kg/s, burns in full.
+        Dim fresh As Double = MassLoss_ObjectwithFuelResponse(1, 10, Qb, 0.2095 * 32 / MW_air, 293, 10, 0, burnt, 0, 0)
+        Assert.Equal(0.05, fresh, 9)
+        Assert.Equal(0.05, burnt, 9)
+        ' At 15% oxygen (Peatross and Beyler) the rate falls to (1.5 - 1.1) / (2.095 - 1.1).
+        Dim vitiated As Double = MassLoss_ObjectwithFuelResponse(1, 10, Qb, 0.15 * 32 / MW_air, 293, 10, 0, burnt, 0, 0)
+        Assert.Equal(0.05 * 0.4 / 0.995, vitiated, 9)
+        ' A plume of 0.1 kg/s of air burns 0.1 * 0.232 * 13.1 / 20 kg/s of fuel at most.
+        MassLoss_ObjectwithFuelResponse(1, 10, Qb, 0.232, 293, 0.1, 0, burnt, 0, 0)
+        Assert.Equal(0.1 * 0.232 * 13.1 / 20, burnt, 9)
+        ' Heat flux on the burning area (0.05 / 0.01 m2) adds flux / heat of gasification.
+        ObjectMLUA(0, 1) = 0.01 : ObjectLHoG(1) = 2
+        Assert.Equal(0.05 + 5 * 20 / 2000, MassLoss_ObjectwithFuelResponse(1, 10, Qb, 0.2095 * 32 / MW_air, 293, 10, 20, burnt, 0, 0), 9)
+    End Sub
+
 End Class
