@@ -43,6 +43,9 @@ Partial Module MAIN
             If id = 1 Then Return MassLoss_Total(T)
             Return 0
         End If
+        ' The kinetic timber model advances with object 1, so that the step's ceiling rate is
+        ' in CeilingWoodMLR_tot when mass_rate reads it.
+        If useCLTmodel And KineticModel And id = 1 Then MassLoss_surfaceonly_Kinetic(T, mrate_wall, mrate_ceiling)
         mrate_floor = 0 : mrate_wall = 0 : mrate_ceiling = 0
         hrr = Get_HRR(id, T, Q, Qburner, mrate_floor, mrate_wall, mrate_ceiling)
         If hrr <= 0 Then Return 0

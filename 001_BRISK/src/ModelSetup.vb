@@ -437,6 +437,8 @@ Partial Module MAIN
             nc = Math.Max(nc, NodeCount(room, 1))
             nw = Math.Max(nw, NodeCount(room, 2))
         Next room
+        ' The kinetic timber model keeps its ceiling mass loss rate per step.
+        ReDim CeilingWoodMLR_tot(steps)
         ReDim CeilingNode(NumberRooms, nc, steps)
         ReDim UWallNode(NumberRooms, nw, steps)
         For room = 1 To NumberRooms
