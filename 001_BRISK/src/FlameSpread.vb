@@ -76,10 +76,10 @@ Partial Module MAIN
         Dim T0 As Double = If(InteriorTemp > 0, InteriorTemp, 293)
         Dim Qb As Double = Table_HRR(id, tim)
         Dim dt As Double = tim - st.LastTime
+        Dim C As Double = If(FlameAreaConstant > 0, FlameAreaConstant, 0.0065)
 
         If dt > 0 Then
             Dim Qtot As Double = Qb + st.Q(1) + st.Q(2) + st.Q(3)
-            Dim C As Double = If(FlameAreaConstant > 0, FlameAreaConstant, 0.0065)
             Dim p As Double = If(FlameLengthPower > 0, FlameLengthPower, 1.0)
             Dim width As Double = 2 * Max(BurnerWidth, 0.05)
             Dim height As Double = Max(0, RoomHeight(r) - FireHeight(id))
@@ -128,13 +128,9 @@ Partial Module MAIN
         Next s
         st.LastTime = tim
 
-        Record_Spread(r, st, Qb, C_or_default(), tim)
+        Record_Spread(r, st, Qb, C)
         Qburner = Qb : QWall = st.Q(1) : QCeiling = st.Q(2) : QFloor = st.Q(3)
         Return Qb + st.Q(1) + st.Q(2) + st.Q(3)
-    End Function
-
-    Private Function C_or_default() As Double
-        Return If(FlameAreaConstant > 0, FlameAreaConstant, 0.0065)
     End Function
 
     ''' <summary>
@@ -208,7 +204,7 @@ Partial Module MAIN
     ''' (Yf), the ceiling pyrolysis radius (X) and floor radius (Z), the upward speed, and the
     ''' burning areas of wall, ceiling and floor.
     ''' </summary>
-    Private Sub Record_Spread(ByVal r As Integer, ByVal st As SpreadState, ByVal Qb As Double, ByVal C As Double, ByVal tim As Double)
+    Private Sub Record_Spread(ByVal r As Integer, ByVal st As SpreadState, ByVal Qb As Double, ByVal C As Double)
         If Y_pyrolysis Is Nothing OrElse stepcount < 0 OrElse stepcount > Y_pyrolysis.GetUpperBound(1) OrElse r > Y_pyrolysis.GetUpperBound(0) Then Exit Sub
         Dim s As Integer = stepcount
         Dim width As Double = 2 * Max(BurnerWidth, 0.05)
