@@ -281,7 +281,8 @@ Partial Module MAIN
         If Q <= 0 Then Return 0
         z = layerz - FireHeight(1)
         If z <= 0 Then Return 0
-        If PlumeModel = "" Then Get_Plume()
+        ' The plume option is taken up when a run starts, as Get_HRR takes its options.
+        If T = 0 Or PlumeModel = "" Then Get_Plume()
 
         mirror = 1
         If FireLocation(1) = 1 Then mirror = 2

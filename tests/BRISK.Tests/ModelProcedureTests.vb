@@ -86,22 +86,22 @@ Public Class ModelProcedureTests
         PlumeModel = "McCaffrey"
         ' z / Q^0.4 = 1 / 100^0.4 = 0.158: the intermittent regime.
         Dim zq As Double = 1 / 100 ^ 0.4
-        Assert.Equal(100 * 0.026 * zq ^ 0.909, Mass_Plume_2012(0, 1, 100, 400, 293), 9)
+        Assert.Equal(100 * 0.026 * zq ^ 0.909, Mass_Plume_2012(10, 1, 100, 400, 293), 9)
         ' Against a wall: half the plume of a 200 kW fire.
         FireLocation(1) = 1
         Dim zq2 As Double = 2 / 200 ^ 0.4
-        Assert.Equal(200 * 0.124 * zq2 ^ 1.895 / 2, Mass_Plume_2012(0, 2, 100, 400, 293), 9)
+        Assert.Equal(200 * 0.124 * zq2 ^ 1.895 / 2, Mass_Plume_2012(10, 2, 100, 400, 293), 9)
         FireLocation(1) = 0
         ' The interface below the fire base entrains nothing.
         FireHeight(1) = 1.5
-        Assert.Equal(0.0, Mass_Plume_2012(0, 1, 100, 400, 293))
+        Assert.Equal(0.0, Mass_Plume_2012(10, 1, 100, 400, 293))
         FireHeight(1) = 0
 
         ' Heskestad, point source: above the flame, 0.071 Qc^1/3 (z - z0)^5/3 (1 + 0.026 Qc^2/3 (z - z0)^-5/3).
         PlumeModel = "General"
         ReDim NewRadiantLossFraction(1) : NewRadiantLossFraction(1) = 0.3
         Dim Qc As Double = 0.7 * 100, z0 As Double = 0.083 * 100 ^ 0.4, dz As Double = 2 - z0
-        Assert.Equal(0.071 * Qc ^ (1 / 3) * dz ^ (5 / 3) * (1 + 0.026 * Qc ^ (2 / 3) * dz ^ (-5 / 3)), Mass_Plume_2012(0, 2, 100, 400, 293), 9)
+        Assert.Equal(0.071 * Qc ^ (1 / 3) * dz ^ (5 / 3) * (1 + 0.026 * Qc ^ (2 / 3) * dz ^ (-5 / 3)), Mass_Plume_2012(10, 2, 100, 400, 293), 9)
     End Sub
 
     <Fact>
