@@ -46,6 +46,7 @@ Partial Module MAIN
             Next room
 
             stepcount = 1
+            Dim fuelout As Boolean = frmInputs.chkTerminateFuel.Checked
             EndPoint_Flags(0.0, 0.0, InteriorTemp, 20.0, 0.0, RoomHeight(fireroom), InteriorTemp, 0.0)
             Do
                 If FuelResponseEffects Then
@@ -72,7 +73,7 @@ Partial Module MAIN
                     Results_From_State(room, stepcount, Ystart)
                 Next room
                 endrun = Check_Flashover(stepcount)
-                If frmInputs.chkTerminateFuel.Checked And InitialFuelMass > 0 And TotalFuel(stepcount) >= InitialFuelMass Then endrun = True
+                If fuelout And InitialFuelMass > 0 And TotalFuel(stepcount) >= InitialFuelMass Then endrun = True
 
                 Dim t As Double = tim(stepcount, 1), targ As Double = Target(fireroom, stepcount - 1)
                 Dim ut As Double = uppertemp(fireroom, stepcount), vis As Double = Visibility(fireroom, stepcount)
