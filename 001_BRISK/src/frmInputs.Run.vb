@@ -120,11 +120,8 @@ Partial Public Class frmInputs
 
             ' The base model comes back and the results are loaded as on opening it.
             Read_BaseFile_xml(basefile, False)
-            DistributionClass.Read_Distributions()
-            If done > 0 Then
-                Read_OutputFile_xml(basefile)
-                Read_InputFile_dat()
-            End If
+            Read_OutputFile_xml(basefile)
+            Read_InputFile_dat()
             If ChkAutosavePdf.Checked Then Save_Log_Pdf(Mid(basefile, 1, Len(basefile) - 4) & "_log.pdf")
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Exception in Run_MonteCarlo")

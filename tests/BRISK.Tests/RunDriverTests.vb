@@ -38,7 +38,7 @@ Public Class RunDriverTests
             AddHandler t.Tick, Sub()
                                    For Each o In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        Dim msg = o.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                       shown.Add(If(msg IsNot Nothing, CStr(msg.GetValue(o)), o.Text))
+                                       shown.Add(o.Text & ": " & If(msg IsNot Nothing, CStr(msg.GetValue(o)), ""))
                                        o.Close()
                                    Next
                                End Sub
