@@ -126,6 +126,8 @@ Partial Public Class frmInputs
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Exception in Run_MonteCarlo")
         Finally
+            ' A single run of the model (Run_Simulation) takes its sprinklers from iteration 1.
+            itcounter = 0
             mcRunning = False
             StartToolStripLabel1.Enabled = True
             ToolStripProgressBar1.Visible = False
