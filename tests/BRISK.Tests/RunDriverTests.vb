@@ -22,7 +22,7 @@ Public Class RunDriverTests
         MAIN.Read_BaseFile_xml(basefile, False)
         DistributionClass.Read_Distributions()
         f.txtSimTime.Text = "20"
-        f.txtSeed.Text = "1"
+        f.txtSeed.Text = "1" : seed = 1
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -170,7 +170,7 @@ Public Class RunDriverTests
         Dim first = sorted()
         f.Sample_Inputs()
         Assert.Equal(first, sorted())
-        f.txtSeed.Text = "2" : seed = 2
+        seed = 2
         f.Sample_Inputs()
         Assert.NotEqual(first, sorted())
     End Sub
