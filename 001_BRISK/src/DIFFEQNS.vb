@@ -165,11 +165,27 @@ Module DIFFEQNS
                     Dim cd As Double = 0.68
                     If Not IsNothing(VentCD) AndAlso VentCD(i, j, k) > 0 Then cd = VentCD(i, j, k)
                     Dim sill As Double = VentSillHeight(i, j, k)
-                    Dim dh As Double = VentHeight(i, j, k) / NSlab
                     Dim dE As Double = 0.0
                     If j <= nr Then dE = FloorElevation(j) - FloorElevation(i)
-                    For sl = 1 To NSlab
-                        Dim h As Double = sill + (sl - 0.5) * dh 'above the floor of room i
+                    ' Slabs are cut at both interfaces, so that a slab never straddles one and the
+                    ' flows change smoothly as the interfaces move.
+                    Dim cuts As New List(Of Double) From {sill, sill + VentHeight(i, j, k)}
+                    If z(i) > sill And z(i) < sill + VentHeight(i, j, k) Then cuts.Add(z(i))
+                    If j <= nr AndAlso (z(j) + dE > sill And z(j) + dE < sill + VentHeight(i, j, k)) Then cuts.Add(z(j) + dE)
+                    cuts.Sort()
+                    Dim hs As New List(Of Double), dhs As New List(Of Double)
+                    For sl = 0 To cuts.Count - 2
+                        Dim nsub As Integer = Max(1, CInt(Ceiling(NSlab * (cuts(sl + 1) - cuts(sl)) / VentHeight(i, j, k))))
+                        For s = 1 To nsub
+                            dhs.Add((cuts(sl + 1) - cuts(sl)) / nsub)
+                            hs.Add(cuts(sl) + (s - 0.5) * dhs(dhs.Count - 1))
+                        Next s
+                    Next sl
+                    Dim jet(2) As Double 'upper layer to upper layer: 1 from i to j, 2 from j to i
+                    For sl = 0 To hs.Count - 1
+                        Dim h As Double = hs(sl) 'above the floor of room i
+                        Dim dh As Double = dhs(sl)
+                        If dh <= 0 Then Continue For
                         Dim pin As Double = Y(i, 4) - Gravity * (rhoL(i) * Min(h, z(i)) + rhoU(i) * Max(0.0, h - z(i)))
                         Dim pj As Double
                         Dim hj As Double = h - dE
@@ -226,12 +242,18 @@ Module DIFFEQNS
                                 dmU(dst) += mflow : hU(dst) += enth
                                 For s = 1 To NProducts : prodU(dst, s + 2) += conc(s) * mflow : Next s
                                 VentToUpper(dst) += mflow
+                                If src <= nr AndAlso srcUpper Then jet(If(src = i, 1, 2)) += mflow
                             Else
                                 dmL(dst) += mflow : hL(dst) += enth
                                 For s = 1 To NProducts : prodL(dst, s + 2) += conc(s) * mflow : Next s
                                 VentToLower(dst) += mflow
                                 If dst = fireroom Then AirInflowFireRoom += mflow
                             End If
+                        End If
+                    Next sl
+                    For sl = 1 To 2
+                        If jet(sl) > 0 Then
+                            If sl = 1 Then Door_Jet_Entrainment(i, j, k, jet(sl), Y, z, mU, mwU, mwL, dmU, dmL, hU, hL, prodU, prodL) Else Door_Jet_Entrainment(j, i, k, jet(sl), Y, z, mU, mwU, mwL, dmU, dmL, hU, hL, prodU, prodL)
                         End If
                     Next sl
                 Next k
@@ -319,6 +341,52 @@ Module DIFFEQNS
             DYDX(r, 19) = If(r = fr, stepFuelMass, 0.0)
         Next r
 
+    End Sub
+
+    ''' <summary>
+    ''' Entrainment into the hot jet of upper-layer gas (Ms kg/s) that a wall vent carries from room
+    ''' src into the upper layer of room dst: where the jet starts below dst's interface, it rises
+    ''' through dst's lower layer as a plume and carries lower-layer gas up with it
+    ''' (standard_entrain, with side 1 the source and side 2 the receiving room).
+    ''' </summary>
+    Private Sub Door_Jet_Entrainment(ByVal src As Integer, ByVal dst As Integer, ByVal vent As Integer, ByVal Ms As Double, ByRef Y(,) As Double, ByRef z() As Double, ByRef mU() As Double, ByRef mwU() As Double, ByRef mwL() As Double,
+                                     ByRef dmU() As Double, ByRef dmL() As Double, ByRef hU() As Double, ByRef hL() As Double, ByRef prodU(,) As Double, ByRef prodL(,) As Double)
+        Dim ylay(2), TU(2), TL(2), cpu(2), cpl(2) As Double
+        Dim conu(NProducts, 2), conl(NProducts, 2) As Double
+        Dim p1U(NProducts + 2), p1L(NProducts + 2), p2U(NProducts + 2), p2L(NProducts + 2) As Double
+        Dim e1l, e1u, e2l, e2u, r1u, r1l, r2u, r2l, ventfire As Double
+        Dim s As Integer
+        Dim nr As Integer = NumberRooms
+        Dim entrain(nr + 1, nr + 1, Max(vent, UBound(VentWidth, 3))) As Double
+        Dim uflw(2, NProducts + 2, 2) As Double
+        Dim rooms() As Integer = {0, src, dst}
+        For side As Integer = 1 To 2
+            Dim r As Integer = rooms(side)
+            TU(side) = Y(r, 2) : TL(side) = Y(r, 3)
+            cpu(side) = SpecificHeat_air : cpl(side) = SpecificHeat_air
+            For s = 1 To NProducts
+                conu(s, side) = Max(0.0, Y(r, UIdx(s)))
+                conl(s, side) = Max(0.0, Y(r, LIdx(s)))
+            Next s
+        Next side
+        ' heights in the receiving room's frame; the jet leaves the source at its interface
+        ylay(1) = z(src) + FloorElevation(src) - FloorElevation(dst)
+        ylay(2) = z(dst)
+        If ylay(2) <= ylay(1) Then Exit Sub
+        standard_entrain(CSng(VentWidth(src, dst, vent)), Ms, 0.5, mU, entrain, vent, src, NProducts, p1L, p2L, p2U, p1U, conu, conl, TU, TL, cpu, cpl, dst,
+                         e1l, e1u, e2l, e2u, r2u, r2l, r1u, r1l, ylay, uflw, ventfire, mwU, mwL, 0.0, 0)
+        If Double.IsNaN(r2u) Or Double.IsInfinity(r2u) Then Exit Sub
+        ' Brought in over the first 0.3 m of fall, so that the entrainment does not jump on and
+        ' off as the receiving room's interface passes the jet's bottom, and over the first kW of
+        ' jet enthalpy, where the correlation would entrain without bound for a vanishing jet.
+        Dim zjet As Double = Max(0.0, (cpu(1) * TU(1) - cpl(2) * TL(2)) * Ms)
+        Dim f As Double = Min(1.0, (ylay(2) - ylay(1)) / 0.3) * Min(1.0, zjet / 1.0)
+        dmU(dst) += f * r2u : dmL(dst) += f * r2l
+        hU(dst) += f * e2u : hL(dst) += f * e2l
+        For s = 3 To NProducts + 2
+            prodU(dst, s) += f * p2U(s)
+            prodL(dst, s) += f * p2L(s)
+        Next s
     End Sub
 
     ''' <summary>
