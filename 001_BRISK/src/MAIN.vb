@@ -206,16 +206,16 @@ line:
         End If
 
         'Turn on Upper Temp End Point Flag if end point has not already been reached and this time step's target level exceeds end point level
-        If UT >= TempEndPoint And UpperTempFlag = 0 Then
-            ' TempEndPoint is in kelvin. 373 is shown as 100 deg C.
-            frmEndPoints.lblTemp.Text = "Upper Layer Temperature Exceeds " & Format(TempEndPoint - 273, "") & " deg C at " & Format(tim, "0.0") & " Seconds."
+        If UT >= TempEndPoint + 273 And UpperTempFlag = 0 Then
+            ' TempEndPoint is in deg C, as Read_File_xml stores it; UT is in kelvin.
+            frmEndPoints.lblTemp.Text = "Upper Layer Temperature Exceeds " & Format(TempEndPoint, "") & " deg C at " & Format(tim, "0.0") & " Seconds."
             UpperTempFlag = 1
         End If
 
         For cc As Integer = 1 To NumberRooms
             If VM2 And VM2UpperTemp = 0 Then
-                If uppertemp(cc, stepcount) > TempEndPoint Then
-                    Dim msg As String = tim & " sec.  Upper layer temperature exceeds " & Format(TempEndPoint - 273, "") & " C in room " & cc.ToString
+                If uppertemp(cc, stepcount) > TempEndPoint + 273 Then
+                    Dim msg As String = tim & " sec.  Upper layer temperature exceeds " & Format(TempEndPoint, "") & " C in room " & cc.ToString
                     ' The log is only written when the project directory is the risk data
                     ' directory. New lines are prepended, so the newest comes first.
                     If ProjectDirectory = RiskDataDirectory Then frmInputs.rtb_log.Text = msg.ToString & vbCr & frmInputs.rtb_log.Text

@@ -49,6 +49,10 @@ Public Class FireModelTests
             Next layer
         Next i
         Assert.Equal(last - 1, TotalFuel(last) / (500.0 / 20000.0), 3)
+        ' The 100 C end point (TempEndPoint, deg C) is reported at the first step past it.
+        Dim hot As Integer = Enumerable.Range(1, last).First(Function(i) uppertemp(1, i) >= TempEndPoint + 273)
+        Assert.True(hot > 1)
+        Assert.Equal("Upper Layer Temperature Exceeds 100 deg C at " & Format(tim(hot, 1), "0.0") & " Seconds.", Global.BRISK.My.MyProject.Forms.frmEndPoints.lblTemp.Text)
     End Sub
 
     <Fact>
