@@ -256,6 +256,10 @@ Partial Module MAIN
             QFloor(room, i) = DIFFEQNS.SurfaceFlux(room, 4)
             SurfaceRad(room, i) = DIFFEQNS.SurfaceIncident(room, 4)
             TotalLosses(room, i) = -(DIFFEQNS.LayerHeat(room, 1) + DIFFEQNS.LayerHeat(room, 2))
+            Surface_AST(QCeilingAST, room, i, 1, uppertemp(room, i))
+            Surface_AST(QUpperWallAST, room, i, 2, uppertemp(room, i))
+            Surface_AST(QLowerWallAST, room, i, 3, lowertemp(room, i))
+            Surface_AST(QFloorAST, room, i, 4, lowertemp(room, i))
 
             Dim od As Single
             Dim mw As Double = DIFFEQNS.Layer_MW(O2MassFraction(room, i, 1), COMassFraction(room, i, 1), CO2MassFraction(room, i, 1), H2OMassFraction(room, i, 1), HCNMassFraction(room, i, 1))
@@ -278,6 +282,27 @@ Partial Module MAIN
 
         Sprinklers(i)
         Smoke_Detectors(i)
+    End Sub
+
+    ''' <summary>
+    ''' Exposure of surface k (1 ceiling, 2 upper wall, 3 lower wall, 4 floor) of a room at step
+    ''' i: index 0 the radiation falling on it, 1 the net flux into it (kW/m2), 2 its adiabatic
+    ''' surface temperature (K), the temperature at which a perfect insulator there would take in
+    ''' as much heat (emissivity times the incident radiation plus convection from the gas Tg) as
+    ''' it gives out.
+    ''' </summary>
+    Private Sub Surface_AST(ByRef AST(,,) As Double, ByVal room As Integer, ByVal i As Integer, ByVal k As Integer, ByVal Tg As Double)
+        Dim eps As Double = Surface_Emissivity(k, room)
+        Dim qinc As Double = DIFFEQNS.SurfaceIncident(room, k)
+        Dim T As Double = Tg
+        For n As Integer = 1 To 30
+            Dim h As Double = Max(0.005, 0.0013 * Abs(Tg - T) ^ (1.0 / 3.0))
+            Dim f As Double = eps * (qinc - 0.0000000000567 * T ^ 4) + h * (Tg - T)
+            T = T + f / (4 * eps * 0.0000000000567 * T ^ 3 + h)
+        Next n
+        AST(room, 0, i) = qinc
+        AST(room, 1, i) = DIFFEQNS.SurfaceFlux(room, k)
+        AST(room, 2, i) = T
     End Sub
 
     ''' <summary>Alpert's ceiling jet temperature rise (K) and velocity (m/s) at radial distance r
