@@ -262,6 +262,62 @@ Module DIFFEQNS
 
         nr = NumberRooms
 
+        '---- ceiling vents: one-way orifice flow driven by the pressure difference across the
+        ' ceiling of the lower room (upper room NumberRooms + 1 is outside)
+        If Not IsNothing(NumberCVents) AndAlso Not IsNothing(CVentArea) Then
+            For i = 1 To Min(nr + 1, UBound(NumberCVents, 1))
+                For j = 1 To nr
+                    For k = 1 To Min(NumberCVents(i, j), UBound(CVentArea, 3))
+                        If i = j Or CVentArea(i, j, k) <= 0 Or T < CVentOpenTime(i, j, k) Then Continue For
+                        If CVentCloseTime(i, j, k) > CVentOpenTime(i, j, k) And T >= CVentCloseTime(i, j, k) Then Continue For
+                        Dim H As Double = RoomHeight(j)
+                        Dim plow As Double = Y(j, 4) - Gravity * (rhoL(j) * Min(H, z(j)) + rhoU(j) * Max(0.0, H - z(j)))
+                        Dim pup As Double
+                        If i <= nr Then pup = Y(i, 4) - Gravity * rhoL(i) * Max(0.0, FloorElevation(j) + H - FloorElevation(i)) Else pup = -rhoExt * Gravity * (FloorElevation(j) + H)
+                        Dim dp As Double = plow - pup
+                        Dim src As Integer = If(dp > 0, j, i), dst As Integer = If(dp > 0, i, j)
+                        Dim srcUpper As Boolean = (dp > 0)
+                        Dim Tsrc, rhosrc As Double
+                        Dim conc(NProducts) As Double
+                        If src > nr Then
+                            Tsrc = ExteriorTemp : rhosrc = rhoExt
+                            conc(1) = O2MassFraction(nr + 1, 1, 2) : conc(3) = CO2MassFraction(nr + 1, 1, 2) : conc(5) = H2OMassFraction(nr + 1, 1, 2)
+                        Else
+                            Tsrc = If(srcUpper, Y(src, 2), Y(src, 3)) : rhosrc = If(srcUpper, rhoU(src), rhoL(src))
+                            For s = 1 To NProducts
+                                conc(s) = Max(0.0, If(srcUpper, Y(src, UIdx(s)), Y(src, LIdx(s))))
+                            Next s
+                        End If
+                        Dim cd As Double = 0.6
+                        Dim mflow As Double = cd * CVentArea(i, j, k) * Sqrt(2.0 * rhosrc) * Root_Flow(dp)
+                        Dim enth As Double = 1000.0 * cp * Tsrc * mflow
+                        If src <= nr Then
+                            If srcUpper Then
+                                dmU(src) -= mflow : hU(src) -= enth
+                                For s = 1 To NProducts : prodU(src, s + 2) -= conc(s) * mflow : Next s
+                                If dst > nr Then VentUpperToOutside(src) += mflow / rhosrc
+                            Else
+                                dmL(src) -= mflow : hL(src) -= enth
+                                For s = 1 To NProducts : prodL(src, s + 2) -= conc(s) * mflow : Next s
+                            End If
+                        End If
+                        If dst <= nr Then
+                            If Tsrc > 0.5 * (Y(dst, 2) + Y(dst, 3)) + 0.01 Then
+                                dmU(dst) += mflow : hU(dst) += enth
+                                For s = 1 To NProducts : prodU(dst, s + 2) += conc(s) * mflow : Next s
+                                VentToUpper(dst) += mflow
+                            Else
+                                dmL(dst) += mflow : hL(dst) += enth
+                                For s = 1 To NProducts : prodL(dst, s + 2) += conc(s) * mflow : Next s
+                                VentToLower(dst) += mflow
+                                If dst = fireroom Then AirInflowFireRoom += mflow
+                            End If
+                        End If
+                    Next k
+                Next j
+            Next i
+        End If
+
         '---- fans
         If NumFans > 0 AndAlso Not IsNothing(fandata) Then
             Dim dummy(nr) As Double, dummyd As Double

@@ -93,6 +93,23 @@ Public Class FireModelTests
     End Sub
 
     <Fact>
+    Public Sub A_roof_vent_lets_smoke_out()
+        Load("room_fire.xml")
+        SimTime = 60
+        Dim last As Integer = Run()
+        Dim closedLayer As Double = layerheight(1, last), closedTemp As Double = uppertemp(1, last)
+
+        Load("room_fire.xml")
+        SimTime = 60
+        NumberCVents(2, 1) = 1
+        MAIN.Resize_CVents()
+        CVentArea(2, 1, 1) = 1.0
+        Run()
+        Assert.True(layerheight(1, last) > closedLayer + 0.3 And uppertemp(1, last) < closedTemp - 30)
+        Assert.True(UFlowToOutside(1, last) > 0)
+    End Sub
+
+    <Fact>
     Public Sub A_large_fire_flashes_the_room_over()
         Load("room_fire.xml")
         HeatReleaseData(2, 1, 1) = 2000
