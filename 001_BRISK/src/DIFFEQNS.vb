@@ -55,7 +55,12 @@ Module DIFFEQNS
         Dim k As Integer
         Dim T As Double = tim(i, 1)
 
-        mass_rate(T, mrate, mwall, mceiling, mfloor)
+        If FuelResponseEffects Then
+            Dim burnt As Double
+            mass_rate_withfuelresponse(T, mrate, mwall, mceiling, mfloor, O2MassFraction(fireroom, i, 2), lowertemp(fireroom, i), massplumeflow(i, fireroom), Target(fireroom, Max(i - 1, 0)), burnt)
+        Else
+            mass_rate(T, mrate, mwall, mceiling, mfloor)
+        End If
         stepFuelMass = mwall + mceiling + mfloor
         For k = 1 To n
             stepFuelMass = stepFuelMass + mrate(k)
@@ -65,12 +70,7 @@ Module DIFFEQNS
         Dim yO2(n), yCO(n), yCO2(n), ySoot(n), yH2O(n), yHCN(n) As Single
         Dim h2o As Double = 0.0
         If MolecularWeightFuel > 0 Then h2o = nH / 2.0 * 18.0 / MolecularWeightFuel
-        Dim coyield As Double
-        If comode Then
-            coyield = If(Flashover, postCO, preCO)
-        Else
-            coyield = Get_CO_yield(GlobalER(i), comode, Flashover)
-        End If
+        Dim coyield As Double = Get_CO_yield(GlobalER(i), comode, Flashover)
         For k = 1 To n
             yCO2(k) = CSng(CO2Yield(k))
             yCO(k) = CSng(coyield)
@@ -156,8 +156,8 @@ Module DIFFEQNS
 
         '---- wall vents: slabs of the opening, each with the hydrostatic pressure difference at its mid-height
         Const NSlab As Integer = 10
-        If IsNothing(NumberVents) Then nr = 0
-        For i = 1 To nr
+        Dim ventrooms As Integer = If(IsNothing(NumberVents), 0, nr)
+        For i = 1 To ventrooms
             For j = i + 1 To nr + 1
                 For k = 1 To NumberVents(i, j)
                     If T < VentOpenTime(i, j, k) Then Continue For
@@ -260,7 +260,6 @@ Module DIFFEQNS
             Next j
         Next i
 
-        nr = NumberRooms
 
         '---- ceiling vents: one-way orifice flow driven by the pressure difference across the
         ' ceiling of the lower room (upper room NumberRooms + 1 is outside)
