@@ -41,6 +41,7 @@ Module DIFFEQNS
     Friend SurfaceFlux(,) As Double 'room, surface 1-4: net flux into the surface (kW/m2)
     Friend SurfaceIncident(,) As Double 'room, surface 1-4: incident radiation (kW/m2)
     Friend LayerHeat(,) As Double 'room, 1 upper / 2 lower: heat gained from the boundaries (kW)
+    Friend VentFireHRR() As Double 'room: heat released outside by its unburned fuel (kW)
     Friend AirInflowFireRoom As Double 'kg/s of outside or adjacent air entering the fire room lower layer
 
     ''' <summary>
@@ -137,6 +138,7 @@ Module DIFFEQNS
         ReDim SurfaceFlux(nr, 4)
         ReDim SurfaceIncident(nr, 4)
         ReDim LayerHeat(nr, 2)
+        ReDim VentFireHRR(nr + 1)
         AirInflowFireRoom = 0.0
 
         For r = 1 To nr
@@ -182,6 +184,7 @@ Module DIFFEQNS
                         Next s
                     Next sl
                     Dim jet(2) As Double 'upper layer to upper layer: 1 from i to j, 2 from j to i
+                    Dim fuelout As Double = 0.0 'unburned fuel leaving room i to outside (kg/s)
                     For sl = 0 To hs.Count - 1
                         Dim h As Double = hs(sl) 'above the floor of room i
                         Dim dh As Double = dhs(sl)
@@ -235,6 +238,7 @@ Module DIFFEQNS
                                 dmL(src) -= mflow : hL(src) -= enth
                                 For s = 1 To NProducts : prodL(src, s + 2) -= conc(s) * mflow : Next s
                             End If
+                            If dst > nr Then fuelout += conc(6) * mflow
                         End If
                         If dst <= nr Then
                             ' Gas hotter than the middle of the two layers rises into the upper layer.
@@ -251,6 +255,7 @@ Module DIFFEQNS
                             End If
                         End If
                     Next sl
+                    If fuelout > 0 Then Vent_Fire(i, k, fuelout, Y, mU, mwU, mwL)
                     For sl = 1 To 2
                         If jet(sl) > 0 Then
                             If sl = 1 Then Door_Jet_Entrainment(i, j, k, jet(sl), Y, z, mU, mwU, mwL, dmU, dmL, hU, hL, prodU, prodL) Else Door_Jet_Entrainment(j, i, k, jet(sl), Y, z, mU, mwU, mwL, dmU, dmL, hU, hL, prodU, prodL)
@@ -442,6 +447,35 @@ Module DIFFEQNS
             prodU(dst, s) += f * p2U(s)
             prodL(dst, s) += f * p2L(s)
         Next s
+    End Sub
+
+    ''' <summary>
+    ''' Unburned fuel (fuel kg/s) leaving room src to outside through wall vent vent burns there
+    ''' once the fire room's global equivalence ratio passes the ignition limit door_entrain2
+    ''' works out for that gas; the heat it releases outside is added to VentFireHRR(src).
+    ''' </summary>
+    Private Sub Vent_Fire(ByVal src As Integer, ByVal vent As Integer, ByVal fuel As Double, ByRef Y(,) As Double, ByRef mU() As Double, ByRef mwU() As Double, ByRef mwL() As Double)
+        Dim nr As Integer = NumberRooms
+        Dim ylay(2), TU(2), TL(2), cpu(2), cpl(2), dp1m2(1), yelev(1) As Double
+        Dim conu(NProducts, 2), conl(NProducts, 2) As Double
+        Dim p1U(NProducts + 2), p1L(NProducts + 2), p2U(NProducts + 2), p2L(NProducts + 2) As Double
+        Dim e1l, e1u, e2l, e2u, r1u, r1l, r2u, r2l, fire As Double
+        Dim entrain(nr + 1, nr + 1, Max(vent, UBound(VentWidth, 3))) As Double
+        Dim uflw(2, NProducts + 2, 2) As Double
+        Dim s As Integer
+        TU(1) = Y(src, 2) : TL(1) = Y(src, 3)
+        TU(2) = ExteriorTemp : TL(2) = ExteriorTemp
+        cpu(1) = SpecificHeat_air : cpl(1) = SpecificHeat_air : cpu(2) = SpecificHeat_air : cpl(2) = SpecificHeat_air
+        For s = 1 To NProducts
+            conu(s, 1) = Max(0.0, Y(src, UIdx(s)))
+            conl(s, 1) = Max(0.0, Y(src, LIdx(s)))
+        Next s
+        conu(1, 2) = O2MassFraction(nr + 1, 1, 2) : conl(1, 2) = O2MassFraction(nr + 1, 1, 2)
+        uflw(2, 8, 2) = fuel
+        Dim hc As Double = NewEnergyYield(1)
+        door_entrain2(0.5, mU, entrain, vent, src, NProducts, p1L, p2L, p2U, p1U, conu, conl, TU, TL, cpu, cpl, nr + 1,
+                      e1l, e1u, e2l, e2u, r2u, r2l, r1u, r1l, ylay, uflw, fire, mwU, mwL, hc, 0, dp1m2, yelev)
+        If fire > 0 And Not Double.IsNaN(fire) Then VentFireHRR(src) += fire
     End Sub
 
     ''' <summary>

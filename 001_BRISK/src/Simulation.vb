@@ -250,6 +250,7 @@ Partial Module MAIN
             FlowToUpper(room, i) = DIFFEQNS.VentToUpper(room)
             FlowToLower(room, i) = DIFFEQNS.VentToLower(room)
             UFlowToOutside(room, i) = DIFFEQNS.VentUpperToOutside(room)
+            ventfire(room, i) = DIFFEQNS.VentFireHRR(room)
             QCeiling(room, i) = DIFFEQNS.SurfaceFlux(room, 1)
             QUpperWall(room, i) = DIFFEQNS.SurfaceFlux(room, 2)
             QLowerWall(room, i) = DIFFEQNS.SurfaceFlux(room, 3)

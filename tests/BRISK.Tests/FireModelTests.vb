@@ -90,6 +90,9 @@ Public Class FireModelTests
         Assert.True(HeatRelease(1, last, 2) < 0.9 * HeatRelease(1, last, 1))
         Assert.True(alphaTfitted(4, itcounter - 1) > 0 And alphaTfitted(4, itcounter - 1) < SimTime)
         Assert.True(O2MassFraction(1, last, 1) < 0.05)
+        ' The fuel that did not burn inside burns outside the door.
+        Dim unburnt As Double = HeatRelease(1, last, 1) - HeatRelease(1, last, 2)
+        Assert.InRange(ventfire(1, last), 0.8 * unburnt, 1.1 * unburnt)
     End Sub
 
     <Fact>
