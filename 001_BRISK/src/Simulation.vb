@@ -22,7 +22,7 @@ Partial Module MAIN
     ''' it after the current step. The results are left in the global result arrays.
     ''' </summary>
     Public Sub Run_Simulation()
-        Dim room, s As Integer
+        Dim room As Integer
         Dim endrun As Boolean = False
         Try
             flagstop = 0
@@ -97,7 +97,7 @@ Partial Module MAIN
         Return Not IsNothing(HaveSD) AndAlso UBound(HaveSD) >= room AndAlso HaveSD(room)
     End Function
 
-    ''' <summary>Flags and per-run copies that a run starts from.</summary>
+    ''' <summary>Flags and result arrays that a run starts from.</summary>
     Private Sub Start_Run_State()
         Dim i As Integer
         Flashover = False
