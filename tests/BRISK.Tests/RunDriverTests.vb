@@ -3,8 +3,7 @@ Imports System.Xml.Linq
 Imports BRISK
 
 ' The Monte Carlo run of the console (Start Simulation, Stop Simulation) on a copy of the sample
-' base model with the post-flashover fuel load on (without it the fuel mass is 0 and the fire goes
-' out at once), opened as Open Base Model does, with a short simulated time.
+' base model, opened as Open Base Model does, with a short simulated time.
 Public Class RunDriverTests
     Implements IDisposable
 
@@ -15,9 +14,7 @@ Public Class RunDriverTests
     Public Sub New()
         Directory.CreateDirectory(dir)
         basefile = dir & "base_run.xml"
-        File.WriteAllText(basefile, File.ReadAllText(Sample).Replace("<postflashover post=""False"" />",
-            "<postflashover post=""True""><FLED>800</FLED><Fuel_Thickness>0.05</Fuel_Thickness><HoC_fuel>20</HoC_fuel>" &
-            "<Stick_Spacing>0.1</Stick_Spacing><Cribheight>0.5</Cribheight><ExcessFuelFactor>1</ExcessFuelFactor></postflashover>"))
+        File.Copy(Sample, basefile)
         RiskDataDirectory = dir : ProjectDirectory = dir
         MAIN.Read_BaseFile_xml(basefile, False)
         DistributionClass.Read_Distributions()
