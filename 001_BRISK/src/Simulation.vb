@@ -57,6 +57,14 @@ Partial Module MAIN
                 DIFFEQNS.Prepare_Step(stepcount)
                 FuelMassLossRate(stepcount, fireroom) = DIFFEQNS.StepFuelMass
                 Step_Results(stepcount, Ystart)
+                ' The end points read this step's visibility, sprinkler and detector results.
+                If stepcount > 1 Then
+                    Dim t As Double = tim(stepcount, 1), targ As Double = Target(fireroom, stepcount - 1)
+                    Dim ut As Double = uppertemp(fireroom, stepcount), vis As Double = Visibility(fireroom, stepcount)
+                    Dim sprink As Double = SprinklerFlag, lay As Double = layerheight(fireroom, stepcount)
+                    Dim lt As Double = lowertemp(fireroom, stepcount), hrr As Double = HeatRelease(fireroom, stepcount - 1, 2)
+                    EndPoint_Flags(t, targ, ut, vis, sprink, lay, lt, hrr)
+                End If
                 If stepcount > NumberTimeSteps Or flagstop = 1 Or endrun Then Exit Do
 
                 If frmOptions1.optLUdecom.Checked Then
@@ -75,11 +83,6 @@ Partial Module MAIN
                 endrun = Check_Flashover(stepcount)
                 If fuelout And InitialFuelMass > 0 And TotalFuel(stepcount) >= InitialFuelMass Then endrun = True
 
-                Dim t As Double = tim(stepcount, 1), targ As Double = Target(fireroom, stepcount - 1)
-                Dim ut As Double = uppertemp(fireroom, stepcount), vis As Double = Visibility(fireroom, stepcount)
-                Dim sprink As Double = SprinklerFlag, lay As Double = layerheight(fireroom, stepcount)
-                Dim lt As Double = lowertemp(fireroom, stepcount), hrr As Double = HeatRelease(fireroom, stepcount - 1, 2)
-                EndPoint_Flags(t, targ, ut, vis, sprink, lay, lt, hrr)
                 If stepcount Mod 20 = 0 Then System.Windows.Forms.Application.DoEvents()
             Loop
 

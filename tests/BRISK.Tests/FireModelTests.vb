@@ -53,6 +53,10 @@ Public Class FireModelTests
         Dim hot As Integer = Enumerable.Range(1, last).First(Function(i) uppertemp(1, i) >= TempEndPoint + 273)
         Assert.True(hot > 1)
         Assert.Equal("Upper Layer Temperature Exceeds 100 deg C at " & Format(tim(hot, 1), "0.0") & " Seconds.", Global.BRISK.My.MyProject.Forms.frmEndPoints.lblTemp.Text)
+        ' So is the visibility end point, once the step's visibility is known.
+        Dim dark As Integer = Enumerable.Range(1, last).First(Function(i) Visibility(1, i) <= VisibilityEndPoint)
+        Assert.True(dark > 1)
+        Assert.Equal("Visibility at 2m above floor reduced to 10 m at " & Format(tim(dark, 1), "0.0") & " sec in room 1", Global.BRISK.My.MyProject.Forms.frmEndPoints.lblVisibility.Text)
     End Sub
 
     <Fact>
