@@ -115,8 +115,8 @@ namespace CenterSpace.NMath.Stats
       factorAparams_ = MakeFactorParameters( ofLr.Regression, tempSS,
         ofLr.ParamSlices.FactorAstartCol, factorA_ );
 
-      // The regression is built in B, A order, but its slices are read using the A, B layout, so
-      // the column positions depend on which slice set is used for each lookup.
+      // The regression is built in B, A order; its sums of squares are taken with B entering after
+      // A and come back in the regression's own column layout.
       var bofLr = GetOrderedRegression( data, factorAColIndex, factorBColIndex,
         dataColIndex, ParameterOrder.FactorB_FactorA );
       var bofSlices = GetParameterSlices( ParameterOrder.FactorA_FactorB );
@@ -124,7 +124,7 @@ namespace CenterSpace.NMath.Stats
         bofSlices.ParamOrder, bofLr.ParamSlices );
 
       var factorBSS = new Tuple<Factor, DoubleVector>
-        ( factorB_, tempSS[bofSlices.FactorBregressionSlice] );
+        ( factorB_, tempSS[bofLr.ParamSlices.FactorBregressionSlice] );
       factorBparams_ = MakeFactorParameters( bofLr.Regression, tempSS,
         bofLr.ParamSlices.FactorBstartCol, factorB_ );
 

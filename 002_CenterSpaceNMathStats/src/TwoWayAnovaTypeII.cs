@@ -121,7 +121,7 @@ namespace CenterSpace.NMath.Stats
       ss = ComputeFactorSumsOfSquares( lr.Regression.RegressionMatrix,
         ps.ParamOrder, lr.ParamSlices );
       var factorBSS = new Tuple<Factor, DoubleVector>( factorB_,
-        ss[ps.FactorBregressionSlice] );
+        ss[lr.ParamSlices.FactorBregressionSlice] );
 
       factorBparams_ = MakeFactorParameters( lr.Regression, ss, lr.ParamSlices.FactorBstartCol, factorB_ );
 

@@ -303,12 +303,12 @@ namespace CenterSpace.NMath.Stats
     }
 
     // Sequential sums of squares, one per column, with the blocks entering in the given order
-    // (the interaction after both factors). The result is laid out as GetParameterSlices(order);
+    // (the interaction after both factors). The result is laid out as the columns of
+    // regressionMatrix (slices), so one index serves the regression and its sum of squares;
     // entry 0 is the intercept's sum of squares, n times the squared mean.
     protected DoubleVector ComputeFactorSumsOfSquares( DoubleMatrix regressionMatrix,
       ParameterOrder order, ParameterSlices slices )
     {
-      ParameterSlices outSlices = GetParameterSlices( order );
       List<int> entry = new List<int>( Blocks( order ) );
       if ( entry.Remove( BlockInteraction ) )
       {
@@ -331,12 +331,12 @@ namespace CenterSpace.NMath.Stats
       }
 
       double[] seq = RegressionMath.SequentialSumsOfSquares( X, observations_ );
-      DoubleVector result = new DoubleVector( cols );
+      DoubleVector result = new DoubleVector( regressionMatrix.Cols );
       result[0] = seq[0];
       col = 1;
       foreach ( int block in entry )
       {
-        int start = outSlices.SliceOf( block ).Start;
+        int start = slices.SliceOf( block ).Start;
         for ( int i = 0; i < BlockSize( block ); i++ )
         {
           result[start + i] = seq[col + i];

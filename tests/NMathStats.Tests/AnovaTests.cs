@@ -89,6 +89,22 @@ namespace NMathStats.Tests
     }
 
     [Fact]
+    public void UnbalancedFactorBParametersHaveTheirSequentialSumsOfSquares()
+    {
+      string[] a = { "a1", "a1", "a1", "a1", "a1", "a1", "a2", "a2", "a2", "a2", "a2", "a2" };
+      string[] b = { "b1", "b1", "b1", "b2", "b3", "b3", "b1", "b1", "b2", "b2", "b2", "b3" };
+      DataFrame frame = TwoFactorFrame( a, b, new double[] { 4, 6, 5, 7, 5, 5, 8, 10, 6, 8, 9, 12 } );
+      // Effect-coded columns entered intercept, A, b1, b2: R(b1|A) = 361/276, R(b2|A,b1) = 28227/14444.
+      foreach ( TwoWayAnovaUnbalanced anova in new TwoWayAnovaUnbalanced[] {
+        new TwoWayAnovaTypeI( frame, 0, 1, 2 ), new TwoWayAnovaTypeII( frame, 0, 1, 2 ) } )
+      {
+        AnovaRegressionFactorParam[] p = anova.RegressionFactorParameters;
+        Assert.Equal( 361.0 / 276, p[1].SumOfSquares, 8 );
+        Assert.Equal( 28227.0 / 14444, p[2].SumOfSquares, 8 );
+      }
+    }
+
+    [Fact]
     public void UnbalancedAnovaOnBalancedDataMatchesBalancedAnova()
     {
       DataFrame frame = TwoFactorFrame( BalA, BalB, new double[] { 4, 6, 7, 9, 5, 5, 8, 10, 6, 8, 12, 14 } );
