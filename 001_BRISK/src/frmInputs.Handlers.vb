@@ -374,6 +374,49 @@ Partial Public Class frmInputs
         ExportDataToExcelToolStripMenuItem.PerformClick()
     End Sub
 
+
+    ' Writes the time series shown on Chart3 as CSV, with no Excel: a file a room, the time down the
+    ' first column and an iteration a column, named as the Excel export names its workbooks.
+    Private Sub ExportOutputToCSVToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportOutputToCSVToolStripMenuItem.Click
+        Dim data As Array, tag As String
+        Select Case Chart3.ChartAreas("ChartArea1").AxisY.Title
+            Case "Upper Layer Temperature (C)" : data = mc_ULTemp : tag = "UT"
+            Case "Heat Release Rate (kW)" : data = mc_HRR : tag = "HRR"
+            Case "Lower Layer Temperature (C)" : data = mc_LLTemp : tag = "LT"
+            Case "Layer Height (m)" : data = mc_LayerHeight : tag = "LH"
+            Case "FED gases (-)" : data = mc_FEDgas : tag = "FEDGases"
+            Case "FED thermal (-)" : data = mc_FEDheat : tag = "FEDThermal"
+            Case "Visibility (m)" : data = mc_visi : tag = "Visi"
+            Case "No. Sprinklers Activated" : data = mc_sprnum : tag = "SPR"
+            Case Else
+                MsgBox("Show a time-series plot first.", MsgBoxStyle.Exclamation)
+                Exit Sub
+        End Select
+        If IterationsCompleted < 1 Or OutputInterval = 0 Or IsNothing(data) Then
+            MsgBox("There is no data to export, please run the simulation first.", MsgBoxStyle.Exclamation)
+            Exit Sub
+        End If
+        Try
+            Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+            Dim steps As Integer = Math.Min(Math.Ceiling(SimTime / OutputInterval), data.GetUpperBound(1))
+            For room As Integer = 1 To NumberRooms
+                Using w As New IO.StreamWriter(RiskDataDirectory & "csv_" & tag & "_" & txtBaseName.Text & "_Room " & room & ".csv")
+                    w.WriteLine("time (sec)," & String.Join(",", Enumerable.Range(1, IterationsCompleted)))
+                    For j As Integer = 0 To steps
+                        w.Write(Convert.ToString(OutputInterval * j, inv))
+                        For h As Integer = 0 To IterationsCompleted - 1
+                            w.Write("," & Convert.ToString(data.GetValue(room, j, h), inv))
+                        Next h
+                        w.WriteLine()
+                    Next j
+                End Using
+            Next room
+            MsgBox("Files " & RiskDataDirectory & "csv_" & tag & "_" & txtBaseName.Text & "_Room *.csv saved.", MsgBoxStyle.Information)
+        Catch ex As Exception
+            MsgBox(Err.Description, , "Exception in ExportOutputToCSVToolStripMenuItem_Click")
+        End Try
+    End Sub
+
 #End Region
 
 End Class

@@ -241,7 +241,7 @@ Public Class ConsoleTests
     End Sub
 
     <Fact>
-    Public Sub Export_to_Excel_writes_a_sheet_per_room_and_the_sprinkler_times()
+    Public Sub Export_to_Excel_and_CSV_writes_a_sheet_per_room_and_the_sprinkler_times()
         OnUi(Sub()
                  f.txtBaseName.Text = "t"
                  Dim said = Dialogs(Sub()
@@ -253,6 +253,10 @@ Public Class ConsoleTests
                  Assert.StartsWith("0,10,9,8,7,6", visi(2))
                  Dim srt = File.ReadAllLines(dir & "excel_SRT_t_Sheet1.csv")
                  Assert.StartsWith("1,30,50,10,20,40", srt(2))
+                 ' The CSV export writes the time series on show, with no Excel.
+                 f.ToolStripMenuItem67.PerformClick()
+                 Assert.Single(Dialogs(Sub() f.ExportOutputToCSVToolStripMenuItem.PerformClick()))
+                 Assert.Equal({"time (sec),1,2,3,4,5", "0,10,9,8,7,6", "10,9,8,7,6,5", "20,8,7,6,5,4", "30,7,6,5,4,3"}, File.ReadAllLines(dir & "csv_Visi_t_Room 1.csv"))
                  End Sub)
     End Sub
 
