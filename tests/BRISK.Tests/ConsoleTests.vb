@@ -51,30 +51,7 @@ Public Class ConsoleTests
         ' Hidden, not closed: Mono's MDI window manager goes on sending messages to a disposed child.
         OnUi(Sub() f.Hide())
         Directory.Delete(dir, True)
-        Assert.Empty(uiErrors)
-    End Sub
-
-    ' All the forms live on one thread with a message loop, as in the program, whichever thread
-    ' runs the test. An exception that escapes to that loop fails the test.
-    Private Shared ui As Form
-    Private Shared ReadOnly uiErrors As New List(Of Exception)
-
-    Private Shared Sub OnUi(ByVal act As Action)
-        If ui Is Nothing Then
-            Dim ready As New Threading.ManualResetEvent(False)
-            Dim th As New Threading.Thread(Sub()
-                                               ui = New Form
-                                               Dim h = ui.Handle
-                                               ready.Set()
-                                               AddHandler Application.ThreadException, Sub(o, e) uiErrors.Add(e.Exception)
-                                               Application.Run()
-                                           End Sub)
-            th.SetApartmentState(Threading.ApartmentState.STA)
-            th.IsBackground = True
-            th.Start()
-            ready.WaitOne()
-        End If
-        ui.Invoke(act)
+        Assert.Empty(UiErrors)
     End Sub
 
     ' Runs act, answering each modal box: an InputBox gets the next of answers (its default when

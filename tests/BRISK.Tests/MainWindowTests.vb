@@ -7,7 +7,13 @@ Public Class MainWindowTests
     Implements IDisposable
 
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "brisk_mdi_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
-    Private ReadOnly mdi As MDIFrmMain = Global.BRISK.My.MyProject.Forms.MDIFrmMain
+
+    ' The main window of the UI thread, where each test runs.
+    Private ReadOnly Property mdi As MDIFrmMain
+        Get
+            Return Global.BRISK.My.MyProject.Forms.MDIFrmMain
+        End Get
+    End Property
 
     ' The sample input beside the program's sources.
     Private Shared Function Sample() As String
@@ -21,7 +27,7 @@ Public Class MainWindowTests
     Public Sub New()
         Directory.CreateDirectory(dir)
         RiskDataDirectory = dir
-        mdi.Open_Input_File(Sample(), True)
+        OnUi(Sub() mdi.Open_Input_File(Sample(), True))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -35,86 +41,100 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub Open_Input_File_reads_the_model()
-        Assert.Equal("room_fire.xml", DataFile)
-        Assert.Equal(1, NumberRooms)
-        Assert.Equal(3.0, RoomWidth(1))
-        Assert.Equal(300, SimTime)
-        Assert.Equal("room_fire.xml loaded", mdi.ToolStripStatusLabel3.Text)
+        OnUi(Sub()
+                 Assert.Equal("room_fire.xml", DataFile)
+                 Assert.Equal(1, NumberRooms)
+                 Assert.Equal(3.0, RoomWidth(1))
+                 Assert.Equal(300, SimTime)
+                 Assert.Equal("room_fire.xml loaded", mdi.ToolStripStatusLabel3.Text)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Run_simulates_to_the_end_time_and_reports_progress()
-        Run_Short()
-        Assert.Equal(0, flagstop)
-        Assert.Equal(20.0, tim(stepcount, 1))
-        Assert.True(uppertemp(1, stepcount) > InteriorTemp + 20)
-        Assert.True(layerheight(1, stepcount) < RoomHeight(1))
-        Assert.Equal("Simulation finished", mdi.ToolStripStatusLabel3.Text)
-        Assert.Equal("20 of 20 s", mdi.ToolStripStatusLabel4.Text)
-        Assert.True(runtime > 0)
+        OnUi(Sub()
+                 Run_Short()
+                 Assert.Equal(0, flagstop)
+                 Assert.Equal(20.0, tim(stepcount, 1))
+                 Assert.True(uppertemp(1, stepcount) > InteriorTemp + 20)
+                 Assert.True(layerheight(1, stepcount) < RoomHeight(1))
+                 Assert.Equal("Simulation finished", mdi.ToolStripStatusLabel3.Text)
+                 Assert.Equal("20 of 20 s", mdi.ToolStripStatusLabel4.Text)
+                 Assert.True(runtime > 0)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Text_Report_writes_the_input_and_results_and_shows_them()
-        Run_Short()
-        Dim report = dir & "room_fire.txt"
-        mdi.Show_Report(report)
-        Dim text = File.ReadAllText(report)
-        Assert.Contains("Input Data", text)
-        Assert.Contains("Results from Fire Simulation", text)
-        Dim viewer = mdi.MdiChildren.Last()
-        Assert.Equal("room_fire.txt", viewer.Text)
-        Assert.Equal(text, viewer.Controls(0).Text)
-        viewer.Close()
+        OnUi(Sub()
+                 Run_Short()
+                 Dim report = dir & "room_fire.txt"
+                 mdi.Show_Report(report)
+                 Dim text = File.ReadAllText(report)
+                 Assert.Contains("Input Data", text)
+                 Assert.Contains("Results from Fire Simulation", text)
+                 Dim viewer = mdi.MdiChildren.Last()
+                 Assert.Equal("room_fire.txt", viewer.Text)
+                 Assert.Equal(text, viewer.Controls(0).Text)
+                 viewer.Close()
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Plume_graph_plots_the_run_on_frmPlot()
-        Run_Short()
-        mdi.PlumeFlowToolStripMenuItem.PerformClick()
-        Dim chart = Global.BRISK.My.MyProject.Forms.frmPlot.Chart1
-        Dim points = chart.Series("Room 1").Points
-        Assert.Equal(NumberTimeSteps, points.Count)
-        Assert.Equal(massplumeflow(NumberTimeSteps, 1), points.Last().YValues(0))
-        Assert.Equal("Plume Mass Flow (kg/s)", chart.ChartAreas("ChartArea1").AxisY.Title)
+        OnUi(Sub()
+                 Run_Short()
+                 mdi.PlumeFlowToolStripMenuItem.PerformClick()
+                 Dim chart = Global.BRISK.My.MyProject.Forms.frmPlot.Chart1
+                 Dim points = chart.Series("Room 1").Points
+                 Assert.Equal(NumberTimeSteps, points.Count)
+                 Assert.Equal(massplumeflow(NumberTimeSteps, 1), points.Last().YValues(0))
+                 Assert.Equal("Plume Mass Flow (kg/s)", chart.ChartAreas("ChartArea1").AxisY.Title)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Results_to_Excel_saves_a_sheet_per_room_and_outside()
-        Run_Short()
-        ' With no base model loaded, the workbook is named after the input file.
-        basefile = ""
-        mdi.ExcelToolStripMenuItem.PerformClick()
-        Dim rows = File.ReadAllLines(dir & "room_fire_results_Room 1.csv")
-        Assert.StartsWith("Time (sec),Layer (m),Upper Layer Temp (C)", rows(0))
-        Assert.StartsWith("20,", rows.Last())
-        Assert.True(File.Exists(dir & "room_fire_results_Outside.csv"))
-        Assert.Equal("", basefile)
+        OnUi(Sub()
+                 Run_Short()
+                 ' With no base model loaded, the workbook is named after the input file.
+                 basefile = ""
+                 mdi.ExcelToolStripMenuItem.PerformClick()
+                 Dim rows = File.ReadAllLines(dir & "room_fire_results_Room 1.csv")
+                 Assert.StartsWith("Time (sec),Layer (m),Upper Layer Temp (C)", rows(0))
+                 Assert.StartsWith("20,", rows.Last())
+                 Assert.True(File.Exists(dir & "room_fire_results_Outside.csv"))
+                 Assert.Equal("", basefile)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Output_XML_saves_the_run_under_the_input_name()
-        Run_Short()
-        mdi.OutputXMLToolStripMenuItem.PerformClick()
-        Dim output As New Xml.XmlDocument()
-        output.Load(dir & "room_fire.xml")
-        Assert.Equal("room_fire.xml", output.DocumentElement.GetAttribute("id"))
-        Assert.Equal(1, output.DocumentElement.SelectNodes("room").Count)
+        OnUi(Sub()
+                 Run_Short()
+                 mdi.OutputXMLToolStripMenuItem.PerformClick()
+                 Dim output As New Xml.XmlDocument()
+                 output.Load(dir & "room_fire.xml")
+                 Assert.Equal("room_fire.xml", output.DocumentElement.GetAttribute("id"))
+                 Assert.Equal(1, output.DocumentElement.SelectNodes("room").Count)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub Smokeview_Files_writes_the_smv_and_the_zone_results_it_names()
-        Run_Short()
-        ' A stand-in viewer, so that no dialog reports a missing one.
-        ApplicationPath = dir.TrimEnd(Path.DirectorySeparatorChar)
-        File.Copy("/bin/true", dir & "smokeview.exe")
-        mdi.Save_Smokeview_Files(dir & "room_fire.smv")
-        Dim smv = File.ReadAllLines(dir & "room_fire.smv")
-        Assert.Equal({"ZONE", "room_fire_zone.csv"}, smv.Take(2))
-        Dim zone = File.ReadAllLines(dir & "room_fire_zone.csv")
-        Assert.Equal("TIME,ULT_1,LLT_1,HGT_1,PRS_1,ULOD_1,LLOD_1", zone(0))
-        Assert.Equal(NumberTimeSteps + 3, zone.Length)
-        Assert.StartsWith("20,", zone.Last())
+        OnUi(Sub()
+                 Run_Short()
+                 ' A stand-in viewer, so that no dialog reports a missing one.
+                 ApplicationPath = dir.TrimEnd(Path.DirectorySeparatorChar)
+                 File.Copy("/bin/true", dir & "smokeview.exe")
+                 mdi.Save_Smokeview_Files(dir & "room_fire.smv")
+                 Dim smv = File.ReadAllLines(dir & "room_fire.smv")
+                 Assert.Equal({"ZONE", "room_fire_zone.csv"}, smv.Take(2))
+                 Dim zone = File.ReadAllLines(dir & "room_fire_zone.csv")
+                 Assert.Equal("TIME,ULT_1,LLT_1,HGT_1,PRS_1,ULOD_1,LLOD_1", zone(0))
+                 Assert.Equal(NumberTimeSteps + 3, zone.Length)
+                 Assert.StartsWith("20,", zone.Last())
+                 End Sub)
     End Sub
 
 End Class
