@@ -349,19 +349,15 @@ Partial Public Class frmInputs
 #Region "Export output to Excel"
 
     Private Sub VisibilityToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles VisibilityToolStripMenuItem.Click
-        Chart1.Visible = False
-        Chart2.Visible = False
-        ChkAutosavePdf.Visible = False
-        chkAutosaveXL.Visible = False
-        Chart3.Visible = True
-        Label4.Visible = False
-        Label5.Visible = False
-
-        Chart3.ChartAreas("ChartArea1").AxisY.Title = "Visibility (m)"
-        ExportDataToExcelToolStripMenuItem.PerformClick()
+        export_quantity_to_excel("Visibility (m)")
     End Sub
 
     Private Sub NumberSprinklersActivatedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles NumberSprinklersActivatedToolStripMenuItem.Click
+        export_quantity_to_excel("No. Sprinklers Activated")
+    End Sub
+
+    ' Shows Chart3 for the quantity, as the sibling export items do, and exports it to Excel.
+    Private Sub export_quantity_to_excel(ByVal quantity As String)
         Chart1.Visible = False
         Chart2.Visible = False
         ChkAutosavePdf.Visible = False
@@ -370,7 +366,7 @@ Partial Public Class frmInputs
         Label4.Visible = False
         Label5.Visible = False
 
-        Chart3.ChartAreas("ChartArea1").AxisY.Title = "No. Sprinklers Activated"
+        Chart3.ChartAreas("ChartArea1").AxisY.Title = quantity
         ExportDataToExcelToolStripMenuItem.PerformClick()
     End Sub
 
