@@ -32,8 +32,8 @@ Partial Module MAIN
 
             ' One row per sampled time plus the header row, and 74 columns (0 to 73). It is sized
             ' before ExcelInterval can be doubled; doubling only lowers the sample count, so the
-            ' array stays large enough. The same array is reused for every sheet, and only the
-            ' cells each sheet writes are overwritten.
+            ' array stays large enough. The same array is reused for every sheet and cleared
+            ' before each room, so a room's sheet holds only the cells that room writes.
             Dim excelresults(NumberTimeSteps * Timestep / ExcelInterval + 1, 73)
 
 
@@ -51,6 +51,7 @@ Partial Module MAIN
             formatstr = "0.000E+00"
 
             For room = 1 To NumberRooms
+                Array.Clear(excelresults, 0, excelresults.Length)
 
                 'write table header
                 excelresults(0, 0) = "Time (sec)"

@@ -406,11 +406,12 @@ Partial Public Class frmInputs
     End Function
 
     ' The t-squared coefficient (kW/s2) that fits the fire room's heat release by least squares, from
-    ' time 0 to the first step of its peak.
+    ' time 0 to the first step of its peak; a later step that only equals the peak within rounding
+    ' (a fire held by a sprinkler) doesn't move it.
     Private Shared Function Fitted_Alpha() As Double
         Dim peak As Integer = 1, qt2 As Double = 0, t4 As Double = 0
         For i As Integer = 1 To stepcount
-            If HeatRelease(fireroom, i, 2) > HeatRelease(fireroom, peak, 2) Then peak = i
+            If HeatRelease(fireroom, i, 2) > HeatRelease(fireroom, peak, 2) * (1 + 0.000000001) Then peak = i
         Next
         For i As Integer = 1 To peak
             qt2 += HeatRelease(fireroom, i, 2) * tim(i, 1) ^ 2

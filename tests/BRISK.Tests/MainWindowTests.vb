@@ -139,6 +139,26 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub Results_to_Excel_gives_each_room_only_its_own_values()
+        OnUi(Sub()
+                 mdi.Open_Input_File(Sample().Replace("room_fire.xml", "two_rooms.xml"), True)
+                 Run_Short()
+                 basefile = ""
+                 mdi.ExcelToolStripMenuItem.PerformClick()
+                 Dim room1 = File.ReadAllLines(dir & "two_rooms_results_Room 1.csv").Last().Split(","c)
+                 Dim room2 = File.ReadAllLines(dir & "two_rooms_results_Room 2.csv").Select(Function(r) r.Split(","c)).ToList()
+                 ' Columns 43 to 48 and 54 to 73 are written for the fire room (room 1) alone.
+                 Dim fireOnly = Enumerable.Range(43, 31).Where(Function(c) c < 49 Or c > 53).ToList()
+                 Assert.True(fireOnly.All(Function(c) room1(c) <> ""))
+                 For Each row In room2.Skip(1)
+                     Assert.True(fireOnly.All(Function(c) row(c) = ""), String.Join(",", row))
+                 Next
+                 Assert.Equal(Format(uppertemp(2, stepcount) - 273, "0.000E+00"), room2.Last()(2))
+                 Assert.NotEqual(room1(2), room2.Last()(2))
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Output_XML_keeps_an_input_in_the_risk_data_folder_and_saves_the_run_beside_it()
         OnUi(Sub()
                  File.Copy(Sample(), dir & "room_fire.xml")

@@ -145,6 +145,19 @@ Public Class RunDriverTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub Fitted_alpha_stops_at_the_peak_that_a_sprinkler_holds()
+        ' 0.18 t^2 up to a sprinkler at 44 s, then held to 240 s, rising only by rounding.
+        fireroom = 1 : stepcount = 241
+        ReDim tim(stepcount, 1), HeatRelease(1, stepcount, 2)
+        For i = 1 To stepcount
+            tim(i, 1) = i - 1
+            HeatRelease(1, i, 2) = 0.18 * Math.Min(i - 1, 44) ^ 2 + Math.Max(0, i - 45) * 0.0000000000001
+        Next
+        Dim fit = GetType(frmInputs).GetMethod("Fitted_Alpha", BindingFlags.NonPublic Or BindingFlags.Static)
+        Assert.Equal(0.18, CDbl(fit.Invoke(Nothing, Nothing)), 6)
+    End Sub
+
     ' The samples of distribution d of the given group, in iteration order.
     Private Function Samples(ByVal group As String, ByVal d As oDistribution) As Double()
         Dim scalars As New Dictionary(Of String, Double()) From {{"Interior Temperature", f.mc_InteriorTemp},
