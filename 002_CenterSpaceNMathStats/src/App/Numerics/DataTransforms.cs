@@ -36,7 +36,7 @@ namespace App.Numerics {
       // have all been summed.
       for (int c = 0; c < x.Cols; c++) {
         for (int r = 0; r < x.Rows; r++) {
-          if (!double.IsNaN(x[r, c])) {
+          if (!double.IsNaN(x[r, c]) && sDev[c] != 0) {
             x[r, c] /= sDev[c];
           }
         }
