@@ -488,9 +488,14 @@ namespace CenterSpace.NMath.Stats
     /// <returns> a new copy of the current class instance</returns>
     public override object Clone()
     {
-        // MemberwiseClone copies only this object's fields, so the copy shares SortedList's
-        // internal arrays with the source; adding to one may show up in the other.
-        return MemberwiseClone();
+        // The entries are copied into a new instance, so the copy and the source do not share
+        // storage; the keys and values themselves are not cloned.
+        Dictionary copy = new Dictionary();
+        foreach (DictionaryEntry entry in this)
+        {
+            copy.Add(entry.Key, entry.Value);
+        }
+        return copy;
     }
   }
 }
