@@ -105,6 +105,14 @@ namespace CenterSpace.NMath.Stats
 
         // maximum number of iterations
         protected int max_;
+
+        // Removal costs per point, kept between transfer passes
+        [NonSerialized]
+        private DoubleVector di2_;
+
+        // Live stamps per cluster, kept between optimal-transfer passes
+        [NonSerialized]
+        private int[] live_;
         #endregion
 
         #region Serialization Support
@@ -566,6 +574,8 @@ namespace CenterSpace.NMath.Stats
             }
 
 
+            di2_ = new DoubleVector( data_.Rows );
+            live_ = new int[finalCenters_.Rows];
             int interation = 0;
 
             // Main Loop
@@ -622,8 +632,8 @@ namespace CenterSpace.NMath.Stats
         {
             int clusteri, clusterj, k;
             double dj2, dij, ej2;
-            DoubleVector di2 = new DoubleVector( data_.Rows );
-            int[] live = new int[finalCenters_.Rows];
+            DoubleVector di2 = di2_;
+            int[] live = live_;
             for( int j = 0; j < finalCenters_.Rows; ++j )
             {
                 if( move[j] )
@@ -658,10 +668,9 @@ namespace CenterSpace.NMath.Stats
 
                     for( int j = 0; j < finalCenters_.Rows; ++j )
                     {
-                        // This test depends only on clusteri and clusterj, not on j, so every
-                        // candidate j is scanned whenever either of the point's two current
-                        // clusters has a live stamp beyond i.
-                        if( live[clusteri] > i || live[clusterj] > i  )
+                        // A candidate j is scanned whenever either the point's own cluster or
+                        // the candidate cluster has a live stamp beyond i.
+                        if( live[clusteri] > i || live[j] > i  )
                         {
                             // live[j] > i.  true cluster j was updated in the 
                             // most recent cycle.
@@ -706,7 +715,9 @@ namespace CenterSpace.NMath.Stats
                         // this pass and, after the post-loop subtraction of N, up to point i of
                         // the next pass.
                         live[clusteri] = live[clusterj] = data_.Rows + i;
-                        changed[clusteri] = changed[clusterj] = i;
+                        // changed counts steps from 1, as n1c does in the quick-transfer pass, so
+                        // that pass recomputes di2 for this point, which now sits in clusterj.
+                        changed[clusteri] = changed[clusterj] = i + 1;
 
                         double ni = sizes_[clusteri];
                         double nir = ni - 1;
@@ -758,7 +769,7 @@ namespace CenterSpace.NMath.Stats
         {
             int clusteri, clusterj;
             double dj2, ej2;
-            DoubleVector di2 = new DoubleVector( data_.Rows );
+            DoubleVector di2 = di2_;
             double nir, ni, nj, njr;
             int n1i = 0;
             int n1c = 0;
