@@ -574,7 +574,8 @@ namespace CenterSpace.NMath.Stats
       {
         if ( hasIntercept )
         {
-          return new DoubleVector(A.Rows, parameters[0]);
+          return new DoubleVector(A.Rows,
+            Math.Exp(parameters[0])/(1.0+Math.Exp(parameters[0])));
         }
         else
         {
@@ -645,7 +646,7 @@ namespace CenterSpace.NMath.Stats
       {
         if ( hasIntercept )
         {
-          return parameters[0];
+          return Math.Exp(parameters[0])/(1.0+Math.Exp(parameters[0]));
         }
         else
         {
