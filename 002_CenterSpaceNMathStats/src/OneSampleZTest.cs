@@ -741,7 +741,7 @@ namespace CenterSpace.NMath.Stats
           throw new InvalidArgumentException("Unrecognized Hypothesis Testing Type");
       }
       sb.Append("P value:       " + P.ToString() + nl);
-      sb.Append((Reject ? "Reject H0: mu = " : "Accept H0: mu = ") + "Conclusion:    " + alpha_.ToString() + nl);
+      sb.Append("Conclusion:    " + (Reject ? "Reject H0: mu = " : "Accept H0: mu = ") + mu0_.ToString() + nl);
       sb.Append((1.0 - alpha_).ToString() + " Confidence Interval:  ("
         + LowerConfidenceLimit.ToString() + ", "
         + UpperConfidenceLimit.ToString() + nl);
