@@ -69,10 +69,14 @@ namespace CenterSpace.NMath.Stats
                 return;
             }
 
-            // The grand mean here is the unweighted average of the group means. It matches the
-            // pooled mean only when every group has the same size. For example, means of 1 and 4
-            // with sizes 1 and 3 give 2.5 here, against a pooled mean of 3.25.
-            grandMean_ = NMathFunctions.Sum( groupMeans_ ) / numGroups;
+            // The grand mean here is the average of the group means weighted by group size, which
+            // equals the pooled mean. For example, means of 1 and 4 with sizes 1 and 3 give 3.25.
+            grandMean_ = 0.0;
+            for ( int i = 0; i < numGroups; i++ )
+            {
+                grandMean_ += groupSizes_[i] * groupMeans_[i];
+            }
+            grandMean_ /= total;
 
             anovaTable_[anovaTable_.IndexOfKey( OneWayAnovaTable.BetweenGroupsRowKey ),
                 anovaTable_.IndexOfColumn( OneWayAnovaTable.DegressOfFreedomColName )] =
@@ -489,7 +493,7 @@ namespace CenterSpace.NMath.Stats
                     anovaTable_.DegreesOfFreedomWithin;
 
             // The total sum of squares is built as between plus within, not from the raw data. In
-            // the summary constructor it therefore follows from the unweighted grand mean.
+            // the summary constructor it therefore follows from the size-weighted grand mean.
             anovaTable_[anovaTable_.IndexOfKey( OneWayAnovaTable.TotalRowKey ),
                 anovaTable_.IndexOfColumn( OneWayAnovaTable.SumOfSquaresColName )] =
                 anovaTable_.SumOfSquaresBetween + anovaTable_.SumOfSquaresWithin;
