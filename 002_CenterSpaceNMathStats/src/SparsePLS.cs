@@ -214,6 +214,7 @@ namespace CenterSpace.NMath.Stats
          }
 
          Iterations = new List<int>();
+         coefficients_ = null;
          IterateCalc();
       }
 
