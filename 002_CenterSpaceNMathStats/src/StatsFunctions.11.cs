@@ -823,7 +823,7 @@ namespace CenterSpace.NMath.Stats
 
                         for( j = i + 1; j < ind.Length; j++ )
                         {
-                            if( val != (IComparable)data[ind[j]] ) break;
+                            if( Comparer.Default.Compare( val, data[ind[j]] ) != 0 ) break;
                             ranks[ind[j]] = ranks[ind[i]];
                         }
                     }
