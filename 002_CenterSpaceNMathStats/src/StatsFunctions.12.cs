@@ -332,7 +332,7 @@ namespace CenterSpace.NMath.Stats
           // The candidate is farther from every center than the two closest centers are from each
           // other. Of that pair, it replaces the center nearer to the candidate, which widens the
           // smallest gap.
-          if ( rowDistances[maxPointsIndex] < rowDistances[secondMaxPointsIndex] )
+          if ( rowDistances[maxPointsIndex] > rowDistances[secondMaxPointsIndex] )
           {
             initialCenterIDs[secondMaxPointsIndex] = i;
             stale[secondMaxPointsIndex] = true;
