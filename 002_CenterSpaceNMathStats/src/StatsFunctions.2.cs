@@ -462,7 +462,7 @@ public partial class StatsFunctions : NMathFunctions
         DFIntColumn sumColumn = (DFIntColumn)sum;
 
         for (int i = 0; i < dataColumn.Count; ++i) 
-          if ( !sumColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
+          if ( !dataColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
             s += sumColumn[i];
       }
       else
@@ -558,7 +558,7 @@ public partial class StatsFunctions : NMathFunctions
         DFNumericColumn sumColumn = (DFNumericColumn)sum;
 
         for (int i = 0; i < dataColumn.Count; ++i) 
-          if ( !sumColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
+          if ( !dataColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
             s += sumColumn[i];
       }
       else if (sum is DFIntColumn)
@@ -566,7 +566,7 @@ public partial class StatsFunctions : NMathFunctions
         DFIntColumn sumColumn = (DFIntColumn)sum;
 
         for (int i = 0; i < dataColumn.Count; ++i) 
-          if ( !sumColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
+          if ( !dataColumn.IsMissing( i ) && function.Invoke( dataColumn[i] ) ) 
             s += sumColumn[i];
       }
       else
