@@ -1346,9 +1346,9 @@ namespace CenterSpace.NMath.Stats
             double sum = 0.0;
             for ( int i = 0; i < data.Length; i++ )
             {
-                // Both operands are int, so the product is computed in int before it is added to
-                // the double total.
-                prod += data[ i ] * weights[ i ];
+                // Both operands are int, so the data element is widened to double before
+                // multiplying.
+                prod += (double) data[ i ] * weights[ i ];
                 sum += weights[ i ];
             }
             return prod / sum;
@@ -1449,9 +1449,9 @@ namespace CenterSpace.NMath.Stats
                         DFIntColumn wcol = (DFIntColumn) weights;
                         for ( int i = 0; i < col.Count; i++ )
                         {
-                            // Both entries are int, so their product is computed in int before
-                            // accumulating.
-                            prod +=col[i] * wcol[i];
+                            // Both entries are int, so the data entry is widened to double
+                            // before multiplying.
+                            prod +=(double) col[i] * wcol[i];
                             sum += wcol[i];
                         }
                     }
