@@ -372,20 +372,17 @@ namespace CenterSpace.NMath.Stats
                j++;
             } while (cumulativeWeight <= halfWeight);
 
-            if (j < indexedWeights.Length)
+            // Handles a running total that lands exactly on half the weight, as when the
+            // weights are evenly split. The result is then the midpoint of two neighbouring
+            // sorted values. With the example above, 3 - 1 == 2, so the result is 0.5 * (3 + 2)
+            // = 2.5.
+            if (cumulativeWeight - indexedWeights[j - 1].Item2 == halfWeight)
             {
-               // Handles a running total that lands exactly on half the weight, as when the
-               // weights are evenly split. The result is then the midpoint of two neighbouring
-               // sorted values. With the example above, 3 - 1 == 2, so the result is 0.5 * (3 + 2)
-               // = 2.5.
-               if (cumulativeWeight - indexedWeights[j].Item2 == halfWeight)
-               {
-                  return 0.5 * (indexedWeights[j - 1].Item1 + indexedWeights[j - 2].Item1);
-               }
+               return 0.5 * (indexedWeights[j - 1].Item1 + indexedWeights[j - 2].Item1);
             }
 
-            // Example: data {1,2,3} with weights {1,1,2} has a total of 4 and a half of 2. No
-            // single weight exceeds 2, so the walk stops at j = 3 and returns 3.
+            // Example: data {1,2,3} with weights {1,2,2} has a total of 5 and a half of 2.5. No
+            // single weight exceeds 2.5, so the walk stops at j = 2 and returns 2.
             return indexedWeights[j - 1].Item1;
          }
          else
@@ -456,14 +453,11 @@ namespace CenterSpace.NMath.Stats
                j++;
             } while (cumulativeWeight <= halfWeight);
 
-            if (j < indexedWeights.Length)
+            // A running total that meets half the weight exactly means the median lies between
+            // two neighbouring sorted values, so their midpoint is returned.
+            if (cumulativeWeight - indexedWeights[j - 1].Item2 == halfWeight)
             {
-               // A running total that meets half the weight exactly means the median lies between
-               // two neighbouring sorted values, so their midpoint is returned.
-               if (cumulativeWeight - indexedWeights[j].Item2 == halfWeight)
-               {
-                  return 0.5 * (indexedWeights[j - 1].Item1 + indexedWeights[j - 2].Item1);
-               }
+               return 0.5 * (indexedWeights[j - 1].Item1 + indexedWeights[j - 2].Item1);
             }
 
             return indexedWeights[j - 1].Item1;
