@@ -1033,9 +1033,9 @@ namespace CenterSpace.NMath.Stats
 		/// </remarks>
 		public static double PercentileRank( DoubleVector data, double val )
 		{
-			// A single-element vector passes both range checks only when val equals that element,
-			// and then the brackets and the divisor below both fall outside what the method
-			// expects, so inputs of length one take the edge path.
+			// A single-element vector passes both range checks only when val equals that element.
+			// The bracket search then returns inf and sup both 0, and the divisor below is zero,
+			// so the result for inputs of length one is NaN.
 			DoubleVector v = Sort( data );
 			if ( val < v[ 0 ] ) return 0; else if ( val > v[ v.Length - 1 ] ) return 1;
 			int[] tmp = FindBracketIndices( v, 0, v.Length - 1, val );
@@ -1055,7 +1055,7 @@ namespace CenterSpace.NMath.Stats
 		/// </summary>
 		private static int[] FindBracketIndices( DoubleVector v, int inf, int sup, double val )
 		{
-			if ( sup == inf + 1 ) return new int[] { inf, sup };
+			if ( sup <= inf + 1 ) return new int[] { inf, sup };
 			int piv = ( inf + sup ) / 2;
 			// Going left when val equals the pivot makes the search settle on the lowest position
 			// of a repeated value. For sorted [1, 2, 2, 2, 5] and val 2, the brackets end as inf
@@ -1098,7 +1098,7 @@ namespace CenterSpace.NMath.Stats
 		{
 			// The recursion always keeps inf < sup and halves the gap, so it stops with the two
 			// indices adjacent after about log2(Length) calls.
-			if (sup == inf + 1) return new int[] { inf, sup };
+			if (sup <= inf + 1) return new int[] { inf, sup };
 			int piv = (inf + sup) / 2;
 			if (val <= v[piv])
 				return FindBracketIndices(v, inf, piv, val);
@@ -1140,7 +1140,7 @@ namespace CenterSpace.NMath.Stats
 		}
 		private static int[] FindBracketIndices(int[] v, int inf, int sup, double val)
 		{
-			if (sup == inf + 1) return new int[] { inf, sup };
+			if (sup <= inf + 1) return new int[] { inf, sup };
 			int piv = (inf + sup) / 2;
 			if (val <= v[piv])
 				return FindBracketIndices(v, inf, piv, val);
@@ -1215,14 +1215,14 @@ namespace CenterSpace.NMath.Stats
 		}
 		private static int[] FindBracketIndices( DFNumericColumn v, int inf, int sup, double val )
 		{
-			if ( sup == inf + 1 ) return new int[] { inf, sup };
+			if ( sup <= inf + 1 ) return new int[] { inf, sup };
 			int piv = ( inf + sup ) / 2;
 			if ( val <= v[ piv ] ) return FindBracketIndices( v, inf, piv, val ); else
 				return FindBracketIndices( v, piv, sup, val );
 		}
 		private static int[] FindBracketIndices( DFIntColumn v, int inf, int sup, double val )
 		{
-			if ( sup == inf + 1 ) return new int[] { inf, sup };
+			if ( sup <= inf + 1 ) return new int[] { inf, sup };
 			int piv = ( inf + sup ) / 2;
 			if ( val <= v[ piv ] ) return FindBracketIndices( v, inf, piv, val ); else
 				return FindBracketIndices( v, piv, sup, val );
