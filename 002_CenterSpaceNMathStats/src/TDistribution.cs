@@ -100,9 +100,8 @@ namespace CenterSpace.NMath.Stats
 				}
 				else if (degreesOfFreedom_ > 1)
 				{
-					// This branch covers 1 < df <= 2 and returns df itself rather than NaN or
-					// infinity.
-					return degreesOfFreedom_;
+					// This branch covers 1 < df <= 2, where the variance is infinite.
+					return Double.PositiveInfinity;
 				}
 				return Double.NaN;
 			}
