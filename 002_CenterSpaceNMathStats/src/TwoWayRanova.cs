@@ -91,9 +91,9 @@ namespace CenterSpace.NMath.Stats
           // Subject sums of squares follow the intercept, at indices 1..numSubjectDummyVars_.
           int sos = 1;
           int subjParamIdx = 0;
-          // B levels are walked from last to first, and each level gives count-1 subject
+          // B levels are walked from first to last, and each level gives count-1 subject
           // parameters.
-          for ( int i = factorB_.NumberOfLevels - 1; i >= 0; i-- )
+          for ( int i = 0; i < factorB_.NumberOfLevels; i++ )
           {
             subject = factorB_.Levels[i];
             for ( int j = 0; j < nonRepeatedSubjectCounts_[i] - 1; j++ )
