@@ -37,6 +37,13 @@ namespace NMathStats.Tests
       Assert.Equal( 8, anova.GetGroupMean( "c" ), 10 );
       Assert.Equal( 27, ( (OneWayAnovaTable)table.Clone() ).FStatistic, 10 );
       Assert.Throws<InvalidArgumentException>( () => anova.GetGroupMean( "d" ) );
+
+      // From group summaries of unequal size, {1} and {3, 4, 5}: the grand mean is the pooled
+      // 3.25, so SSB = 1 * 2.25^2 + 3 * 0.75^2 = 6.75 and F = 6.75 / (2 / 2).
+      OneWayAnovaTable summary = new OneWayAnova( new DoubleVector( 1.0, 4.0 ), new DoubleVector( 0.0, 2.0 ),
+        new[] { 1, 3 } ).AnovaTable;
+      Assert.Equal( 6.75, summary.SumOfSquaresBetween, 10 );
+      Assert.Equal( 6.75, summary.FStatistic, 10 );
     }
 
     private static readonly string[] BalA = { "a1", "a1", "a1", "a1", "a1", "a1", "a2", "a2", "a2", "a2", "a2", "a2" };

@@ -75,6 +75,12 @@ namespace NMathStats.Tests
       Assert.Equal( 10.5, km.FinalCenters[1, 1], 10 );
       Assert.Equal( 4.0 / 3, km.WithinSumOfSquares[0], 10 );
       Assert.Equal( 0.5, km.WithinSumOfSquares[1], 10 );
+
+      // Three groups on a line, seeded at 0, 2 and 10: 10, 11 and 12 start with the far group and
+      // reach their own only after several passes.
+      DoubleMatrix line = Matrix( new double[,] { { 10 }, { 0 }, { 20 }, { 1 }, { 11 }, { 21 }, { 2 }, { 12 }, { 22 } } );
+      ClusterSet three = new KMeansClustering( line ).Cluster( Matrix( new double[,] { { 0 }, { 2 }, { 10 } } ) );
+      Assert.Equal( new[] { 1, 0, 2, 0, 1, 2, 0, 1, 2 }, three.Clusters );
     }
 
     [Fact]

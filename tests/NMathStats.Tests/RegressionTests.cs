@@ -77,6 +77,10 @@ namespace NMathStats.Tests
       Assert.Equal( 0.594084, lr.Parameters[1], 5 );
       Assert.Equal( 0.432242, lr.ParameterEstimates[1].StandardError, 5 );
       Assert.Equal( 0.594084 / 0.432242, lr.ParameterEstimates[1].Statistic, 4 );
+      // An intercept-only model predicts the inverse logit of its intercept: 1 / (1 + e^-2).
+      DoubleVector p = LogisticRegression<NewtonRaphsonParameterCalc>.PredictedProbabilities( new DoubleMatrix( 2, 0 ),
+        new DoubleVector( 2.0 ) );
+      Assert.Equal( 0.880797078, p[1], 8 );
     }
 
     [Fact]

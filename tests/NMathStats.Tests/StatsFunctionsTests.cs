@@ -24,6 +24,8 @@ namespace NMathStats.Tests
       double[] copy = (double[])X.Clone();
       Assert.Equal(7.6, StatsFunctions.Percentile(copy, 0.9), 12);
       Assert.Equal(4.5, StatsFunctions.Percentile(copy, 0.5), 12);
+      // One value has no spread to rank in: 0/0, returned without endless recursion.
+      Assert.True(double.IsNaN(StatsFunctions.PercentileRank(new double[] { 3 }, 3)));
       // The program reads its sorted array again after asking for percentiles.
       Assert.Equal(X, copy);
     }
@@ -35,6 +37,9 @@ namespace NMathStats.Tests
       Assert.Equal(26.0, StatsFunctions.SumIf(X, x => x > 4), 12);
       double[] weights = { 1, 1, 1, 1, 1, 1, 1, 10 };
       Assert.Equal(13.0, StatsFunctions.SumIf(X, x => x < 5, weights), 12);
+      // Half of the weight 6 is reached just before the last value, so the median lies midway
+      // between 3 and 4.
+      Assert.Equal(3.5, StatsFunctions.WeightedMedian(new double[] { 4, 1, 3, 2 }, new double[] { 3, 1, 1, 1 }), 12);
     }
 
     [Fact]
