@@ -381,7 +381,7 @@ namespace CenterSpace.NMath.Stats
 
       // A leading column of ones already serves as the intercept. In that case hasIntercept_ is
       // true even when addIntercept is false, and the private overload adds no second ones column.
-      bool addInterceptColumn = RegressionBase.FirstColumnIsAllOnes(A);
+      bool firstColumnIsAllOnes = RegressionBase.FirstColumnIsAllOnes(A);
       int regressionMatrixCols = A.Cols;
       if ( addIntercept )
       {
@@ -390,7 +390,7 @@ namespace CenterSpace.NMath.Stats
       }
       else
       {
-        hasIntercept_ = addInterceptColumn;
+        hasIntercept_ = firstColumnIsAllOnes;
       }
 
       // The buffers are replaced here with sizes that fit A exactly. The private overload then
@@ -399,7 +399,7 @@ namespace CenterSpace.NMath.Stats
         new DoubleMatrix(A.Rows, regressionMatrixCols);
       observationData_ = new DoubleVector(A.Rows);
 
-      SetRegressionData(A, addInterceptColumn, obs);
+      SetRegressionData(A, firstColumnIsAllOnes, obs);
     }
 
     /// <summary>

@@ -195,22 +195,22 @@ namespace CenterSpace.NMath.Stats
          xCenters_ = meansAndSDevs.Item1;
          xScales_ = meansAndSDevs.Item2;
          // Array.IndexOf returns the index of the first zero standard deviation, or -1 if there is
-         // none. Despite the name, this is a column index, not a count.
-         int numZeros = Array.IndexOf(xScales_.DataBlock.Data, 0.0);
-         if (numZeros >= 0)
+         // none.
+         int zeroColumn = Array.IndexOf(xScales_.DataBlock.Data, 0.0);
+         if (zeroColumn >= 0)
          {
             // A zero deviation would make the scaling divide by zero, so a constant column is
             // rejected.
-            throw new NMathException(string.Format("X-matrix sparse PLS routine: X-matrix is constant in column {0}", numZeros));
+            throw new NMathException(string.Format("X-matrix sparse PLS routine: X-matrix is constant in column {0}", zeroColumn));
          }
 
          meansAndSDevs = DataTransforms.StandardizeColumns(centeredScaledY_);
          yCenters_ = meansAndSDevs.Item1;
          yScales_ = meansAndSDevs.Item2;
-         numZeros = Array.IndexOf(yScales_.DataBlock.Data, 0.0);
-         if (numZeros >= 0)
+         zeroColumn = Array.IndexOf(yScales_.DataBlock.Data, 0.0);
+         if (zeroColumn >= 0)
          {
-            throw new NMathException(string.Format("Y-matrix sparse PLS routine: Y-matrix is constant in column {0}", numZeros));
+            throw new NMathException(string.Format("Y-matrix sparse PLS routine: Y-matrix is constant in column {0}", zeroColumn));
          }
 
          Iterations = new List<int>();

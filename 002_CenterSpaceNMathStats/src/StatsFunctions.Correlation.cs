@@ -183,7 +183,7 @@ namespace CenterSpace.NMath.Stats
           // inner cause.
           throw new DataConversionException(
             "The data column is not parsable as double.",
-            statsFunctionsType,
+            DoubleType,
             e );
         }
       }
@@ -628,7 +628,7 @@ namespace CenterSpace.NMath.Stats
             // type for any unparsable column.
             throw new DataConversionException(
               "The data column is not parsable as double.",
-              statsFunctionsType,
+              DoubleType,
               e );
           }
         }
@@ -715,7 +715,7 @@ namespace CenterSpace.NMath.Stats
           {
             throw new DataConversionException(
               "The data column is not parsable as double.",
-              statsFunctionsType,
+              DoubleType,
               e );
           }
         }
@@ -802,7 +802,7 @@ namespace CenterSpace.NMath.Stats
         {
           throw new DataConversionException(
             "The data column is not parsable as double.",
-            statsFunctionsType,
+            DoubleType,
             e );
         }
       }

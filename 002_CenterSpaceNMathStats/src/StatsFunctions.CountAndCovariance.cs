@@ -151,7 +151,7 @@ namespace CenterSpace.NMath.Stats
                     catch (FormatException exception)
                     {
                         throw new DataConversionException(
-                            S._data2_must_be_convertible_to_a_double_, statsFunctionsType, exception);
+                            S._data2_must_be_convertible_to_a_double_, DoubleType, exception);
                     }
                 }
             }
@@ -230,7 +230,7 @@ namespace CenterSpace.NMath.Stats
                     catch (FormatException exception2)
                     {
                         throw new DataConversionException(
-                            S._data2_must_be_convertible_to_a_double_, statsFunctionsType, exception2);
+                            S._data2_must_be_convertible_to_a_double_, DoubleType, exception2);
                     }
                 }
             }
@@ -314,7 +314,7 @@ namespace CenterSpace.NMath.Stats
                 catch (FormatException exception3)
                 {
                     throw new DataConversionException(
-                        S._data2_must_be_convertible_to_a_double_, statsFunctionsType, exception3);
+                        S._data2_must_be_convertible_to_a_double_, DoubleType, exception3);
                 }
             }
             double val = sigmaXY / num2;
@@ -1096,7 +1096,7 @@ namespace CenterSpace.NMath.Stats
                     catch (FormatException e)
                     {
                         throw new DataConversionException(
-                            S._data2_must_be_convertible_to_a_double_, statsFunctionsType, e);
+                            S._data2_must_be_convertible_to_a_double_, DoubleType, e);
                     }
                 }
             }
@@ -1168,7 +1168,7 @@ namespace CenterSpace.NMath.Stats
                     catch (FormatException e)
                     {
                         throw new DataConversionException(
-                            S._data2_must_be_convertible_to_a_double_, statsFunctionsType, e);
+                            S._data2_must_be_convertible_to_a_double_, DoubleType, e);
                     }
                 }
             }
@@ -1239,7 +1239,7 @@ namespace CenterSpace.NMath.Stats
                 catch (FormatException e)
                 {
                     throw new DataConversionException(
-                        S._data2_must_be_convertible_to_a_double_, statsFunctionsType, e);
+                        S._data2_must_be_convertible_to_a_double_, DoubleType, e);
                 }
             }
         }

@@ -157,7 +157,7 @@ namespace CenterSpace.NMath.Stats
           {
             throw new DataConversionException(
                 StringResources.DataTypeMustBeNumeric +
-                " : calculating covariance", statsFunctionsType, fe );
+                " : calculating covariance", DoubleType, fe );
           }
         }
       }
@@ -220,7 +220,7 @@ namespace CenterSpace.NMath.Stats
           catch( FormatException fe )
           {
             throw new DataConversionException( StringResources.DataTypeMustBeNumeric +
-                " : calculating covariance", statsFunctionsType, fe );
+                " : calculating covariance", DoubleType, fe );
           }
         }
       }
@@ -284,7 +284,7 @@ namespace CenterSpace.NMath.Stats
         catch( FormatException fe )
         {
           throw new DataConversionException( StringResources.DataTypeMustBeNumeric +
-              " : calculating covariance", statsFunctionsType, fe );
+              " : calculating covariance", DoubleType, fe );
         }
       }
 
@@ -1169,7 +1169,7 @@ namespace CenterSpace.NMath.Stats
       {
         throw new DataConversionException(
             StringResources.DataTypeMustBeNumeric + " : calculating decile",
-            statsFunctionsType, fe );
+            DoubleType, fe );
       }
       return Decile( unitData, decile );
     }
@@ -1422,7 +1422,7 @@ namespace CenterSpace.NMath.Stats
         {
           throw new DataConversionException(
               StringResources.DataTypeMustBeNumeric +
-              " : calculating Durbin-Watson", statsFunctionsType, fe );
+              " : calculating Durbin-Watson", DoubleType, fe );
         }
       }
 
@@ -1628,7 +1628,7 @@ namespace CenterSpace.NMath.Stats
         } catch( FormatException fe )
         {
           throw new DataConversionException( StringResources.DataTypeMustBeNumeric +
-              " : calculating Durbin-Watson", statsFunctionsType, fe );
+              " : calculating Durbin-Watson", DoubleType, fe );
         }
       }
 

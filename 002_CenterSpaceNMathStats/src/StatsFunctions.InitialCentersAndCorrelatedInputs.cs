@@ -246,7 +246,7 @@ namespace CenterSpace.NMath.Stats
         {
           throw new DataConversionException(
             Resources.ConvertToNumericError,
-            statsFunctionsType,
+            DoubleType,
             ex );
         }
       }

@@ -462,7 +462,7 @@ namespace CenterSpace.NMath.Stats
 	      throw new DataConversionException( 
 		                   "data is not a numeric column type " + 
 				   "and cannot be converted to type double.",
-		                   statsFunctionsType, e );
+		                   DoubleType, e );
 	    }
 	    return InterquartileRange( tmp_data );
       }
@@ -950,7 +950,7 @@ namespace CenterSpace.NMath.Stats
 	  throw new DataConversionException( 
 		                "data is not a numeric column type " + 
 				"and cannot be converted to type double.",
-		                statsFunctionsType, e );
+		                DoubleType, e );
 	}
       }
       double biased_variance;
@@ -1248,7 +1248,7 @@ namespace CenterSpace.NMath.Stats
 	  throw new DataConversionException( 
 		                "data is not a numeric column type " + 
 				"and cannot be converted to type double.",
-		                statsFunctionsType, e );
+		                DoubleType, e );
 	}
       }
       double d_n;
@@ -1405,7 +1405,7 @@ namespace CenterSpace.NMath.Stats
 	  throw new DataConversionException( 
 		                "data is not a numeric column type " + 
 				"and cannot be converted to type double.",
-		                statsFunctionsType, e );
+		                DoubleType, e );
 	}
       }
       return maxIndex;
@@ -1547,7 +1547,7 @@ namespace CenterSpace.NMath.Stats
 	  throw new DataConversionException( 
 		                "data is not a numeric column type " + 
 				"and cannot be converted to type double.",
-		                statsFunctionsType, e );
+		                DoubleType, e );
 	}
       }
 
@@ -1693,7 +1693,7 @@ namespace CenterSpace.NMath.Stats
 	  throw new DataConversionException( 
 		                "data is not a numeric column type " + 
 				"and cannot be converted to type double.",
-		                statsFunctionsType, e );
+		                DoubleType, e );
 	}
       }
       return maxVal;

@@ -157,7 +157,7 @@ namespace CenterSpace.NMath.Stats
                     // data-conversion error naming this operation, with the original exception
                     // kept as the inner one.
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeMaxOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeMaxOnColumn, DoubleType, e );
                 }
             }
             // The result is NaN when every entry is missing.
@@ -285,7 +285,7 @@ namespace CenterSpace.NMath.Stats
                         // The conversion failure is rewrapped with this method's message and kept
                         // as the inner exception.
                         throw new DataConversionException(
-                          ResourceStrings.CannotComputeMaxIndexOnColumn, statsFunctionsType, e );
+                          ResourceStrings.CannotComputeMaxIndexOnColumn, DoubleType, e );
                     }
                     // The strict comparison keeps the first index among ties.
                     if ( value > max )
@@ -402,7 +402,7 @@ namespace CenterSpace.NMath.Stats
                 {
                     // The FormatException is rewrapped with the message specific to this method.
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeNaNMaxIndexOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeNaNMaxIndexOnColumn, DoubleType, e );
                 }
             }
             return maxIndex;
@@ -520,7 +520,7 @@ namespace CenterSpace.NMath.Stats
                     // Any FormatException in the seed or the loop is rewrapped with this method's
                     // message.
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeMaxValueOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeMaxValueOnColumn, DoubleType, e );
                 }
             }
             return max;
@@ -639,7 +639,7 @@ namespace CenterSpace.NMath.Stats
                 {
                     // The conversion failure is rewrapped with this method's message.
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeNaNMaxValueOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeNaNMaxValueOnColumn, DoubleType, e );
                 }
 
             }
@@ -723,7 +723,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeMeanOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeMeanOnColumn, DoubleType, e );
                 }
             }
             // The divisor is the full Count, missing entries included.
@@ -822,7 +822,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeNaNMeanOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeNaNMeanOnColumn, DoubleType, e );
                 }
             }
             // A column that is empty or has only missing entries is rejected here.
@@ -933,7 +933,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeGeometricMeanOnColumn, statsFunctionsType,
+                      ResourceStrings.CannotComputeGeometricMeanOnColumn, DoubleType,
                       e );
                 }
             }
@@ -1061,7 +1061,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeNaNGeometricMeanOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeNaNGeometricMeanOnColumn, DoubleType, e );
                 }
             }
             // A column with no present entries is rejected rather than returning 1^(1/0).
@@ -1151,7 +1151,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeHarmonicMeanOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeHarmonicMeanOnColumn, DoubleType, e );
                 }
             }
             // The numerator is the full Count, including missing entries.
@@ -1255,7 +1255,7 @@ namespace CenterSpace.NMath.Stats
                 catch ( FormatException e )
                 {
                     throw new DataConversionException(
-                      ResourceStrings.CannotComputeNaNHarmonicMeanOnColumn, statsFunctionsType, e );
+                      ResourceStrings.CannotComputeNaNHarmonicMeanOnColumn, DoubleType, e );
                 }
             }
             return n / prod;
@@ -1506,7 +1506,7 @@ namespace CenterSpace.NMath.Stats
             catch ( FormatException e )
             {
                 throw new DataConversionException(
-                  ResourceStrings.CannotComputeWeightedMeanOnColumn, statsFunctionsType, e );
+                  ResourceStrings.CannotComputeWeightedMeanOnColumn, DoubleType, e );
             }
 
             // Missing entries are not skipped in either column. Zero total weight yields infinity

@@ -99,7 +99,7 @@ namespace CenterSpace.NMath.Stats
             catch (FormatException e)
             {
                throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"),
-                  statsFunctionsType, e);
+                  DoubleType, e);
             }
 
          }
@@ -286,7 +286,7 @@ namespace CenterSpace.NMath.Stats
             catch (FormatException e)
             {
                throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"),
-                  statsFunctionsType, e);
+                  DoubleType, e);
             }
          }
 
@@ -520,7 +520,7 @@ namespace CenterSpace.NMath.Stats
                catch (FormatException e)
                {
                   throw new DataConversionException(
-                     Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+                     Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
                }
             }
 
@@ -575,7 +575,7 @@ namespace CenterSpace.NMath.Stats
                catch (FormatException e)
                {
                   throw new DataConversionException(
-                     Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+                     Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
                }
             }
          }
@@ -810,7 +810,7 @@ namespace CenterSpace.NMath.Stats
             catch (FormatException e)
             {
                throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"),
-                  statsFunctionsType, e);
+                  DoubleType, e);
             }
          }
 
@@ -1016,7 +1016,7 @@ namespace CenterSpace.NMath.Stats
             catch (FormatException e)
             {
                throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"),
-                  statsFunctionsType, e);
+                  DoubleType, e);
             }
          }
 
@@ -1166,7 +1166,7 @@ namespace CenterSpace.NMath.Stats
             }
             catch (FormatException e)
             {
-               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
             }
          }
 
@@ -1335,7 +1335,7 @@ namespace CenterSpace.NMath.Stats
             }
             catch (FormatException e)
             {
-               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
             }
          }
 
@@ -1504,7 +1504,7 @@ namespace CenterSpace.NMath.Stats
             }
             catch (FormatException e)
             {
-               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
             }
          }
 
@@ -1685,7 +1685,7 @@ namespace CenterSpace.NMath.Stats
             }
             catch (FormatException e)
             {
-               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+               throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
             }
          }
 
@@ -1817,7 +1817,7 @@ namespace CenterSpace.NMath.Stats
                }
                catch (FormatException e)
                {
-                  throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), statsFunctionsType, e);
+                  throw new DataConversionException(Locale.GetString("ERROR_NONNUMERIC_COLUMN"), DoubleType, e);
                }
                if (v < min)
                {

@@ -117,7 +117,7 @@ namespace CenterSpace.NMath.Stats
 				{
 					throw new DataConversionException(
 						"Missing Values not allowed in MinIndex"
-						, statsFunctionsType, e );
+						, DoubleType, e );
 				}
 		 }
 			return minIndex;
@@ -211,7 +211,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Missing values not allowed in MinIndex", statsFunctionsType, e );
+						"Missing values not allowed in MinIndex", DoubleType, e );
 				}
 			}
 			return minValue;
@@ -299,7 +299,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Missing values not allowed in MinIndex", statsFunctionsType, e );
+						"Missing values not allowed in MinIndex", DoubleType, e );
 				}
 			}
 			return minValue;
@@ -473,7 +473,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Invalid entries for type Double in Mode", statsFunctionsType, e );
+						"Invalid entries for type Double in Mode", DoubleType, e );
 				}
 			}
 			int maxCount = 0;
@@ -642,7 +642,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Invalid entries for type Double in Mode", statsFunctionsType, e );
+						"Invalid entries for type Double in Mode", DoubleType, e );
 				}
 			}
 			int maxCount = 0;
@@ -1006,7 +1006,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Invalid entries for type Double in Percentile", statsFunctionsType, e );
+						"Invalid entries for type Double in Percentile", DoubleType, e );
 				}
 
 				return Percentile( v, n );
@@ -1209,7 +1209,7 @@ namespace CenterSpace.NMath.Stats
 				catch ( FormatException e )
 				{
 					throw new DataConversionException( 
-						"Invalid entries for type Double in PercentileRank", statsFunctionsType, e );
+						"Invalid entries for type Double in PercentileRank", DoubleType, e );
 				}
 			}
 		}

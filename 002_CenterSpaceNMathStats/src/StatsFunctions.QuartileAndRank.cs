@@ -209,7 +209,7 @@ namespace CenterSpace.NMath.Stats {
         }
         catch ( FormatException e ) {
           string msg = ResourceStrings.Messages.GetString( 39304 );
-          throw new DataConversionException( msg, statsFunctionsType, e );
+          throw new DataConversionException( msg, DoubleType, e );
         }
         return Quartile( arr, quartile );
       }     
@@ -381,7 +381,7 @@ namespace CenterSpace.NMath.Stats {
         }
         catch ( FormatException e ) {
           string msg = ResourceStrings.Messages.GetString( 39321 );
-          throw new DataConversionException( msg, statsFunctionsType, e );
+          throw new DataConversionException( msg, DoubleType, e );
         }
       }      
     }
@@ -702,7 +702,7 @@ namespace CenterSpace.NMath.Stats {
       }
       catch ( FormatException e ) {
         string msg = ResourceStrings.Messages.GetString( 39321 );
-        throw new DataConversionException( msg, statsFunctionsType, e );
+        throw new DataConversionException( msg, DoubleType, e );
       }
     }
 
@@ -733,7 +733,7 @@ namespace CenterSpace.NMath.Stats {
       }
       catch ( FormatException e ) {
         string msg = ResourceStrings.Messages.GetString( 39321 );
-        throw new DataConversionException( msg, statsFunctionsType, e );
+        throw new DataConversionException( msg, DoubleType, e );
       }
     }
 

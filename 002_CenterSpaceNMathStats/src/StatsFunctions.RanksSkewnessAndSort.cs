@@ -830,7 +830,7 @@ namespace CenterSpace.NMath.Stats
                 }
                 catch( FormatException ex )
                 {
-                    throw new DataConversionException( "An error occured while comparing the elements of the column. IComparable objects in the column may not be of the same type.", statsFunctionsType, ex );
+                    throw new DataConversionException( "An error occured while comparing the elements of the column. IComparable objects in the column may not be of the same type.", DoubleType, ex );
                 }
             } // end big else
 
@@ -1026,7 +1026,7 @@ namespace CenterSpace.NMath.Stats
                 }
                 catch( FormatException ex )
                 {
-                    throw new DataConversionException( "An error occured while comparing the elements of the column. IComparable objects in the column may not be of the same type.", statsFunctionsType, ex );
+                    throw new DataConversionException( "An error occured while comparing the elements of the column. IComparable objects in the column may not be of the same type.", DoubleType, ex );
                 }
             }    // end else 
 
@@ -1431,7 +1431,7 @@ namespace CenterSpace.NMath.Stats
                 }
                 catch( FormatException ex )
                 {
-                    throw new DataConversionException( "An error occured while performing conversions on the objects in the column. IComparable objects in the column may not be of the same type.", statsFunctionsType, ex );
+                    throw new DataConversionException( "An error occured while performing conversions on the objects in the column. IComparable objects in the column may not be of the same type.", DoubleType, ex );
                 }
             } // end big else
 
@@ -1679,7 +1679,7 @@ namespace CenterSpace.NMath.Stats
                 }
                 catch( FormatException ex )
                 {
-                    throw new DataConversionException( "An error occured while performing conversions on the objects in the column. IComparable objects in the column may not be of the same type.", statsFunctionsType, ex );
+                    throw new DataConversionException( "An error occured while performing conversions on the objects in the column. IComparable objects in the column may not be of the same type.", DoubleType, ex );
                 }
             } // end else
 

@@ -457,7 +457,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
       return sum;
@@ -521,7 +521,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
       return sum;
@@ -661,7 +661,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
     }
@@ -821,7 +821,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
     }
@@ -1034,7 +1034,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
       // The divisor equals the number of elements summed in every branch, Count - 2 * numDropped.
@@ -1253,7 +1253,7 @@ namespace CenterSpace.NMath.Stats
         {
           // Only FormatException is translated into DataConversionException; other exceptions from
           // ConvertToDouble pass through unchanged.
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
 
@@ -1422,7 +1422,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
 
@@ -1616,7 +1616,7 @@ namespace CenterSpace.NMath.Stats
       }
       catch ( System.FormatException ex )
       {
-        throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+        throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
       }
     }
 
@@ -1866,7 +1866,7 @@ namespace CenterSpace.NMath.Stats
         }
         catch ( System.FormatException ex )
         {
-          throw new DataConversionException( "Input column is not convertible to double.", statsFunctionsType, ex );
+          throw new DataConversionException( "Input column is not convertible to double.", DoubleType, ex );
         }
       }
       // The count from the interface is used for every branch; it equals dc.Count in the typed

@@ -127,7 +127,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.SumIfFormatException, statsFunctionsType, e );
+            StatsStrings.SumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -160,7 +160,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.SumIfFormatException, statsFunctionsType, e );
+            StatsStrings.SumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -196,7 +196,7 @@ public partial class StatsFunctions : NMathFunctions
       catch (FormatException e)
       {
         throw new DataConversionException(
-          StatsStrings.SumIfFormatException, statsFunctionsType, e );
+          StatsStrings.SumIfFormatException, DoubleType, e );
       }
     } 
 
@@ -256,7 +256,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.SumIfFormatException, statsFunctionsType, e );
+            StatsStrings.SumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -266,7 +266,7 @@ public partial class StatsFunctions : NMathFunctions
       {
         // Each conversion of data has its own catch so its failure is reported against IntType.
         // The outer catch then only receives failures from converting cells of sum, which are
-        // reported against statsFunctionsType.
+        // reported against DoubleType.
         int datai;
         if (sum is DFNumericColumn)
         {
@@ -323,7 +323,7 @@ public partial class StatsFunctions : NMathFunctions
       catch (FormatException e)
       {
         throw new DataConversionException(
-          StatsStrings.SumIfFormatException, statsFunctionsType, e );
+          StatsStrings.SumIfFormatException, DoubleType, e );
       }
     } 
 
@@ -441,7 +441,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.NaNSumIfFormatException, statsFunctionsType, e );
+            StatsStrings.NaNSumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -476,7 +476,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.NaNSumIfFormatException, statsFunctionsType, e );
+            StatsStrings.NaNSumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -521,7 +521,7 @@ public partial class StatsFunctions : NMathFunctions
       catch (FormatException e)
       {
         throw new DataConversionException(
-          StatsStrings.NaNSumIfFormatException, statsFunctionsType, e );
+          StatsStrings.NaNSumIfFormatException, DoubleType, e );
       }
     } 
 
@@ -580,7 +580,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.NaNSumIfFormatException, statsFunctionsType, e );
+            StatsStrings.NaNSumIfFormatException, DoubleType, e );
         }
       }
     }
@@ -647,7 +647,7 @@ public partial class StatsFunctions : NMathFunctions
       catch (FormatException e)
       {
         throw new DataConversionException(
-          StatsStrings.NaNSumIfFormatException, statsFunctionsType, e );
+          StatsStrings.NaNSumIfFormatException, DoubleType, e );
       }
     } 
 
@@ -1229,7 +1229,7 @@ public partial class StatsFunctions : NMathFunctions
         catch (FormatException e)
         {
           throw new DataConversionException(
-            StatsStrings.CentralMomentFormatException, statsFunctionsType, e );
+            StatsStrings.CentralMomentFormatException, DoubleType, e );
         }
       }
       return s;

@@ -16,7 +16,7 @@ namespace CenterSpace.NMath.Stats
       /// <summary>
       /// This is the target type that DataConversionException reports when double conversion fails.
       /// </summary>
-      private static Type statsFunctionsType = typeof(double);
+      private static Type DoubleType = typeof(double);
       /// <summary>
       /// This is the target type that DataConversionException reports when int conversion fails.
       /// </summary>
@@ -246,7 +246,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -511,7 +511,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -745,7 +745,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -929,7 +929,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -1264,7 +1264,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -1612,7 +1612,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -1923,7 +1923,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
@@ -2144,7 +2144,7 @@ namespace CenterSpace.NMath.Stats
                throw new DataConversionException("Non numeric data encountered in " +
                      "DFColumn. Non numeric values that represent NaN or other missing data " +
                      "can be skipped using the IsMissing method and the overload of this " +
-                     "function that takes a DoubleVector.", statsFunctionsType, e);
+                     "function that takes a DoubleVector.", DoubleType, e);
             }
          }
 
