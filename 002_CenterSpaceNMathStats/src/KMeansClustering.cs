@@ -100,7 +100,7 @@ namespace CenterSpace.NMath.Stats
         // number of observations in each cluster
         protected int[] sizes_;
 
-        // number of iterations (in mean update)
+        // number of single-point steps across both transfer passes
         protected int iter_;
 
         // maximum number of iterations
@@ -384,11 +384,10 @@ namespace CenterSpace.NMath.Stats
 
 
         /// <summary>
-        /// Performs K-Mean clustering as described by MacQueen.
+        /// Chooses the k initial centroids, then runs Hartigan and Wong's k-means from them.
         /// </summary>
         /// <param name="k">the number of clusters to calculate and return.</param>
-        /// <param name="start">the initialization method
-        /// used is fixed as the squared 2 norm.</param>
+        /// <param name="start">the initialization method for the k centroids.</param>
         /// <param name="rnd">the uniform random sequence to use if Start.Random is used.</param>
         /// <returns>cluster assignments and mean vectors</returns>
         private ClusterSet ClusterLocal( int k, Start start, RandGenMTwist rnd )
@@ -576,7 +575,7 @@ namespace CenterSpace.NMath.Stats
 
             di2_ = new DoubleVector( data_.Rows );
             live_ = new int[finalCenters_.Rows];
-            int interation = 0;
+            int stepsWithoutTransfer = 0;
 
             // Main Loop
             //
@@ -584,12 +583,12 @@ namespace CenterSpace.NMath.Stats
             {
                 // The two phases run in order: an optimal-transfer pass over all clusters, then a
                 // quick-transfer pass that only considers each point's two recorded clusters.
-                HartiganWong1( ref classes, dc2, dic2, ref move, ref interation, ref secondClass, ref changed, allCols );
+                OptimalTransferPass( ref classes, dc2, dic2, ref move, ref stepsWithoutTransfer, ref secondClass, ref changed, allCols );
                 
                 // optimal partition found 
-                if( interation == data_.Rows ) break;
+                if( stepsWithoutTransfer == data_.Rows ) break;
 
-                HartiganWong2( ref classes, dc2, dic2, ref move, ref interation, ref secondClass, ref changed, allCols );
+                QuickTransferPass( ref classes, dc2, dic2, ref move, ref stepsWithoutTransfer, ref secondClass, ref changed, allCols );
 
                 // Convergence for k = 2
                 if( finalCenters_.Rows == 2 )
@@ -597,7 +596,7 @@ namespace CenterSpace.NMath.Stats
                     break;
                 }
 
-                // Clearing the stamps to 0 makes HartiganWong1 skip recomputing di2 for clusters
+                // Clearing the stamps to 0 makes OptimalTransferPass skip recomputing di2 for clusters
                 // that did not change in the quick-transfer phase.
                 for( int r = 0; r < changed.Length; ++r )
                 {
@@ -628,7 +627,7 @@ namespace CenterSpace.NMath.Stats
             return clusters_;
         }
 
-        private void HartiganWong1( ref int[] classes, DoubleVector dc2, DoubleVector dic2, ref bool[] move, ref int iterations, ref int[] secondClass, ref int[] changed, Slice allCols )
+        private void OptimalTransferPass( ref int[] classes, DoubleVector dc2, DoubleVector dic2, ref bool[] move, ref int stepsWithoutTransfer, ref int[] secondClass, ref int[] changed, Slice allCols )
         {
             int clusteri, clusterj, k;
             double dj2, dij, ej2;
@@ -648,7 +647,7 @@ namespace CenterSpace.NMath.Stats
                 // exactly at max_ is what makes MaxIterationsMet report iter_ == max_.
                 if( iter_ == max_ ) return;
                 ++iter_;
-                ++iterations;
+                ++stepsWithoutTransfer;
                 clusteri = classes[i];
                 clusterj = secondClass[i];
                 k = clusterj;
@@ -709,7 +708,7 @@ namespace CenterSpace.NMath.Stats
                         classes[i] = clusterj;
                         secondClass[i] = clusteri;
 
-                        iterations = 0;
+                        stepsWithoutTransfer = 0;
 
                         // Stamping both clusters with N + i keeps them live through the rest of
                         // this pass and, after the post-loop subtraction of N, up to point i of
@@ -749,10 +748,10 @@ namespace CenterSpace.NMath.Stats
                     }
                 }
 
-                // iterations is reset to 0 by any transfer. Reaching N means a full run of N
-                // consecutive points has passed with no transfer, so the caller treats the
+                // stepsWithoutTransfer is reset to 0 by any transfer. Reaching N means a full run of
+                // N consecutive points has passed with no transfer, so the caller treats the
                 // partition as converged.
-                if( iterations == data_.Rows ) return;
+                if( stepsWithoutTransfer == data_.Rows ) return;
             }
 
             // Post-loop cleanup
@@ -765,7 +764,7 @@ namespace CenterSpace.NMath.Stats
             
        }
 
-        private void HartiganWong2( ref int[] classes, DoubleVector dc2, DoubleVector dic2, ref bool[] move, ref int iterations, ref int[] secondClass, ref int[] changed, Slice allCols )
+        private void QuickTransferPass( ref int[] classes, DoubleVector dc2, DoubleVector dic2, ref bool[] move, ref int stepsWithoutTransfer, ref int[] secondClass, ref int[] changed, Slice allCols )
         {
             int clusteri, clusterj;
             double dj2, ej2;
@@ -799,7 +798,7 @@ namespace CenterSpace.NMath.Stats
                     // Last time examined
                     if( changed[clusteri] > n1c || changed[clusterj] > n1c )
                     {
-                        // This mirrors the test in HartiganWong1, restricted to the recorded
+                        // This mirrors the test in OptimalTransferPass, restricted to the recorded
                         // second-best cluster. A transfer happens when dj2 * dic2[clusterj] <
                         // di2[i].
                         ej2 = di2[i] / dic2[clusterj];
@@ -808,7 +807,7 @@ namespace CenterSpace.NMath.Stats
                         if( dj2 < ej2 )
                         {
                             n1i = 0;
-                            iterations = 0;
+                            stepsWithoutTransfer = 0;
 
                             move[clusteri] = move[clusterj] = true;
                             changed[clusteri] = changed[clusterj] = n1c + data_.Rows;
