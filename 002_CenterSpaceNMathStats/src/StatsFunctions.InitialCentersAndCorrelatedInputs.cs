@@ -288,9 +288,9 @@ namespace CenterSpace.NMath.Stats
       double[] distances = new double[( k * ( k - 1 ) ) / 2];
       double[] rowDistances = new double[k];
 
-      int maxPointsIndex = 0;
-      int secondMaxPointsIndex = 0;
-      double maxDistance = 0;
+      int closestPairFirst = 0;
+      int closestPairSecond = 0;
+      double closestPairDistance = 0;
 
       int closestPointIndex = 0;
       double closestPointDistance = 0;
@@ -316,31 +316,31 @@ namespace CenterSpace.NMath.Stats
         ComputeDistancesToCenters( data, initialCenterIDs, i, ref rowDistances, ref closestPointIndex,
           ref closestPointDistance );
 
-        // Determine the interpoint distances, keeping track of the closest interpoint distance
-        // and which interpoint distance is maximal
-        FindClosestCenterPair( data, initialCenterIDs, ref stale, ref distances, ref maxPointsIndex,
-          ref secondMaxPointsIndex, ref maxDistance );
+        // Determine the interpoint distances, keeping track of the closest pair of centers and
+        // their distance
+        FindClosestCenterPair( data, initialCenterIDs, ref stale, ref distances, ref closestPairFirst,
+          ref closestPairSecond, ref closestPairDistance );
 
-        // If candidate's distance to nearest cluster center is greater than the highest
-        // inter-cluster distance, swap the candidate with the closest initial center.
-        // If the candidate's distance to nearest cluster center is less than the highest 
+        // If candidate's distance to nearest cluster center is greater than the smallest
+        // inter-cluster distance, swap the candidate with the nearer center of the closest pair.
+        // If the candidate's distance to nearest cluster center is less than the smallest
         // inter-cluster distance but is greater than the closest initial center to eash
         // other initial center, then swap the candidate with the initial point that
         // is closest to it.
-        if ( closestPointDistance > maxDistance )
+        if ( closestPointDistance > closestPairDistance )
         {
           // The candidate is farther from every center than the two closest centers are from each
           // other. Of that pair, it replaces the center nearer to the candidate, which widens the
           // smallest gap.
-          if ( rowDistances[maxPointsIndex] > rowDistances[secondMaxPointsIndex] )
+          if ( rowDistances[closestPairFirst] > rowDistances[closestPairSecond] )
           {
-            initialCenterIDs[secondMaxPointsIndex] = i;
-            stale[secondMaxPointsIndex] = true;
+            initialCenterIDs[closestPairSecond] = i;
+            stale[closestPairSecond] = true;
           }
           else
           {
-            initialCenterIDs[maxPointsIndex] = i;
-            stale[maxPointsIndex] = true;
+            initialCenterIDs[closestPairFirst] = i;
+            stale[closestPairFirst] = true;
           }
         }
         else // candidate lies between max distance points
@@ -374,38 +374,38 @@ namespace CenterSpace.NMath.Stats
     }
 
     /// <summary>
-    /// Finds the closest pair among the current centers, despite the "max" names: maxDistance
-    /// starts at double.MaxValue and keeps the smallest squared distance, and the two out-indices
-    /// receive that pair's center slots. Only pairs touching a stale slot are recomputed; all other
+    /// Finds the closest pair among the current centers: closestPairDistance starts at
+    /// double.MaxValue and keeps the smallest squared distance, and the two out-indices receive
+    /// that pair's center slots. Only pairs touching a stale slot are recomputed; all other
     /// entries keep their values from earlier calls.
     /// </summary>
     private static void FindClosestCenterPair(
       DoubleMatrix data,
-      int[] intialCenterIDs,
+      int[] initialCenterIDs,
       ref bool[] stale,
-      ref double[] rowDistances,
-      ref int maxIndexPointOne,
-      ref int maxIndexPointTwo,
-      ref double maxDistance )
+      ref double[] pairDistances,
+      ref int closestPairFirst,
+      ref int closestPairSecond,
+      ref double closestPairDistance )
     {
-      maxDistance = double.MaxValue;
+      closestPairDistance = double.MaxValue;
 
-      for ( int i = 0; i < intialCenterIDs.Length; ++i )
-        for ( int j = i + 1; j < intialCenterIDs.Length; ++j )
+      for ( int i = 0; i < initialCenterIDs.Length; ++i )
+        for ( int j = i + 1; j < initialCenterIDs.Length; ++j )
         {
           int d = PairIndex( i, j );
           // Cached entries are trusted unless one end was replaced, so every slot must be marked
           // stale when its row changes, or a pair keeps an outdated distance.
           if ( stale[i] || stale[j] )
           {
-            rowDistances[d] = ( data.Row( intialCenterIDs[i] ) - data.Row( intialCenterIDs[j] ) ).TwoNormSquared();
+            pairDistances[d] = ( data.Row( initialCenterIDs[i] ) - data.Row( initialCenterIDs[j] ) ).TwoNormSquared();
           }
 
-          if ( rowDistances[d] < maxDistance )
+          if ( pairDistances[d] < closestPairDistance )
           {
-            maxDistance = rowDistances[d];
-            maxIndexPointOne = i;
-            maxIndexPointTwo = j;
+            closestPairDistance = pairDistances[d];
+            closestPairFirst = i;
+            closestPairSecond = j;
           }
         }
 
@@ -415,7 +415,7 @@ namespace CenterSpace.NMath.Stats
     }
 
     private static void ComputeDistancesToCenters( DoubleMatrix data,
-      int[] intialCenterIDs,
+      int[] initialCenterIDs,
       int currentID,
       ref double[] rowDistances,
       ref int minIndexPoint,
@@ -423,9 +423,9 @@ namespace CenterSpace.NMath.Stats
     {
       minDistance = double.MaxValue;
 
-      for ( int i = 0; i < intialCenterIDs.Length; ++i )
+      for ( int i = 0; i < initialCenterIDs.Length; ++i )
       {
-        double dist = ( data.Row( currentID ) - data.Row( intialCenterIDs[i] ) ).TwoNormSquared();
+        double dist = ( data.Row( currentID ) - data.Row( initialCenterIDs[i] ) ).TwoNormSquared();
         rowDistances[i] = dist;
         if ( dist < minDistance )
         {
