@@ -522,9 +522,8 @@ namespace CenterSpace.NMath.Stats {
           }
           XTXinv = lu.Inverse();
         }
-        // The returned matrix is the unscaled inverse of X^T X; the Variance-scaled copy is not
-        // what the property returns.
-        DoubleMatrix cov = XTXinv.Scale(this.Variance);
+        // Scale works in place, so the returned matrix is Variance * (X^T X)^-1.
+        XTXinv.Scale(this.Variance);
         return XTXinv;
       }
     }
