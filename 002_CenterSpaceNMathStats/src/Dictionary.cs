@@ -55,12 +55,12 @@ namespace CenterSpace.NMath.Stats
     /// <summary>
     /// Instantiate/convert a String of key=value entries to this class.
     /// </summary>
-    /// <param name="ccc"> text holding key=value entries</param>
+    /// <param name="text"> text holding key=value entries</param>
     /// <returns> new class instantiation</returns>
-    static internal Dictionary FromText(string ccc)
+    static internal Dictionary FromText(string text)
     {
-        string[] seplines = StringSequence.FilterTokens(ccc);
-        Dictionary lhm = new Dictionary();
+        string[] seplines = StringSequence.FilterTokens(text);
+        Dictionary dictionary = new Dictionary();
         for (int i = 0; i < seplines.Length; i++)
         {
             int j = seplines[i].IndexOf("=");
@@ -72,14 +72,14 @@ namespace CenterSpace.NMath.Stats
             }
             else
             {
-                string s1a = seplines[i].Substring(0,j);
-                string s2a = seplines[i].Substring(j+1);
+                string key = seplines[i].Substring(0,j);
+                string value = seplines[i].Substring(j+1);
                 // Keys and values are stored as trimmed strings; typed reads convert them later. "
                 // x = 3 " becomes key "x" with value "3".
-                lhm.Add(s1a.Trim(), s2a.Trim());
+                dictionary.Add(key.Trim(), value.Trim());
             }
         }
-        return (lhm);        
+        return (dictionary);        
     }
     
     internal new object this[object key]
@@ -197,7 +197,7 @@ namespace CenterSpace.NMath.Stats
         getValCheck(key);
         try
         {
-            return (int) System.Convert.ToInt32(this[key]);            
+            return System.Convert.ToInt32(this[key]);            
         }
         catch (Exception e)
         {            
@@ -238,7 +238,7 @@ namespace CenterSpace.NMath.Stats
         getValCheck(key);
         try
         {
-            return (double)System.Convert.ToDouble(this[key]);
+            return System.Convert.ToDouble(this[key]);
         }
         catch (Exception e)
         {
@@ -313,7 +313,7 @@ namespace CenterSpace.NMath.Stats
     /// <returns> the value at the key location, cast to a string </returns>
     internal string GetString(object key)
     {        
-        object obj = getValCheck(key);
+        getValCheck(key);
         try
         {            
             return System.Convert.ToString(this[key]);
