@@ -136,49 +136,49 @@ namespace CenterSpace.NMath.Stats
 			this.message = App.Numerics.Messages.GetString(6700);
 			// Every run starts from the same all-ones vector, so repeated calls on one matrix give
 			// the same result.
-			CenterSpace.NMath.Core.DoubleVector doubleVector = new CenterSpace.NMath.Core.DoubleVector(A.Rows, 1.0);
+			CenterSpace.NMath.Core.DoubleVector previous = new CenterSpace.NMath.Core.DoubleVector(A.Rows, 1.0);
 			this.dominantEigenvector = new CenterSpace.NMath.Core.DoubleVector(A.Rows);
-			CenterSpace.NMath.Core.Slice slice = new CenterSpace.NMath.Core.Slice(0, doubleVector.Length);
+			CenterSpace.NMath.Core.Slice all = new CenterSpace.NMath.Core.Slice(0, previous.Length);
 			this.numIterations = 0;
-			double num = 0.0;
+			double change = 0.0;
 			while (true)
 			{
 				// The test comes before the multiply, so up to maxIterations + 1 products are
 				// taken before giving up.
 				if (this.numIterations > this.maxIterations)
 				{
-					string str = App.Numerics.Messages.GetString(19848) + this.numIterations + App.Numerics.Messages.GetString(19895) + this.tolerance + App.Numerics.Messages.GetString(19942) + num + App.Numerics.Messages.GetString(19963) + doubleVector.TwoNorm();
+					string limitMessage = App.Numerics.Messages.GetString(19848) + this.numIterations + App.Numerics.Messages.GetString(19895) + this.tolerance + App.Numerics.Messages.GetString(19942) + change + App.Numerics.Messages.GetString(19963) + previous.TwoNorm();
 					// If the run is already marked bad, the limit text is appended to the existing
 					// message rather than replacing it.
 					if (this.isGood)
 					{
 						this.isGood = false;
-						this.message = str;
+						this.message = limitMessage;
 						break;
 					}
 					this.message += App.Numerics.Messages.GetString(19984);
-					this.message += str;
+					this.message += limitMessage;
 					break;
 				}
 				else
 				{
-					App.Numerics.MatrixVectorHelpers.MultiplyVector(A, doubleVector, this.dominantEigenvector);
+					App.Numerics.MatrixVectorHelpers.MultiplyVector(A, previous, this.dominantEigenvector);
 					// Dividing by the entry of largest magnitude makes that entry exactly 1 and
 					// keeps its sign in the eigenvalue; a zero product yields a zero divisor and
 					// NaN entries.
-					int num2 = CenterSpace.NMath.Core.NMathFunctions.MaxAbsIndex(this.dominantEigenvector);
-					this.dominantEigenvalue = this.dominantEigenvector[num2];
+					int maxIndex = CenterSpace.NMath.Core.NMathFunctions.MaxAbsIndex(this.dominantEigenvector);
+					this.dominantEigenvalue = this.dominantEigenvector[maxIndex];
 					this.dominantEigenvector.Scale(1 / this.dominantEigenvalue);
 					// Convergence is measured as the distance between successive scaled vectors,
 					// not between eigenvalue estimates.
-					num = App.Numerics.MatrixVectorHelpers.EuclideanDistance(doubleVector, this.dominantEigenvector);
-					if (num < this.tolerance)
+					change = App.Numerics.MatrixVectorHelpers.EuclideanDistance(previous, this.dominantEigenvector);
+					if (change < this.tolerance)
 					{
 						break;
 					}
 					// Copied through a slice so the next product reads a separate vector instead
 					// of writing into its own input.
-					doubleVector[slice] = this.dominantEigenvector;
+					previous[all] = this.dominantEigenvector;
 					this.numIterations++;
 				}
 			}
@@ -193,17 +193,14 @@ namespace CenterSpace.NMath.Stats
 
 		private static bool ContainsNaN(CenterSpace.NMath.Core.DoubleVector vector)
 		{
-			bool result;
-			for (int num = 0; num < vector.Length; num++)
+			for (int i = 0; i < vector.Length; i++)
 			{
-				if (double.IsNaN(vector[num]))
+				if (double.IsNaN(vector[i]))
 				{
-					result = true;
-					return result;
+					return true;
 				}
 			}
-			result = false;
-			return result;
+			return false;
 		}
 	}
 }

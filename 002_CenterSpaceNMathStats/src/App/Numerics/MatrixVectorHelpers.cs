@@ -26,10 +26,10 @@ namespace App.Numerics
 			}
 			for (int iCol = 0; iCol < matrix.Cols; iCol++)
 			{
-				double num = System.Math.Sqrt(CenterSpace.NMath.Stats.StatsFunctions.Variance(matrix.Col(iCol), CenterSpace.NMath.Stats.BiasType.Unbiased));
-				if (num > 0)
+				double sd = System.Math.Sqrt(CenterSpace.NMath.Stats.StatsFunctions.Variance(matrix.Col(iCol), CenterSpace.NMath.Stats.BiasType.Unbiased));
+				if (sd > 0)
 				{
-					matrix.Col(iCol).Scale(1 / num);
+					matrix.Col(iCol).Scale(1 / sd);
 				}
 			}
 		}
@@ -38,18 +38,18 @@ namespace App.Numerics
 		/// </summary>
 		public static CenterSpace.NMath.Core.DoubleMatrix CenterColumns(CenterSpace.NMath.Core.DoubleMatrix matrix)
 		{
-			CenterSpace.NMath.Core.DoubleMatrix doubleMatrix = (CenterSpace.NMath.Core.DoubleMatrix)matrix.Clone();
+			CenterSpace.NMath.Core.DoubleMatrix centered = (CenterSpace.NMath.Core.DoubleMatrix)matrix.Clone();
 			for (int iCol = 0; iCol < matrix.Cols; iCol++)
 			{
 				// The mean is taken from the input, not the copy, so the subtraction never feeds
 				// back into it.
-				double num = CenterSpace.NMath.Core.NMathFunctions.Mean(matrix.Col(iCol));
+				double mean = CenterSpace.NMath.Core.NMathFunctions.Mean(matrix.Col(iCol));
 				for (int iRow = 0; iRow < matrix.Rows; iRow++)
 				{
-					doubleMatrix[iRow, iCol] -= num;
+					centered[iRow, iCol] -= mean;
 				}
 			}
-			return doubleMatrix;
+			return centered;
 		}
 		/// <summary>
 		/// Subtracts right from left column by column, storing the result in left; both must have
@@ -71,10 +71,10 @@ namespace App.Numerics
 		/// </summary>
 		public static void CenterElements(CenterSpace.NMath.Core.DoubleVector vector)
 		{
-			double num = CenterSpace.NMath.Core.NMathFunctions.Mean(vector);
-			for (int num2 = 0; num2 < vector.Length; num2++)
+			double mean = CenterSpace.NMath.Core.NMathFunctions.Mean(vector);
+			for (int i = 0; i < vector.Length; i++)
 			{
-				vector[num2] -= num;
+				vector[i] -= mean;
 			}
 		}
 		/// <summary>
@@ -96,19 +96,17 @@ namespace App.Numerics
 		/// </summary>
 		public static double EuclideanDistance(CenterSpace.NMath.Core.DoubleVector vector, CenterSpace.NMath.Core.DoubleVector other)
 		{
-			double result;
 			if (vector.Length != other.Length)
 			{
 				throw new CenterSpace.NMath.Core.MismatchedSizeException(Messages.GetString(19595), vector.Length, other.Length);
 			}
-			double num = 0;
-			for (int num2 = 0; num2 < vector.Length; num2++)
+			double sumOfSquares = 0;
+			for (int i = 0; i < vector.Length; i++)
 			{
-				double num3 = vector[num2] - other[num2];
-				num += num3 * num3;
+				double diff = vector[i] - other[i];
+				sumOfSquares += diff * diff;
 			}
-			result = System.Math.Sqrt(num);
-			return result;
+			return System.Math.Sqrt(sumOfSquares);
 		}
 		/// <summary>
 		/// Writes left times vector into result, which must already have left.Rows elements.
