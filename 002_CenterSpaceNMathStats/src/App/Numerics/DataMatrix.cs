@@ -44,7 +44,7 @@ namespace App.Numerics
       {
          // The line counter starts at 1 so the reported number counts lines from one, and it
          // advances even for lines that yield no tokens, so blank lines still count.
-         int num = 1;
+         int lineNumber = 1;
          try
          {
             foreach (string current in lines)
@@ -56,7 +56,7 @@ namespace App.Numerics
                   // line must have the same number of tokens.
                   Add(Direction8.NorthEast, new ArrayList(array));
                }
-               num++;
+               lineNumber++;
             }
          }
          catch (Exception)
@@ -64,7 +64,7 @@ namespace App.Numerics
             // Any failure while splitting or adding a line, including a width mismatch from
             // ValidateCollection, is rethrown as a format error naming the line number; the
             // original exception is discarded.
-            throw new NMathFormatException(Messages.GetString(20916) + num.ToString() + Messages.GetString(21060));
+            throw new NMathFormatException(Messages.GetString(20916) + lineNumber.ToString() + Messages.GetString(21060));
          }
       }
       //
@@ -206,10 +206,10 @@ namespace App.Numerics
          // The column is copied into a new array; writing into the result does not change the
          // matrix.
          object[] array = new object[RowCount];
-         int num = 0;
+         int row = 0;
          foreach (ArrayList current in rows)
          {
-            array[num++] = current[column];
+            array[row++] = current[column];
          }
          return array;
       }
@@ -256,39 +256,39 @@ namespace App.Numerics
          {
             return;
          }
-         bool flag = false;
-         bool flag2 = true;
-         int num = 0;
-         int num2 = 0;
+         bool sizeMatches = false;
+         bool isRowPlacement = true;
+         int expectedCount = 0;
+         int newCount = 0;
          switch (place)
          {
             case Direction8.North:
             case Direction8.NorthEast:
             case Direction8.South:
-               // Row placements must match the current column count; num2 is the row count after
-               // the add and appears only in the error message.
-               num = ColumnCount;
-               num2 = RowCount + 1;
-               flag = (items.Count == num);
+               // Row placements must match the current column count; newCount is the row count
+               // after the add and appears only in the error message.
+               expectedCount = ColumnCount;
+               newCount = RowCount + 1;
+               sizeMatches = (items.Count == expectedCount);
                break;
             case Direction8.East:
             case Direction8.SouthEast:
             case Direction8.SouthWest:
-               // Column placements must match the current row count; flag2 chooses the row or
-               // column wording of the error text.
-               num = RowCount;
-               num2 = ColumnCount + 1;
-               flag2 = false;
-               flag = (items.Count == num);
+               // Column placements must match the current row count; isRowPlacement chooses the
+               // row or column wording of the error text.
+               expectedCount = RowCount;
+               newCount = ColumnCount + 1;
+               isRowPlacement = false;
+               sizeMatches = (items.Count == expectedCount);
                break;
             default:
                // Only the six placements above are accepted; any other Direction8 value is
                // rejected here before Add or InsertAt runs.
                throw new InvalidArgumentException(Messages.GetString(21065));
          }
-         if (!flag)
+         if (!sizeMatches)
          {
-            throw new NMathException(Messages.GetString(21102) + num.ToString() + Messages.GetString(21189) + (flag2 ? Messages.GetString(21225) : Messages.GetString(21210)) + num2.ToString() + Messages.GetString(14982));
+            throw new NMathException(Messages.GetString(21102) + expectedCount.ToString() + Messages.GetString(21189) + (isRowPlacement ? Messages.GetString(21225) : Messages.GetString(21210)) + newCount.ToString() + Messages.GetString(14982));
          }
       }
 
@@ -306,7 +306,7 @@ namespace App.Numerics
                {
                   // The collection is copied into a new ArrayList, so later changes to the
                   // caller's collection do not reach the matrix.
-                  int num = rows.Add(new ArrayList(items));
+                  rows.Add(new ArrayList(items));
                   return;
                }
             case Direction8.North:
@@ -333,13 +333,13 @@ namespace App.Numerics
                throw new InvalidArgumentException(Messages.GetString(21065));
          }
          EnsureRows(items.Count);
-         IEnumerator enumerator3 = items.GetEnumerator();
-         foreach (ArrayList arrayList2 in rows)
+         IEnumerator values = items.GetEnumerator();
+         foreach (ArrayList row in rows)
          {
             // Validation has already made items.Count equal the row count, so the enumerator never
             // runs past its end here.
-            bool flag = enumerator3.MoveNext();
-            arrayList2.Add(enumerator3.Current);
+            values.MoveNext();
+            row.Add(values.Current);
          }
       }
 
@@ -425,7 +425,7 @@ namespace App.Numerics
       /// Removes and returns the row (South) or column (SouthWest) at index; an index out of range
       /// throws from ArrayList.
       /// </summary>
-      internal ICollection RemoveAt2(Direction8 place, int index)
+      internal ICollection RemoveAt(Direction8 place, int index)
       {
          ICollection result = null;
          if (RowCount == 0)
@@ -483,12 +483,12 @@ namespace App.Numerics
       {
          // Each column of this matrix becomes one row of the result; for an R by C matrix the
          // result is C by R, e.g. 2x3 gives 3x2.
-         DataMatrix dataFrame = new DataMatrix();
+         DataMatrix result = new DataMatrix();
          for (int i = 0; i < ColumnCount; i++)
          {
-            dataFrame.Add(Direction8.NorthEast, GetColumn(i));
+            result.Add(Direction8.NorthEast, GetColumn(i));
          }
-         return dataFrame;
+         return result;
       }
 
       /// <summary>
@@ -498,7 +498,7 @@ namespace App.Numerics
       /// <param name="delimiter">delimiter string</param>
       internal static DataMatrix Load(StreamReader reader, string delimiter)
       {
-         DataMatrix dataFrame = new DataMatrix();
+         DataMatrix result = new DataMatrix();
          string text;
          // Reading stops at end of stream or at the first empty line, leaving the reader after
          // that line so a caller can read further blocks.
@@ -508,10 +508,10 @@ namespace App.Numerics
             // Lines that produce no tokens are skipped and add no row.
             if (array.Length != 0)
             {
-               dataFrame.Add(Direction8.NorthEast, array);
+               result.Add(Direction8.NorthEast, array);
             }
          }
-         return dataFrame;
+         return result;
       }
 
       /// <summary>
@@ -534,7 +534,7 @@ namespace App.Numerics
 
       internal static DataMatrix Load(string fileName, char delimiter)
       {
-         DataMatrix dataFrame = new DataMatrix();
+         DataMatrix result = new DataMatrix();
          // FileMode.Open requires the file to exist; unlike the string overload this opens with
          // the default file access.
          Stream stream = new BufferedStream(new FileStream(fileName, FileMode.Open));
@@ -551,12 +551,12 @@ namespace App.Numerics
             string[] array = StringSequence.Tokenize(text, s);
             if (array.Length != 0)
             {
-               dataFrame.Add(Direction8.NorthEast, array);
+               result.Add(Direction8.NorthEast, array);
             }
          }
          streamReader.Close();
          stream.Close();
-         return dataFrame;
+         return result;
       }
 
       internal void Save(string fileName, string delimiter)
@@ -760,12 +760,12 @@ namespace App.Numerics
       {
          // Each row list is shallow-copied, so rows can be changed independently, but
          // reference-type cell values are shared with the original.
-         DataMatrix dataFrame = new DataMatrix();
+         DataMatrix result = new DataMatrix();
          for (int i = 0; i < RowCount; i++)
          {
-            int num = dataFrame.rows.Add(((ArrayList)rows[i]).Clone());
+            result.rows.Add(((ArrayList)rows[i]).Clone());
          }
-         return dataFrame;
+         return result;
       }
    }
 }
