@@ -679,7 +679,7 @@ namespace CenterSpace.NMath.Stats
 
       // The mean must be known first, because the second pass needs deviations from it. The
       // function therefore makes two passes over the data.
-      avg = (double)sum / d_n;
+      avg = sum / d_n;
 
       for ( int i = 0; i < data.Length; i++ ) 
       {
@@ -692,16 +692,16 @@ namespace CenterSpace.NMath.Stats
 
       
       // Biased uses n as the variance divisor, unbiased uses n - 1.
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
-	biased_variance = (double)sos / d_n;
+	biased_variance = sos / d_n;
       } else {
-	biased_variance = (double)sos / ( d_n - 1.0 );
+	biased_variance = sos / ( d_n - 1.0 );
       }
      
       // alpha_4 = sum(d^4) / variance^2. With the biased variance, alpha_4/n is m4/m2^2.
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       double Sn = (double)data.Length;
 
@@ -710,8 +710,8 @@ namespace CenterSpace.NMath.Stats
 	// Small-sample correction factors. For n = 4, firstpart = 4*5/(3*2*1), about 3.333, and
 	// secondpart = 3*9/(2*1) = 13.5.
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -757,7 +757,7 @@ namespace CenterSpace.NMath.Stats
 	sum += data[i];
       }
 
-      avg = (double)sum / d_n;
+      avg = sum / d_n;
 
       for ( int i = 0; i < data.Length; i++ ) 
       {
@@ -767,23 +767,23 @@ namespace CenterSpace.NMath.Stats
       }
 
       
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
-	biased_variance = (double)sos / d_n;
+	biased_variance = sos / d_n;
       } else {
-	biased_variance = (double)sos / ( d_n - 1.0 );
+	biased_variance = sos / ( d_n - 1.0 );
       }
      
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       double Sn = (double)data.Length;
 
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -828,7 +828,7 @@ namespace CenterSpace.NMath.Stats
 	sum += data[i];
       }
 
-      avg = (double)sum / d_n;
+      avg = sum / d_n;
 
       for ( int i = 0; i < data.Length; i++ ) 
       {
@@ -838,23 +838,23 @@ namespace CenterSpace.NMath.Stats
       }
 
       
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
-	biased_variance = (double)sos / d_n;
+	biased_variance = sos / d_n;
       } else {
-	biased_variance = (double)sos / ( d_n - 1.0 );
+	biased_variance = sos / ( d_n - 1.0 );
       }
      
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       double Sn = (double)data.Length;
 
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -956,15 +956,15 @@ namespace CenterSpace.NMath.Stats
       double biased_variance;
       double d_n = (double) data.Count;
 
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
-	biased_variance = (double)sos / d_n;
+	biased_variance = sos / d_n;
       } else {
-	biased_variance = (double)sos / ( d_n - 1.0 );
+	biased_variance = sos / ( d_n - 1.0 );
       }
      
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       // Sn equals d_n. Both are the full column count.
       double Sn = (double)data.Count;
@@ -972,8 +972,8 @@ namespace CenterSpace.NMath.Stats
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -1042,7 +1042,7 @@ namespace CenterSpace.NMath.Stats
       d_n = (double) idxs.Count;
       
       double biased_variance;
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
 	biased_variance = sos / d_n;
       } else {
@@ -1050,15 +1050,15 @@ namespace CenterSpace.NMath.Stats
       }
 
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       double Sn = (double)idxs.Count;
 
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -1123,7 +1123,7 @@ namespace CenterSpace.NMath.Stats
       d_n = (double) idxs.Count;
 
       double biased_variance;
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
 	biased_variance = sos / d_n;
       } else {
@@ -1131,15 +1131,15 @@ namespace CenterSpace.NMath.Stats
       }
 
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       double Sn = (double)idxs.Count;
 
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( Sn ) * (Sn + 1 ) ) /
-	  (double)( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
+	  ( ( Sn ) * (Sn + 1 ) ) /
+	  ( ( Sn - 1 ) * ( Sn - 2 ) * ( Sn - 3 ) );
 	double secondpart =  
 	  3.0 * ((Sn - 1) * (Sn - 1)) / ( (Sn - 2) * ( Sn - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
@@ -1255,7 +1255,7 @@ namespace CenterSpace.NMath.Stats
       d_n = (double) idxs.Count;
 
       double biased_variance;
-      if( type == BiasType.Biased ) // same as above, but no 1..(N-1) divisor.
+      if( type == BiasType.Biased ) // biased: divide by n
       {
 	biased_variance = sos / d_n;
       } else {
@@ -1263,14 +1263,14 @@ namespace CenterSpace.NMath.Stats
       }
 
       double alpha_4 = 
-	((double)sofourth) / ( biased_variance * biased_variance );
+	sofourth / ( biased_variance * biased_variance );
 
       // d_n counts the non-missing entries and is used in place of Sn.
       if ( type == BiasType.Unbiased )
       {
 	double firstpart = 
-	  (double)( ( d_n ) * (d_n + 1 ) ) /
-	  (double)( ( d_n - 1 ) * ( d_n - 2 ) * ( d_n - 3 ) );
+	  ( ( d_n ) * (d_n + 1 ) ) /
+	  ( ( d_n - 1 ) * ( d_n - 2 ) * ( d_n - 3 ) );
 	double secondpart =  
 	  3.0 * ((d_n - 1) * (d_n - 1)) / ( (d_n - 2) * ( d_n - 3 ) );
 	return ( firstpart * alpha_4 ) - secondpart;
