@@ -256,7 +256,7 @@ namespace CenterSpace.NMath.Stats
       if( (data.Length % 2) != 0 ) 
       {
         return
-          Percentile5( tmp_data, 0.75 ) - Percentile5( tmp_data, 0.25 );
+          SortedPercentile( tmp_data, 0.75 ) - SortedPercentile( tmp_data, 0.25 );
       } 
       else 
       {
@@ -270,7 +270,7 @@ namespace CenterSpace.NMath.Stats
         double p = 0.5;
         double t = ((m1 / m2) *  p);
         return 
-          Percentile5( tmp_data, (1.0 - t) ) - Percentile5( tmp_data, t);
+          SortedPercentile( tmp_data, (1.0 - t) ) - SortedPercentile( tmp_data, t);
       }
     }
 
@@ -279,7 +279,7 @@ namespace CenterSpace.NMath.Stats
     /// 0 gives the minimum and p = 1 the maximum. With Length 4 and p = 0.5 the position is 1.5,
     /// halfway between x[1] and x[2].
     /// </summary>
-    private static double Percentile5(DoubleVector x, double p) 
+    private static double SortedPercentile(DoubleVector x, double p) 
     {
       double realidx  =
         p * (double)(x.Length -1);
@@ -316,7 +316,7 @@ namespace CenterSpace.NMath.Stats
       if( (data.Length % 2) != 0 ) 
       {
         return
-          Percentile3(  tmp_data, 0.75 ) - Percentile3( tmp_data, 0.25 );
+          SortedPercentile(  tmp_data, 0.75 ) - SortedPercentile( tmp_data, 0.25 );
       } 
       else 
       {
@@ -329,15 +329,15 @@ namespace CenterSpace.NMath.Stats
         double p = 0.5;
         double t = ((m1 / m2) *  p);
         return 
-          Percentile3( tmp_data, (1.0 - t) ) - Percentile3( tmp_data, t );
+          SortedPercentile( tmp_data, (1.0 - t) ) - SortedPercentile( tmp_data, t );
 
       }
     }
 
     /// <summary>
-    /// Same interpolation as Percentile5, but for a sorted double array.
+    /// Same interpolation as the DoubleVector overload, but for a sorted double array.
     /// </summary>
-    private static double Percentile3(double[] x, double p) 
+    private static double SortedPercentile(double[] x, double p) 
     {
       double realidx  =
         p * (double)(x.Length -1);
@@ -372,7 +372,7 @@ namespace CenterSpace.NMath.Stats
       if( (data.Length % 2) != 0 ) 
       {
         return
-          Percentile2( tmp_data, 0.75 ) - Percentile2( tmp_data, 0.25 );
+          SortedPercentile( tmp_data, 0.75 ) - SortedPercentile( tmp_data, 0.25 );
       } 
       else 
       {
@@ -383,16 +383,16 @@ namespace CenterSpace.NMath.Stats
         double p = 0.5;
         double t = ((m1 / m2) *  p);
         return 
-          Percentile2( tmp_data, (1.0 - t) ) - Percentile2( tmp_data, t );
+          SortedPercentile( tmp_data, (1.0 - t) ) - SortedPercentile( tmp_data, t );
       }
     }
 
 
     /// <summary>
-    /// Same interpolation as Percentile5, for sorted int data. The int difference is promoted to
-    /// double by the fractional factor, so the result can fall between integers.
+    /// Same interpolation as the DoubleVector overload, for sorted int data. The int difference is
+    /// promoted to double by the fractional factor, so the result can fall between integers.
     /// </summary>
-    private static double Percentile2(int[] x, double p) 
+    private static double SortedPercentile(int[] x, double p) 
     {
       double realidx  =
         p * (double)(x.Length -1);
@@ -433,7 +433,7 @@ namespace CenterSpace.NMath.Stats
 	if ( ( ( data.Count ) % 2) != 0 ) 
 	{
 	  return
-	    Percentile4( tmp_d, 0.75 ) - Percentile4( tmp_d, 0.25 );
+	    SortedPercentile( tmp_d, 0.75 ) - SortedPercentile( tmp_d, 0.25 );
         } 
         else 
         {
@@ -444,7 +444,7 @@ namespace CenterSpace.NMath.Stats
 	  double p = 0.5;
 	  double t = ((m1 / m2) *  p);
 	  return 
-	    Percentile4( tmp_d, (1.0 - t) ) - Percentile4( tmp_d, t );
+	    SortedPercentile( tmp_d, (1.0 - t) ) - SortedPercentile( tmp_d, t );
         }
       }	else {
             // Every element must convert to double. The first element that cannot convert stops
@@ -472,7 +472,7 @@ namespace CenterSpace.NMath.Stats
     /// Interpolated percentile on a sorted column. Numeric columns are read as double; every other
     /// column reaching here is read as int.
     /// </summary>
-    private static double Percentile4(IDFColumn x, double p) 
+    private static double SortedPercentile(IDFColumn x, double p) 
     {
       double realidx  =
         p * (double)(x.Count -1);
