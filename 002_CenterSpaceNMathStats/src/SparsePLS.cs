@@ -363,7 +363,7 @@ namespace CenterSpace.NMath.Stats
             else
             {
                variatesT_ = NMathFunctions.Product(X, left);
-               DoubleVector temp1 = variatesT_.Scale(1 / NMathFunctions.Dot(left, left));
+               variatesT_.Scale(1 / NMathFunctions.Dot(left, left));
             }
 
             if (hasYIndices_)
@@ -373,7 +373,7 @@ namespace CenterSpace.NMath.Stats
             else
             {
                variatesU_ = NMathFunctions.Product(Y, right);
-               DoubleVector temp1 = variatesU_.Scale(1.0 / NMathFunctions.Dot(right, right));
+               variatesU_.Scale(1.0 / NMathFunctions.Dot(right, right));
             }
             // This is the inner loop- it iterates until convergence of
             // whatever latent variate is being calculated here.
@@ -400,7 +400,7 @@ namespace CenterSpace.NMath.Stats
                   DataTransforms.SoftThreshold(h, kX);
                }
 
-               DoubleVector hTemp = DataTransforms.Normalize(h);
+               DataTransforms.Normalize(h);
 
                // Project X down into the same subspace as h
                if (hasXIndices_)
@@ -423,9 +423,9 @@ namespace CenterSpace.NMath.Stats
 
                if (kY != 0)
                {
-                  double mean = DataTransforms.SoftThreshold(a, kY);
+                  DataTransforms.SoftThreshold(a, kY);
                }
-               DoubleVector aTemp = DataTransforms.Normalize(a);
+               DataTransforms.Normalize(a);
                if (hasYIndices_)
                {
                   variatesU_ = SparsePls.ScaledProduct(yIndices_, Yk, a, transposed: true);
@@ -452,9 +452,9 @@ namespace CenterSpace.NMath.Stats
                ++iterations;
             }
             Iterations.Add(iterations);
-            double var = NMathFunctions.Dot(variatesT_, variatesT_);
+            double tNormSquared = NMathFunctions.Dot(variatesT_, variatesT_);
             // Diagonal regression of u on t for this component: t'u / t't.
-            uLoadings_[nComponent, nComponent] = NMathFunctions.Dot(variatesT_, variatesU_) / var;
+            uLoadings_[nComponent, nComponent] = NMathFunctions.Dot(variatesT_, variatesU_) / tNormSquared;
             DoubleVector qLoadingsTemp = null;
             if (hasXIndices_)
             {
@@ -463,7 +463,7 @@ namespace CenterSpace.NMath.Stats
             else
             {
                qLoadingsTemp = NMathFunctions.TransposeProduct(X, variatesT_);
-               DoubleVector v1 = qLoadingsTemp.Scale(1 / var);
+               qLoadingsTemp.Scale(1 / tNormSquared);
             }
             // Deflates X by removing the part explained by t, so the next component is fitted to
             // the residual.
@@ -481,7 +481,7 @@ namespace CenterSpace.NMath.Stats
                else
                {
                   variatesSecondary = NMathFunctions.TransposeProduct(Y, variatesU_);
-                  DoubleVector temp1 = variatesSecondary.Scale(1 / NMathFunctions.Dot(variatesU_, variatesU_));
+                  variatesSecondary.Scale(1 / NMathFunctions.Dot(variatesU_, variatesU_));
                }
                Y -= NMathFunctions.OuterProduct(variatesU_, variatesSecondary);
             }
@@ -494,7 +494,7 @@ namespace CenterSpace.NMath.Stats
                else
                {
                   variatesTDenomSecondary = NMathFunctions.TransposeProduct(Y, variatesT_);
-                  DoubleVector temp1 = variatesTDenomSecondary.Scale(1 / var);
+                  variatesTDenomSecondary.Scale(1 / tNormSquared);
                }
                Y -= NMathFunctions.OuterProduct(variatesT_, variatesTDenomSecondary);
             }
