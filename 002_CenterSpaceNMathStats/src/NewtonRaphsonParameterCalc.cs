@@ -376,7 +376,7 @@ namespace CenterSpace.NMath.Stats
             {
                 isGood_ = this.isGood_,
                 XTWX_ = this.XTWX_ == null ? null : (DoubleMatrix)this.XTWX_.Clone(),
-                calcMessage_ = (string)calcMessage_.Clone(),
+                calcMessage_ = calcMessage_,
                 Iterations = this.Iterations,
                 SolutionChange = this.SolutionChange == null ? null : (DoubleVector)this.SolutionChange.Clone(),
             };

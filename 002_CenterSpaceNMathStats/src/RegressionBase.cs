@@ -158,7 +158,7 @@ namespace CenterSpace.NMath.Stats
       // in at index Cols, the first unused one.
       if( regressionMatrix_.Cols == regressionData_.Cols )
       {
-        DoubleMatrix Resized = regressionData_.Resize(
+        regressionData_.Resize(
                              regressionData_.Rows,
                              regressionData_.Cols + colResizeIncrement_
                              );
@@ -166,7 +166,7 @@ namespace CenterSpace.NMath.Stats
 
       Slice rows = new Slice( 0, regressionMatrix_.Rows );
       // Only the rows in use are written, so spare capacity rows keep whatever they held.
-      regressionData_.Col( ( int ) regressionMatrix_.Cols )[ rows ] = predictorValues;
+      regressionData_.Col( regressionMatrix_.Cols )[ rows ] = predictorValues;
 
       // Widening the column slice by one brings the just-written column into the view, which is
       // then rebuilt from the updated slice.
@@ -190,9 +190,9 @@ namespace CenterSpace.NMath.Stats
 
       // Capacity grows by the incoming column count plus the increment, e.g. 3 used of 10, adding
       // 8 gives 3 + 8 >= 10, so capacity becomes 10 + 8 + 10 = 28.
-      if( (int) ( regressionMatrix_.Cols + predictorValues.Cols ) >= regressionData_.Cols )
+      if( regressionMatrix_.Cols + predictorValues.Cols >= regressionData_.Cols )
       {
-        DoubleMatrix Resized = regressionData_.Resize(
+        regressionData_.Resize(
                              regressionData_.Rows,
                              regressionData_.Cols +
                                  predictorValues.Cols + colResizeIncrement_
@@ -221,7 +221,7 @@ namespace CenterSpace.NMath.Stats
 
       if( regressionMatrix_.Cols == regressionData_.Cols )
       {
-        DoubleMatrix Resized = regressionData_.Resize(
+        regressionData_.Resize(
                                       regressionData_.Rows,
                                       regressionData_.Cols + colResizeIncrement_
                                          );
@@ -229,7 +229,7 @@ namespace CenterSpace.NMath.Stats
 
       Slice rows = Slice.All;
       // Shift the columns of predictors over 
-      for( int i = ( int ) regressionMatrix_.Cols; i >= 1; i-- )
+      for( int i = regressionMatrix_.Cols; i >= 1; i-- )
       {
         regressionData_.Col( i )[ rows ] = regressionData_.Col( i - 1 )[ rows ];
       }
@@ -328,11 +328,11 @@ namespace CenterSpace.NMath.Stats
       // matrix and observation storage grow together to stay aligned.
       if( regressionData_.Rows <= regressionMatrix_.Rows )
       {
-        DoubleMatrix ResizedM = regressionData_.Resize(
+        regressionData_.Resize(
           regressionData_.Rows + rowResizeIncrement_,
           regressionData_.Cols );
 
-        DoubleVector ResizedV = observationData_.Resize(
+        observationData_.Resize(
                 observationData_.Length + rowResizeIncrement_ );
       }
 
@@ -341,7 +341,7 @@ namespace CenterSpace.NMath.Stats
       {
         // Predictors start at column 1 after the intercept column.
         ii = 1;
-        regressionData_.Row( ( int ) regressionMatrix_.Rows )[ 0 ] = 1;
+        regressionData_.Row( regressionMatrix_.Rows )[ 0 ] = 1;
       }
       else
       {
@@ -349,7 +349,7 @@ namespace CenterSpace.NMath.Stats
       }
 
       Slice cols = new Slice( ii, observedPredictorValues.Length );
-      regressionData_.Row( ( int ) regressionMatrix_.Rows )[ cols ] =
+      regressionData_.Row( regressionMatrix_.Rows )[ cols ] =
         observedPredictorValues;
 
       regMatRowSlice_.Set( regMatRowSlice_.Start,
@@ -358,7 +358,7 @@ namespace CenterSpace.NMath.Stats
 
       // Written before observations_ is rebuilt, because its old length is the index of the new
       // slot.
-      observationData_[ ( int ) observations_.Length ] = observation;
+      observationData_[ observations_.Length ] = observation;
       observations_ = observationData_[ regMatRowSlice_ ];
 
       RecalculateParameters();
@@ -384,12 +384,12 @@ namespace CenterSpace.NMath.Stats
       // + 10 = 25 rows.
       if( NumberOfObservations + observedPredictorValues.Rows > regressionData_.Rows )
       {
-        DoubleMatrix ResizedM = regressionData_.Resize(
+        regressionData_.Resize(
             regressionData_.Rows + observedPredictorValues.Rows + rowResizeIncrement_,
             regressionData_.Cols
             );
 
-        DoubleVector ResizedV = observationData_.Resize(
+        observationData_.Resize(
             observationData_.Length + observedPredictorValues.Rows + rowResizeIncrement_
             );
       }

@@ -55,9 +55,7 @@ namespace CenterSpace.NMath.Stats
             /// </summary>
             internal override string Describe(string expression)
             {
-                // String.Clone returns the same instance; strings are immutable, so nothing is
-                // shared that could change.
-                string result = (string)expression.Clone();
+                string result = expression;
                 foreach (var function in functions)
                     result = function.Describe(result);
                 return result;

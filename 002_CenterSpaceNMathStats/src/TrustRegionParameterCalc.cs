@@ -202,9 +202,7 @@ namespace CenterSpace.NMath.Stats
       // Initial parameter vector
       DoubleVector init = new DoubleVector( X.Cols );
 
-      DoubleVector final = new DoubleVector( X.Cols );
-
-      final = minimizer_.Minimize( lrf, init );
+      DoubleVector final = minimizer_.Minimize( lrf, init );
 
       // Only reaching the iteration limit marks the fit as not good; any other stop criterion
       // counts as good.
@@ -242,7 +240,7 @@ namespace CenterSpace.NMath.Stats
       c.isGood_ = isGood_;
       c.infoMat_ = (infoMat_ == null) ? null : (DoubleMatrix) infoMat_.Clone();
       // calcMessage_ starts as an empty string, so this never runs on null.
-      c.calcMessage_ = (string) calcMessage_.Clone();
+      c.calcMessage_ = calcMessage_;
 
       if( pi_ != null )
       {

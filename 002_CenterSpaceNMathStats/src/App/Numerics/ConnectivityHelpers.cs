@@ -157,7 +157,7 @@ namespace App.Numerics {
             for (int row = 0; row < first.GetLength(0); row++) {
                 result[row] = new int[first[row].Length];
                 for (int col = 0; col < first[row].Length; col++) {
-                    result[row][col] = (int)(first[row][col] == second[row][col]  ? 1 : 0);
+                    result[row][col] = (first[row][col] == second[row][col]  ? 1 : 0);
                 }
             }
             return result;
