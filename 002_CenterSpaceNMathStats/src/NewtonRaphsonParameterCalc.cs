@@ -252,10 +252,6 @@ namespace CenterSpace.NMath.Stats
             DoubleVector Xb_change = new DoubleVector( XTWX_.Cols );
             DoubleVector sOutput = new DoubleVector( newGammaHat.Length );
 
-            // The test is relative. The largest absolute step is compared with Tolerance times the
-            // largest absolute new coefficient. For example, with coefficients near 200 and a
-            // tolerance of 1e-8, a step below 2e-6 counts as converged.
-            double percentChange;
             isGood_ = true;
             bool scaleEstimatingEquationsFailed = false;
 
@@ -282,11 +278,11 @@ namespace CenterSpace.NMath.Stats
                     isGood_ = false;
                 }
 
-                // Compute max percent change and norm of b_hat
+                // Largest absolute step and largest absolute new coefficient
 
-                double max = 0;
+                double maxStep = 0;
                 double b_hat_elem, delta_b_hat;
-                double max_b_hat = 0;
+                double maxCoefficient = 0;
 
                 for ( int i = 0; i < b_hat.Length; ++i )
                 {
@@ -295,17 +291,17 @@ namespace CenterSpace.NMath.Stats
                     delta_b_hat = Xb_change[i];
                     double next_b_elem = b_hat_elem + delta_b_hat;
 
-                    // A single NaN or infinite step makes max non-finite, and the check below then
-                    // stops the iteration.
-                    max = Math.Max( Math.Abs( delta_b_hat ), max );
-                    max_b_hat = Math.Max( max_b_hat, Math.Abs( next_b_elem ) );
+                    // A single NaN or infinite step makes maxStep non-finite, and the check below
+                    // then stops the iteration.
+                    maxStep = Math.Max( Math.Abs( delta_b_hat ), maxStep );
+                    maxCoefficient = Math.Max( maxCoefficient, Math.Abs( next_b_elem ) );
 
                     // update with next value
                     b_hat[i] = next_b_elem;
                 }
 
                 // Check to make sure the maximum difference is not an infinity
-                if ( !IsNumber( max ) )
+                if ( !IsNumber( maxStep ) )
                 {
                     scaleEstimatingEquationsFailed = true;
                     calcMessage_ = String.Format( "b^ has an infinite value." );
@@ -314,10 +310,12 @@ namespace CenterSpace.NMath.Stats
 
                 // Check for Convergence
 
-                percentChange = max;
-                // When every coefficient is zero, max_b_hat is 0 and this test cannot pass. The
-                // loop then runs until a later step moves some coefficient away from zero.
-                if ( percentChange < Tolerance * max_b_hat )
+                // The test is relative. The largest absolute step is compared with Tolerance times
+                // the largest absolute new coefficient. For example, with coefficients near 200 and a
+                // tolerance of 1e-8, a step below 2e-6 counts as converged. When every coefficient is
+                // zero, maxCoefficient is 0 and this test cannot pass. The loop then runs until a later
+                // step moves some coefficient away from zero.
+                if ( maxStep < Tolerance * maxCoefficient )
                 {
                     // Converged!
                     break;
@@ -394,7 +392,7 @@ namespace CenterSpace.NMath.Stats
         private void estimateVarianceCovariance( DoubleMatrix X,
             DoubleVector weight, DoubleMatrix XTWX )
         {
-            // weight multiply the columns of the design matrix (X^TWX) = X^TW^TWX = X^TWX
+            // Scales row r of X by its weight w_r, so X'(WX) = X'WX
             var XScaled = (DoubleMatrix)X.Clone();
 
             for ( int r = 0; r < XScaled.Rows; r++ )
