@@ -204,7 +204,7 @@ namespace CenterSpace.NMath.Stats
     protected virtual DoubleMatrix ComputeRstar(int numSamples, int numVariables,
       DoubleSymmetricMatrix desiredCorrelationMatrix)
     {
-      // Compute the LLT of the desired corr. mat.
+      // Compute the Cholesky factorization of the desired corr. mat.
       DoubleSymPDFact cholesky = new DoubleSymPDFact(desiredCorrelationMatrix);
       // Failure means C is not positive definite, so no factor exists and R* cannot be formed.
       if (!cholesky.IsGood)
@@ -214,11 +214,11 @@ namespace CenterSpace.NMath.Stats
       }
       // CholeskyFactor is upper triangular U with C = U'U. Multiplying R by U gives columns whose
       // correlation approaches C when the columns of R are near independent.
-      DoubleUpperTriMatrix L = cholesky.CholeskyFactor;
+      DoubleUpperTriMatrix U = cholesky.CholeskyFactor;
       // Construct matrix R
       DoubleMatrix R = ComputeR(numSamples, numVariables);
       // Return R*
-      return NMathFunctions.Product(R, MatrixFunctions.ToGeneralMatrix(L));
+      return NMathFunctions.Product(R, MatrixFunctions.ToGeneralMatrix(U));
     }
 
     /// <summary>

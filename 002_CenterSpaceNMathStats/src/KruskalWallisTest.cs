@@ -677,16 +677,16 @@ namespace CenterSpace.NMath.Stats
         table_.SumOfSquaresTotal / table_.DegreesOfFreedomTotal;
 
       // calculate statistic
-      double rbar = 0.0;
+      double statistic = 0.0;
       // This adds up n_i times the mean rank squared over the groups. It is the sum of squares
       // form of the statistic and not the deviation form.
       for (int i = 0; i < groupMeanRanks_.Length; i++)
       {
-        rbar += groupMeanRanks_[i] * groupMeanRanks_[i] * groupSizes_[i];
+        statistic += groupMeanRanks_[i] * groupMeanRanks_[i] * groupSizes_[i];
       }
       // Example: n_ = 6 with two groups of 3 whose mean ranks are 2 and 5 gives 12*(3*4+3*25)/42 -
       // 21 = 3.857.
-      rbar = ((12.0 * rbar) / (n_ * (n_ + 1))) - (3 * (n_ + 1));
+      statistic = ((12.0 * statistic) / (n_ * (n_ + 1))) - (3 * (n_ + 1));
 
       // The correction is always worked out, but it is applied only when the flag is set, so the
       // stored statistic changes with that flag.
@@ -694,11 +694,11 @@ namespace CenterSpace.NMath.Stats
       {
         // With no ties the correction is 1 and the statistic stays the same; more ties make the
         // divisor smaller and the statistic larger.
-        rbar /= correction;
+        statistic /= correction;
       }
 
       table_[table_.IndexOfKey(KruskalWallisTable.BetweenGroupsRowKey),
-        table_.IndexOfColumn(KruskalWallisTable.StatisticColName)] = rbar;
+        table_.IndexOfColumn(KruskalWallisTable.StatisticColName)] = statistic;
 
       // calculate p-value
       ChiSquareDistribution chi_square_dist =
@@ -708,7 +708,7 @@ namespace CenterSpace.NMath.Stats
       // freedom at the stored statistic.
       table_[table_.IndexOfKey(KruskalWallisTable.BetweenGroupsRowKey),
         table_.IndexOfColumn(KruskalWallisTable.PvalueColName)] =
-        1.0 - chi_square_dist.CDF(rbar);
+        1.0 - chi_square_dist.CDF(statistic);
     }
 
     // get the values from a data frame

@@ -339,7 +339,7 @@ namespace CenterSpace.NMath.Stats
 			double p2 = 18 * variance_;
 			double p3 = 5.0 * Math.Sqrt(p2 * p2 * p2);
 			// A symmetric triangle gives p1 = 0 and thus zero skewness; p2 is 18 times the
-			// variance, so p3 is 5 times its cube root form.
+			// variance, so p3 = 5 * p2^(3/2).
 			skewness_ = p1 / p3;
 		}
 

@@ -230,9 +230,8 @@ namespace CenterSpace.NMath.Stats
       // -1 across the row of the last subject.
       subjectMatrix.Set( Slice.All, Slice.All, 0 );
       Slice firstFillIn = new Slice( 0, subjectMatrix.Rows - 1 );
-      DoubleVector firstFillInView = subjectMatrix.Diagonal().Set( firstFillIn, 1 );
-      Slice lastFillIn = Slice.All;
-      DoubleVector lastFillInView = subjectMatrix.Row( subjectMatrix.Rows - 1 ).Set( lastFillIn, -1 );
+      subjectMatrix.Diagonal().Set( firstFillIn, 1 );
+      subjectMatrix.Row( subjectMatrix.Rows - 1 ).Set( Slice.All, -1 );
     }
 
     /// <summary>

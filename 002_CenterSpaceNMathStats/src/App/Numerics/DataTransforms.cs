@@ -96,11 +96,10 @@ namespace App.Numerics {
         scale != null &&
         scale.DataBlock.Offset == 0 && scale.Stride == 1) {
 
-        double[] xData = center.DataBlock.Data;
-        double[] sData = scale.DataBlock.Data;
+        double[] centerData = center.DataBlock.Data;
         for(int i=0; i<cloneData.Length; i++) {
           double value = cloneData[i];
-          cloneData[i] = (value - xData[i]) / scale[i];
+          cloneData[i] = (value - centerData[i]) / scale[i];
         }
       }
       else {
