@@ -22,7 +22,6 @@ Partial Module MAIN
         Dim fname As String
         Dim rm As Integer
         Dim ts As Integer
-        Dim tsp As Integer
         ' Replace swaps every case-sensitive occurrence of "input". A name without it gets
         ' "_output" before its extension, so the output never overwrites the input it ran from.
         fname = DataFile.Replace("input", "output")
@@ -267,15 +266,15 @@ Partial Module MAIN
                             ' there.
                             If rm = fireroom Then
                                 writer.WriteStartElement("CJetVel")
-                                writer.WriteAttributeString("value", CJetTemp(tsp, 0, 0))
+                                writer.WriteAttributeString("value", CJetTemp(ts, 0, 0))
                                 writer.WriteAttributeString("units", "m/s")
                                 writer.WriteEndElement()
                                 writer.WriteStartElement("CJetTemp")
-                                writer.WriteAttributeString("value", CJetTemp(tsp, 1, 0) - 273)
+                                writer.WriteAttributeString("value", CJetTemp(ts, 1, 0) - 273)
                                 writer.WriteAttributeString("units", "C")
                                 writer.WriteEndElement()
                                 writer.WriteStartElement("MaxCJetTemp")
-                                writer.WriteAttributeString("value", CJetTemp(tsp, 2, 0) - 273)
+                                writer.WriteAttributeString("value", CJetTemp(ts, 2, 0) - 273)
                                 writer.WriteAttributeString("units", "C")
                                 writer.WriteEndElement()
                                 writer.WriteStartElement("GlobalER")
