@@ -28,11 +28,11 @@ namespace CenterSpace.NMath.Stats
     /// </returns>
     public static DoubleMatrix Spearmans( DoubleMatrix data )
     {
-      // These are the rankings of the column vectors
-      DoubleMatrix rankingMatrix = DoubleMatrix.Identity( data.Cols );
+      // Spearman correlation matrix, starting from the identity
+      DoubleMatrix correlations = DoubleMatrix.Identity( data.Cols );
 
       // This holds one rank array per column, indexed ranks[column][row].
-      int[][] ranks = new int[data.Cols][]; ;
+      int[][] ranks = new int[data.Cols][];
 
       Slice all = Slice.All;
 
@@ -52,7 +52,7 @@ namespace CenterSpace.NMath.Stats
           // start already holds this value.
           if ( j == i )
           {
-            rankingMatrix[i, i] = 1.0;
+            correlations[i, i] = 1.0;
             continue;
           }
 
@@ -70,11 +70,11 @@ namespace CenterSpace.NMath.Stats
           double den = (double)data.Rows * ( (double)data.Rows * data.Rows - 1 );
 
           // Only [j, i] with j < i is written, which places the result in the upper triangle.
-          rankingMatrix[j, i] = 1.0 - ( num / den );
+          correlations[j, i] = 1.0 - ( num / den );
         }
       } );
 
-      return rankingMatrix;
+      return correlations;
     }
 
     /// <summary>

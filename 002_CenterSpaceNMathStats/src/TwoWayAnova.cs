@@ -379,14 +379,14 @@ namespace CenterSpace.NMath.Stats
     protected virtual void FillInRegressionMatrix( DataFrame data, 
       int factorAColIndex, int factorBColIndex, int dataColIndex )
     {
-      // Column count (named numRows) is (a-1) + (b-1) + (a-1)(b-1) = ab - 1. With the intercept
+      // Column count is (a-1) + (b-1) + (a-1)(b-1) = ab - 1. With the intercept
       // added this gives one parameter per cell.
-      int numRows =
+      int numCols =
         factorA_.NumberOfLevels - 1 +
         factorB_.NumberOfLevels - 1 +
         (factorA_.NumberOfLevels - 1) * (factorB_.NumberOfLevels - 1);
 
-      regressionMatrix_ = new DoubleMatrix( data.Rows, numRows );
+      regressionMatrix_ = new DoubleMatrix( data.Rows, numCols );
       observations_ = new DoubleVector( data.Rows );
 
       DoubleVector aParams;

@@ -82,7 +82,7 @@ namespace CenterSpace.NMath.Stats
 
       // The constructor requires balanced data; MakeCellData throws on imbalance, so its return
       // value is always false here and is discarded.
-      bool _ = MakeCellData( data, factorAColIndex, factorBColIndex, dataColIndex );
+      MakeCellData( data, factorAColIndex, factorBColIndex, dataColIndex );
     }
 
     #endregion // Constructors
