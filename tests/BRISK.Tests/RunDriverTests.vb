@@ -64,6 +64,11 @@ Public Class RunDriverTests
         Assert.Equal(20.0, f.mc_Time(1, 2, 2))
         Assert.True(f.mc_HRR(1, 2, 2) > 0 And mc_ULTemp(1, 2, 2) > mc_ULTemp(1, 0, 2))
         Assert.Equal(293.0, InteriorTemp) ' the base model again
+        ' Output XML of the last iteration holds the ceiling jet at its sprinkler step by step.
+        DataFile = "last_input.xml"
+        MAIN.Save_output_xml()
+        Dim jet = XDocument.Load(dir & "last_output.xml")...<CJetTemp>.Select(Function(e) CDbl(e.@value)).ToList()
+        Assert.True(jet.Distinct().Count() > 1 And jet.All(Function(t) t > 0), String.Join(",", jet))
 
         ' Opening the base model again (in a new session) reads the same results.
         Dim ult = mc_ULTemp.Clone(), temps = f.mc_InteriorTemp.Clone()
