@@ -76,9 +76,9 @@ Partial Module STIFFsolv
         Dim Choc(4, 1) As Double
         Dim Tobj(NumberObjects) As Double
         Dim tempair(NumberObjects) As Double
-        Dim carbon_monoxidemasstoone As Double
+        Dim mwUpper As Double
         Dim carbon_dioxidemasstoone As Double
-        Dim carbon_monoxidemasstotwo As Double
+        Dim mwLower As Double
         Dim carbon_dioxidemasstotwo As Double
         Dim stoich_O2_oneF As Double
         Dim stoich_O2_twoF As Double
@@ -92,9 +92,9 @@ Partial Module STIFFsolv
         ' nitrogen at 28, so a layer with no tracked species gives 28. The upper value turns the
         ' upper-layer volume into kg with the ideal-gas law: for example, 101.325 kPa /
         ' (8.3145/28) / 293 K gives about 1.16 kg/m3.
-        carbon_monoxidemasstoone = (COMassFraction(fireroom, stepcount, 1) * 28 + CO2MassFraction(fireroom, stepcount, 1) * 44 + H2OMassFraction(fireroom, stepcount, 1) * 18 + HCNMassFraction(fireroom, stepcount, 1) * 27 + O2MassFraction(fireroom, stepcount, 1) * 32 + (1 - O2MassFraction(fireroom, stepcount, 1) - COMassFraction(fireroom, stepcount, 1) - CO2MassFraction(fireroom, stepcount, 1) - H2OMassFraction(fireroom, stepcount, 1) - HCNMassFraction(fireroom, stepcount, 1)) * 28)
+        mwUpper = (COMassFraction(fireroom, stepcount, 1) * 28 + CO2MassFraction(fireroom, stepcount, 1) * 44 + H2OMassFraction(fireroom, stepcount, 1) * 18 + HCNMassFraction(fireroom, stepcount, 1) * 27 + O2MassFraction(fireroom, stepcount, 1) * 32 + (1 - O2MassFraction(fireroom, stepcount, 1) - COMassFraction(fireroom, stepcount, 1) - CO2MassFraction(fireroom, stepcount, 1) - H2OMassFraction(fireroom, stepcount, 1) - HCNMassFraction(fireroom, stepcount, 1)) * 28)
 
-        carbon_monoxidemasstotwo = (COMassFraction(fireroom, stepcount, 2) * 28 + CO2MassFraction(fireroom, stepcount, 2) * 44 + H2OMassFraction(fireroom, stepcount, 2) * 18 + HCNMassFraction(fireroom, stepcount, 2) * 27 + O2MassFraction(fireroom, stepcount, 2) * 32 + (1 - O2MassFraction(fireroom, stepcount, 2) - COMassFraction(fireroom, stepcount, 2) - CO2MassFraction(fireroom, stepcount, 2) - H2OMassFraction(fireroom, stepcount, 2) - HCNMassFraction(fireroom, stepcount, 2)) * 28)
+        mwLower = (COMassFraction(fireroom, stepcount, 2) * 28 + CO2MassFraction(fireroom, stepcount, 2) * 44 + H2OMassFraction(fireroom, stepcount, 2) * 18 + HCNMassFraction(fireroom, stepcount, 2) * 27 + O2MassFraction(fireroom, stepcount, 2) * 32 + (1 - O2MassFraction(fireroom, stepcount, 2) - COMassFraction(fireroom, stepcount, 2) - CO2MassFraction(fireroom, stepcount, 2) - H2OMassFraction(fireroom, stepcount, 2) - HCNMassFraction(fireroom, stepcount, 2)) * 28)
 
         k = 0
 
@@ -103,7 +103,7 @@ Partial Module STIFFsolv
         End If
 
         ''Convert vol flow to kg/s of air at upper gas layer condition
-        OxygenTimeStep = UpperVolume(fireroom, i) * (101.325 + RoomPressure(fireroom, i) / 1000) / (8.3145 / carbon_monoxidemasstoone) / uppertemp(fireroom, i)
+        OxygenTimeStep = UpperVolume(fireroom, i) * (101.325 + RoomPressure(fireroom, i) / 1000) / (8.3145 / mwUpper) / uppertemp(fireroom, i)
 
         If (Flashover = True And g_post = True) Then
 
@@ -168,7 +168,7 @@ Partial Module STIFFsolv
         o = Mass_Plume_2012(tim(i, 1), layerheight(fireroom, i), HeatRelease(fireroom, stepcount, 1), uppertemp(fireroom, i), lowertemp(fireroom, i))
 
         ''Comparison of O2 consumed to available O2 starts hear.....
-        HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, HeatRelease(fireroom, i, 1), o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), carbon_monoxidemasstoone, carbon_monoxidemasstotwo, LA)
+        HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, HeatRelease(fireroom, i, 1), o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), mwUpper, mwLower, LA)
 
         ''Calculate the plume mass flow if flow is reduced due to lack of O2
         If LA > 0.0# Then
@@ -201,7 +201,7 @@ Partial Module STIFFsolv
                 ''Calculate the plume mass flow if flow is reduced due to lack of O2
                 o = Mass_Plume_2012(tim(i, 1), layerheight(fireroom, i), LA, uppertemp(fireroom, i), lowertemp(fireroom, i))
 
-                HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, originalHRR, o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), carbon_monoxidemasstoone, carbon_monoxidemasstotwo, LA)
+                HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, originalHRR, o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), mwUpper, mwLower, LA)
 
                 ''Iteration to improve estimate of Heat release
                 k = k + 1
