@@ -9,8 +9,8 @@ Partial Module STIFFsolv
 
         ''set up temporary arrays to hold output
 
-        Dim m As Double ''fire heating
-        Dim n As Double ''nonfire heating
+        Dim absorblower As Double ''heat gained by the lower layer
+        Dim absorbupper As Double ''heat gained by the upper layer
         Dim MM As Integer
         Dim fireradius As Double
         Dim FlameHeight As Double
@@ -254,15 +254,15 @@ Partial Module STIFFsolv
 
             If J = fireroom Then
                 ' Only the fire room is given the fire's HRR; every other room gets 0.
-                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), HeatRelease(fireroom, i, 2), n, m, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
+                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), HeatRelease(fireroom, i, 2), absorbupper, absorblower, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
             Else
-                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), 0.0, n, m, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
+                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), 0.0, absorbupper, absorblower, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
             End If
 
             Target(J, i) = Choc(4, 1)
 
-            absorb(J, i, 1) = n
-            absorb(J, i, 2) = m
+            absorb(J, i, 1) = absorbupper
+            absorb(J, i, 2) = absorblower
 
             If calcFRR = True Then
                 Normalised_Heat_Load(J, i, Choc)
