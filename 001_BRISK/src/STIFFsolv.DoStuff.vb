@@ -43,10 +43,7 @@ Partial Module STIFFsolv
         Dim OxygenTimeStep As Double
         Dim O2combustion As Double
         Dim Oxygenlimit As Double
-        Dim huc_a As Double
-        Dim temp_O2_2 As Double
 
-        Dim newsissac As Integer
         Dim [type] As String
         Dim OxygenFlow As Double
         Dim AirFlow As Double
@@ -77,15 +74,9 @@ Partial Module STIFFsolv
         Dim Tobj(NumberObjects) As Double
         Dim tempair(NumberObjects) As Double
         Dim mwUpper As Double
-        Dim carbon_dioxidemasstoone As Double
         Dim mwLower As Double
-        Dim carbon_dioxidemasstotwo As Double
-        Dim stoich_O2_oneF As Double
-        Dim stoich_O2_twoF As Double
         Dim NewROOMHoc As Double
         Dim NewCumROOMHoc As Double
-        Dim ventflowupperume As Double
-        Dim ventflowlowervolume As Double
 
         ' Mean molecular weight (g/mol) of the fire room's upper layer (the first) and lower layer
         ' (the second). Whatever mass fraction is not O2, CO, CO2, H2O or HCN is counted as
