@@ -225,7 +225,7 @@ Partial Module STIFFsolv
                     FlagVar = alphaTfitted(3, itcounter - 1)
                 End If
                 VentilationLimitFlag = True
-                Flagstring2 = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(CType(FlagVar, Single), "0") & " kW."
+                Flagstring2 = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(FlagVar, "0") & " kW."
                 If ProjectDirectory = RiskDataDirectory Then
                     frmInputs.rtb_log.Text = Flagstring2.ToString & vbCr & frmInputs.rtb_log.Text
                 End If
