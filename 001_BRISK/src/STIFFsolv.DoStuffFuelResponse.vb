@@ -20,17 +20,17 @@ Partial Module STIFFsolv
         Dim Cg_fuel(GLOBAL_Renamed.NumberObjects) As Double
         Dim C1f2 As Double, C2f2 As Double, C4f2 As Double
         Dim TargetFluxes(4, 1) As Double
-        Dim mwavg As Double, uppermass As Double, grhf1 As Double, sumc1 As Double
-        Dim ghf As Double
-        Dim grhf As Double
+        Dim mwavg As Double, uppermass As Double, mwlower As Double, sumc1 As Double
+        Dim o2lower As Double
+        Dim lowerlayertemp As Double
 
         'Create some characteristics for the fire
-        ghf = GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, i, 2)
-        grhf = GLOBAL_Renamed.lowertemp(GLOBAL_Renamed.fireroom, i)
+        o2lower = GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, i, 2)
+        lowerlayertemp = GLOBAL_Renamed.lowertemp(GLOBAL_Renamed.fireroom, i)
         'Molar mass upper layer
         mwavg = 28.0# * GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) + 44.0# * GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) + 18.0# * GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) + 27.0# * GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) + 32.0# * GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) + 28.0# * (1.0# - GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) - GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) - GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) - GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1) - GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 1))
         'Molar mass lower layer
-        grhf1 = 28.0# * GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 44.0# * GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 18.0# * GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 27.0# * GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 32.0# * GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 28.0# * (1.0# - GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2))
+        mwlower = 28.0# * GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 44.0# * GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 18.0# * GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 27.0# * GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 32.0# * GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) + 28.0# * (1.0# - GLOBAL_Renamed.O2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.COMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.CO2MassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.H2OMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2) - GLOBAL_Renamed.HCNMassFraction(GLOBAL_Renamed.fireroom, GLOBAL_Renamed.stepcount, 2))
         'Initialise plume mass flow rates to be that from Mcall
         massplume = GLOBAL_Renamed.massplumeflow(i - 1, GLOBAL_Renamed.fireroom)
 
@@ -39,7 +39,7 @@ Partial Module STIFFsolv
         ' Ideal gas with pressure in kPa: at a room pressure of 0 and mwavg 29, 1 m3 at 300 K
         ' gives 101.325 / (8.3145 / 29) / 300, about 1.18 kg.
         uppermass = UpperVolume(fireroom, i) * (101.325 + RoomPressure(fireroom, i) / 1000.0#) / (8.3145 / mwavg) / uppertemp(fireroom, i)
-        mass_rate_withfuelresponse(tim(i, 1), Cg_fuel, C1f2, C2f2, C4f2, ghf, grhf, massplume, Target(fireroom, i - 1), mass_burnt)
+        mass_rate_withfuelresponse(tim(i, 1), Cg_fuel, C1f2, C2f2, C4f2, o2lower, lowerlayertemp, massplume, Target(fireroom, i - 1), mass_burnt)
 
         ' In post-flashover mode only object 1 burns, using NewHoC_fuel as its heat of combustion.
         If flashover And g_post Then
