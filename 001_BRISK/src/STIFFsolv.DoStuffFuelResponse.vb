@@ -130,8 +130,7 @@ Partial Module STIFFsolv
 
             ' The limit is logged only once, because the flag is set below.
             If HeatRelease(fireroom, i, 1) - HeatRelease(fireroom, i, 2) > 0.1 Then
-                Dim test As Double = Math.Min(HeatRelease(fireroom, i - 1, 2), HeatRelease(fireroom, i, 2))
-                alphavalue = test
+                alphavalue = Math.Min(HeatRelease(fireroom, i - 1, 2), HeatRelease(fireroom, i, 2))
                 ' The logged value is never lower than the one already stored.
                 If alphaTfitted(3, itcounter - 1) > alphavalue Then alphavalue = alphaTfitted(3, itcounter - 1)
                 ventilationlimitflag = True
