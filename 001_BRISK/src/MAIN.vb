@@ -184,28 +184,26 @@ line:
     Public Sub EndPoint_Flags(ByRef tim As Double, ByRef Target As Double, ByRef UT As Double, ByRef Visibility1 As Double, ByRef sprink As Double, ByRef layer As Double, ByRef LT As Double, ByRef hrr As Double)
         ' These Static flags keep their values between calls and are reset only when tim is 0, so
         ' each run must start with a call at time 0 or flags from the previous run stay set.
-        Static lower As Short
+        Static ConvectFlag As Short
         Static UpperTempFlag As Short
         Static VisibilityLevel As Short
-        Static Convecting As Short
+        Static TargetFlag As Short
         Static VM2UpperTemp As Short
 
         If tim = 0 Then
-            Convecting = 0
+            TargetFlag = 0
             UpperTempFlag = 0
             VisibilityLevel = 0
-            lower = 0
+            ConvectFlag = 0
             SprinklerFlag = 0
             HDFlag = 0
             VM2UpperTemp = 0
         End If
 
         'Turn on Radiating End Point Flag if end point has not already been reached and this time step's target level exceeds end point level
-        If Target >= TargetEndPoint And Convecting = 0 Then
-            ' Convecting guards this radiant target message. The convective message is guarded by
-            ' lower.
+        If Target >= TargetEndPoint And TargetFlag = 0 Then
             frmEndPoints.lblTarget.Text = "FED Thermal (incap) Exceeds " & Format(TargetEndPoint, "") & " at " & Format(tim, "0.0") & " Seconds."
-            Convecting = 1
+            TargetFlag = 1
         End If
 
         'Turn on Upper Temp End Point Flag if end point has not already been reached and this time step's target level exceeds end point level
@@ -248,15 +246,15 @@ line:
         ' layer, so UT is tested. Otherwise LT is tested.
         If layer <= MonitorHeight Then
             'Turn on Convect End Point Flag if end point has not already been reached and this time step's target level exceeds end point level
-            If UT >= ConvectEndPoint And lower = 0 Then
+            If UT >= ConvectEndPoint And ConvectFlag = 0 Then
                 frmEndPoints.lblConvect.Text = "Temperature at " & MonitorHeight & "m above floor has reached " & VB6.Format(ConvectEndPoint - 273, "") & " deg C at " & VB6.Format(tim, "0.0") & " Seconds."
-                lower = 1
+                ConvectFlag = 1
             End If
         Else
             'Turn on Convect End Point Flag if end point has not already been reached and this time step's target level exceeds end point level
-            If LT >= ConvectEndPoint And lower = 0 Then
+            If LT >= ConvectEndPoint And ConvectFlag = 0 Then
                 frmEndPoints.lblConvect.Text = "Temperature at " & MonitorHeight & "m above floor has reached " & VB6.Format(ConvectEndPoint - 273, "") & " deg C at " & VB6.Format(tim, "0.0") & " Seconds."
-                lower = 1
+                ConvectFlag = 1
             End If
         End If
     End Sub
