@@ -266,9 +266,9 @@ line:
     Public Sub FED_CO_13571(room As Integer)
         Dim i As Short, exp2 As Double, j As Short, finished As Short
         Dim RMV As Single, expo1 As Single, expo2 As Single, avg_CO2_expon As Single
-        Dim FEDSum_CO As Single, FEDSum_CO2_O2 As Double
+        Dim FEDSum_O2 As Single, FEDSum_CO As Double
+        FEDSum_O2 = 0
         FEDSum_CO = 0
-        FEDSum_CO2_O2 = 0
         ' CO FED contribution, including the effect of O2 and CO2 on ventilation.
         For i = 1 To NumberTimeSteps
             If tim(i, 1) >= StartOccupied And tim(i, 1) <= EndOccupied Then
@@ -280,7 +280,7 @@ line:
                         ' This is the oxygen term, applied only below 13% O2. It averages the
                         ' current and next step, and Timestep/60 gives minutes. At 12% O2,
                         ' exp(8.13 − 0.54 × 8.9) ≈ 27.8, so a 60 s step adds about 0.036.
-                        FEDSum_CO = FEDSum_CO + Timestep / 60 / Exp(8.13 - 0.54 * (20.9 - (O2VolumeFraction(room, i, 1) * 100 + O2VolumeFraction(room, i + 1, 1) * 100) / 2))
+                        FEDSum_O2 = FEDSum_O2 + Timestep / 60 / Exp(8.13 - 0.54 * (20.9 - (O2VolumeFraction(room, i, 1) * 100 + O2VolumeFraction(room, i + 1, 1) * 100) / 2))
                     End If
 
                     ' exp(0.2 * HCO2) effect of CO2 on ventilation
@@ -298,11 +298,11 @@ line:
                     If COVolumeFraction(room, i, 1) > COVolumeFraction(room, 1, 1) Then
                         ' 2100000 = 35000 × 60, so ppm·seconds are divided as ppm·minutes over
                         ' 35000. At 1000 ppm, a 60 s step with factor 1 adds about 0.029.
-                        FEDSum_CO2_O2 = FEDSum_CO2_O2 + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 1) + COVolumeFraction(room, i + 1, 1)) / 2 * 1000000)
+                        FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 1) + COVolumeFraction(room, i + 1, 1)) / 2 * 1000000)
                     End If
                 Else
                     If O2VolumeFraction(room, i, 2) < 0.13 Then
-                        FEDSum_CO = FEDSum_CO + Timestep / 60 / Exp(8.13 - 0.54 * (20.9 - (O2VolumeFraction(room, i, 2) * 100 + O2VolumeFraction(room, i + 1, 2) * 100) / 2))          ' below layer interface
+                        FEDSum_O2 = FEDSum_O2 + Timestep / 60 / Exp(8.13 - 0.54 * (20.9 - (O2VolumeFraction(room, i, 2) * 100 + O2VolumeFraction(room, i + 1, 2) * 100) / 2))          ' below layer interface
                     End If
                     If CO2VolumeFraction(room, i, 2) > 0 Then
                         expo1 = Exp(0.2 * CO2VolumeFraction(room, i, 2) * 100)    ' lower layer, current time step
@@ -314,14 +314,14 @@ line:
                     avg_CO2_expon = (expo1 + expo2) / 2
                 End If
                 If COVolumeFraction(room, i, 2) > COVolumeFraction(room, 1, 2) Then
-                    FEDSum_CO2_O2 = FEDSum_CO2_O2 + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 2) + COVolumeFraction(room, i + 1, 2)) / 2 * 1000000)  ' lower layer
+                    FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 2) + COVolumeFraction(room, i + 1, 2)) / 2 * 1000000)  ' lower layer
                 End If
             End If
 
             ' FED limit = 1, corresponding to a coma shortly before death.
-            If FEDSum_CO + FEDSum_CO2_O2 < 1.0 Then
+            If FEDSum_O2 + FEDSum_CO < 1.0 Then
                 ' Only the stored value is capped at 1. The running sums keep growing.
-                FEDSum(room, i) = FEDSum_CO + FEDSum_CO2_O2
+                FEDSum(room, i) = FEDSum_O2 + FEDSum_CO
             Else
                 FEDSum(room, i) = 1.0
             End If
@@ -341,7 +341,7 @@ line:
                 If O2VolumeFraction(room, i, 1) < 0.13 Then
                     ' This final-step term uses different constants and the drop from the initial
                     ' O2, not from 20.9.
-                    FEDSum_CO = FEDSum_CO + Timestep / 60 / Exp(7.98 - 0.528 * (O2VolumeFraction(room, 1, 1) * 100 - O2VolumeFraction(room, NumberTimeSteps + 1, 1) * 100))
+                    FEDSum_O2 = FEDSum_O2 + Timestep / 60 / Exp(7.98 - 0.528 * (O2VolumeFraction(room, 1, 1) * 100 - O2VolumeFraction(room, NumberTimeSteps + 1, 1) * 100))
                 End If
 
                 ' exp(0.2 * HCO2) effect of CO2 on ventilation
@@ -354,12 +354,12 @@ line:
                 avg_CO2_expon = expo2
 
                 If COVolumeFraction(room, i, 1) > COVolumeFraction(room, 1, 1) Then
-                    FEDSum_CO2_O2 = FEDSum_CO2_O2 + Timestep / 2100000 * avg_CO2_expon * (COVolumeFraction(room, NumberTimeSteps + 1, 1) * 1000000) * expo2
+                    FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * (COVolumeFraction(room, NumberTimeSteps + 1, 1) * 1000000) * expo2
                 End If
             Else
                 'Lower Layer...
                 If O2VolumeFraction(room, i, 2) < 0.13 Then
-                    FEDSum_CO = FEDSum_CO + Timestep / 60 / Exp(7.98 - 0.528 * (O2VolumeFraction(room, 1, 2) * 100 - O2VolumeFraction(room, NumberTimeSteps + 1, 2) * 100))  ' below interface
+                    FEDSum_O2 = FEDSum_O2 + Timestep / 60 / Exp(7.98 - 0.528 * (O2VolumeFraction(room, 1, 2) * 100 - O2VolumeFraction(room, NumberTimeSteps + 1, 2) * 100))  ' below interface
                 End If
                 If CO2VolumeFraction(room, i, 2) > 0 Then
                     expo2 = Exp(0.2 * CO2VolumeFraction(room, NumberTimeSteps + 1, 2) * 100)   ' next time step >> no average
@@ -369,13 +369,13 @@ line:
                 avg_CO2_expon = expo2
 
                 If COVolumeFraction(room, i, 2) > COVolumeFraction(room, 1, 2) Then
-                    FEDSum_CO2_O2 = FEDSum_CO2_O2 + Timestep / 2100000 * avg_CO2_expon * (COVolumeFraction(room, NumberTimeSteps + 1, 2) * 1000000) * expo2  ' lower layer
+                    FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * (COVolumeFraction(room, NumberTimeSteps + 1, 2) * 1000000) * expo2  ' lower layer
                 End If
             End If
 
             ' The final entry is capped at 4.0 rather than 1.0.
-            If FEDSum_CO + FEDSum_CO2_O2 < 4.0 Then
-                FEDSum(room, NumberTimeSteps + 1) = FEDSum_CO + FEDSum_CO2_O2
+            If FEDSum_O2 + FEDSum_CO < 4.0 Then
+                FEDSum(room, NumberTimeSteps + 1) = FEDSum_O2 + FEDSum_CO
             Else
                 FEDSum(room, NumberTimeSteps + 1) = 4.0
             End If
