@@ -293,7 +293,7 @@ errhandler:
 
     Sub FED_CO_iso13571_multi()
         Dim i, j As Integer
-        Dim FEDCO As Single
+        Dim FEDO2Sum As Single
         Dim FEDCOSum As Double
         Dim FEDCO2Average As Single
         Dim OccupiedRoom As Integer
@@ -301,9 +301,9 @@ errhandler:
         Try
             If IsNothing(tim) = True Then Exit Sub
             If NumberTimeSteps < 1 Then Exit Sub
-            ' In this routine FEDCO accumulates the low-oxygen term, not a CO constant. Both sums
-            ' restart at zero on each call, so redrawing does not add to the previous result.
-            FEDCO = 0 'in case of multiple redraws
+            ' Both sums restart at zero on each call, so redrawing does not add to the previous
+            ' result.
+            FEDO2Sum = 0 'in case of multiple redraws
             FEDCOSum = 0
             For i = 1 To NumberTimeSteps + 1
                 ' This stops the loop if NumberTimeSteps + 1 goes past the rows held in tim.
@@ -335,7 +335,7 @@ errhandler:
                     'After start and before End time loop
                     If layerheight(OccupiedRoom, i) <= MonitorHeight Then
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 1)) < 0.13 Then
-                            FEDCO = FEDCO + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 1) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 1) * 100) / 2)))))
+                            FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 1) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 1) * 100) / 2)))))
                         End If
                         ' Unlike FED_gases_multi, any CO2 above zero applies the exp(0.2*%CO2)
                         ' factor here.
@@ -357,7 +357,7 @@ errhandler:
                         End If
                     Else 'if below the plume layer otherwise (upper layer) ..
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 2)) < 0.13 Then
-                            FEDCO = FEDCO + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
+                            FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
                         End If
                         If CO2VolumeFraction(OccupiedRoom, i, 2) > 0 Then
                             FEDD1 = Math.Exp(0.2 * CO2VolumeFraction(OccupiedRoom, i, 2) * 100)
@@ -375,8 +375,8 @@ errhandler:
                     End If
                 End If ' before time > Start, After < t < End conditional
 
-                If FEDCO + FEDCOSum < 1 Then
-                    FEDSum(fireroom, i) = FEDCO + FEDCOSum
+                If FEDO2Sum + FEDCOSum < 1 Then
+                    FEDSum(fireroom, i) = FEDO2Sum + FEDCOSum
                 Else
                     FEDSum(fireroom, i) = 1
                 End If
