@@ -200,7 +200,7 @@ errhandler:
                     Exit Sub
                 End If
                 If tim(i, 1) > StartOccupied And tim(i, 1) <= EndOccupied Then
-                    'If you are in the lower layer
+                    'If you are in the upper layer
                     'After start and before End time loop
                     If layerheight(OccupiedRoom, i) <= MonitorHeight Then
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 1)) < 0.13 Then
@@ -237,7 +237,7 @@ errhandler:
                                 FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average * (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 1) + HCNVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000))))
                             End If
                         End If
-                    Else 'if below the plume layer otherwise (upper layer) ..
+                    Else 'if below the plume layer otherwise (lower layer) ..
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 2)) < 0.13 Then
                             FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
                         End If
@@ -331,7 +331,7 @@ errhandler:
                     Exit Sub
                 End If
                 If tim(i, 1) > StartOccupied And tim(i, 1) <= EndOccupied Then
-                    'If you are in the lower layer
+                    'If you are in the upper layer
                     'After start and before End time loop
                     If layerheight(OccupiedRoom, i) <= MonitorHeight Then
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 1)) < 0.13 Then
@@ -355,7 +355,7 @@ errhandler:
                             ' factor.
                             FEDCOSum = FEDCOSum + timestep / 2100000 * FEDCO2Average * ((COVolumeFraction(OccupiedRoom, i, 1) + COVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000)
                         End If
-                    Else 'if below the plume layer otherwise (upper layer) ..
+                    Else 'if below the plume layer otherwise (lower layer) ..
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 2)) < 0.13 Then
                             FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
                         End If
