@@ -318,14 +318,14 @@ Error_Renamed:
         'declaring variables
         Dim dummy As Double
         Dim HRR_Power, HRR_decay As Double
-        Static fLimitedHRRpreFO As Boolean
+        Static postFlashoverOption As Boolean
 
         ' The post-flashover option is read only when tim = 0 and kept in a Static, so changing it
         ' mid-run has no effect until a run starts again at zero.
-        If tim = 0 Then fLimitedHRRpreFO = frmOptions1.optPostFlashover.Checked
+        If tim = 0 Then postFlashoverOption = frmOptions1.optPostFlashover.Checked
 
         'if postflashover is checked
-        If Flashover And fLimitedHRRpreFO = True Then
+        If Flashover And postFlashoverOption = True Then
             'calculates massloss_total and the limits the maximum heat release rate, Q, to the flashover condition, based on ventilation
             'if setting pre-flashover fls to true
             'Q is limited to what is produced by flashover.
@@ -337,7 +337,7 @@ Error_Renamed:
             Exit Function
         End If
         'calculates Q based on the if statements below
-        If fLimitedHRRpreFO = False And stepcount > 1 Then
+        If postFlashoverOption = False And stepcount > 1 Then
             ' Without the post-flashover option, once the fuel burned by the previous step exceeds
             ' InitialFuelMass the rate is zero.
             If TotalFuel(stepcount - 1) > InitialFuelMass Then
@@ -464,9 +464,9 @@ Error_Renamed:
         Static temp_wall As Double
         Static temp_ceiling As Double
         Static temp_floor As Double
-        Static fBurningItemsPreFO As Boolean
+        Static postFlashoverOption As Boolean
         Static RCNO As Boolean
-        Static VAIL As Boolean
+        Static useQuintiere As Boolean
 
         Dim cnt As Short
         Dim answer As Double
@@ -516,14 +516,14 @@ Error_Renamed:
 
 
         If tim = 0 Then
-            fBurningItemsPreFO = frmOptions1.optPostFlashover.Checked
+            postFlashoverOption = frmOptions1.optPostFlashover.Checked
             RCNO = frmOptions1.optRCNone.Checked
-            VAIL = frmOptions1.optQuintiere.Checked
+            useQuintiere = frmOptions1.optQuintiere.Checked
         End If
         'if flashover has occurred
         'flashover can never change false to true at a time in the middle of the simulation.
         'calculates the heat release rate for flaming objects times the effective heat of combustion of those items in a compartment that has flashed over
-        If Flashover And fBurningItemsPreFO = True Then
+        If Flashover And postFlashoverOption = True Then
 
             ' IEEERemainder is zero only when tim is an exact multiple of Timestep, so the
             ' flashover rate is recomputed only at those times and any time in between gets the
@@ -588,7 +588,7 @@ Error_Renamed:
         End If
         'if there is no flashover
         'if flashover has not occurred and stepcount is greater than 1
-        If fBurningItemsPreFO = False And stepcount > 1 Then
+        If postFlashoverOption = False And stepcount > 1 Then
             If RCNO Then
                 'if radio button for RCN is set to True
                 'sets the answers equal to zero if the total fuel is greater than the total fuel available when RCN mode has been selected
@@ -688,7 +688,7 @@ Label0:
                     If tim = 0 And answer < 1.0E-06 Then answer = 1.0E-06
                     'sets the value of Q for tenability and fre model inputs if useCLT is True and FO is False
 
-                    If useCLTmodel = True And fBurningItemsPreFO = False Then
+                    If useCLTmodel = True And postFlashoverOption = False Then
                         QWall = CDbl(wall_char(stepcount, 1) * WallEffectiveHeatofCombustion(fireroom) * 1000.0)
                         QCeiling = CDbl(ceil_char(stepcount, 1) * CeilingEffectiveHeatofCombustion(fireroom) * 1000.0)
                         ' With CLT before flashover the returned value includes wall and ceiling
@@ -734,7 +734,7 @@ Label0:
         GoTo Label2
 Label1:
         If id = Max(1, burner_id) Then
-            If VAIL = True Then
+            If useQuintiere = True Then
                 answer = HRR_Quintiere2(id, tim, Q, Qburner, QFloor, QWall, QCeiling)
             Else
                 answer = HRR_ModelA(id, tim, Q)
