@@ -316,7 +316,7 @@ Error_Renamed:
         'uses power law for flames in open (vertical) and horizontal directions
 
         'declaring variables
-        Dim dummy As Double
+        Dim powerlawHRR As Double
         Dim HRR_Power, HRR_decay As Double
         Static postFlashoverOption As Boolean
 
@@ -329,11 +329,11 @@ Error_Renamed:
             'calculates massloss_total and the limits the maximum heat release rate, Q, to the flashover condition, based on ventilation
             'if setting pre-flashover fls to true
             'Q is limited to what is produced by flashover.
-            dummy = MassLoss_Total(tim) * NewHoC_fuel * 1000
+            powerlawHRR = MassLoss_Total(tim) * NewHoC_fuel * 1000
             ' After flashover with that option the rate comes from MassLoss_Total times
             ' NewHoC_fuel, bypassing the growth curve, the sprinkler and PeakHRR.
-            Get_HRR_powerlaw = dummy
-            Q = dummy
+            Get_HRR_powerlaw = powerlawHRR
+            Q = powerlawHRR
             Exit Function
         End If
         'calculates Q based on the if statements below
@@ -344,7 +344,7 @@ Error_Renamed:
                 'postflashover is not checked
                 'if time is not the first time set
                 'Q depends upon total amounts of fuel mass
-                'if the total_fuel is greater than the initial fuel mass then set dummy and hrr to 0.0
+                'if the total_fuel is greater than the initial fuel mass then set powerlawHRR and hrr to 0.0
                 Get_HRR_powerlaw = 0.0#
                 Q = 0.0#
                 Exit Function
@@ -396,12 +396,12 @@ Error_Renamed:
                     ' Linear ramp over 15 s from the growth value at flashover, capped at PeakHRR,
                     ' up to PeakHRR. Example: AlphaT 0.0117 with flashover at 300 s gives 1053;
                     ' with PeakHRR 5000, 7.5 s later the rate is 1053 + 0.5 * 3947 ≈ 3027.
-                    dummy = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
+                    powerlawHRR = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
                 Else
-                    dummy = PeakHRR
+                    powerlawHRR = PeakHRR
                 End If
             Else
-                dummy = AlphaT * tim ^ 2  'This is Danger, should not happen.
+                powerlawHRR = AlphaT * tim ^ 2  'This is Danger, should not happen.
             End If
         Else
             'if useT2fire= false
@@ -412,39 +412,39 @@ Error_Renamed:
                     Dim dummy2 As Double = 0
                     dummy2 = AlphaT * flashover_time ^ 3 * StoreHeight
                     If PeakHRR < dummy2 Then dummy2 = PeakHRR
-                    dummy = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
+                    powerlawHRR = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
                 Else
-                    dummy = PeakHRR
+                    powerlawHRR = PeakHRR
                 End If
             Else
                 ' Without the t-squared option growth is cubic in time and scaled by StoreHeight.
-                dummy = AlphaT * tim ^ 3 * StoreHeight
+                powerlawHRR = AlphaT * tim ^ 3 * StoreHeight
             End If
         End If
         'Q will reflect if the user wants to limit the heat released based on the fuel load
-        If PeakHRR < dummy Then dummy = PeakHRR
+        If PeakHRR < powerlawHRR Then powerlawHRR = PeakHRR
         'if sprinkler is active
         If SprinklerFlag = 1 Then
 
             ' With the sprinkler active, mode 0 and mode 2 with no spray keep the growth value.
             ' Mode 1 takes the lower of SprinklerHRR and the growth value, and mode 2 with spray
             ' takes the decay value even if the growth curve is lower.
-            If sprink_mode = 0 Then HRR_Power = dummy
+            If sprink_mode = 0 Then HRR_Power = powerlawHRR
 
-            If sprink_mode = 2 And WaterSprayDensity(fireroom) = 0 Then HRR_Power = dummy
+            If sprink_mode = 2 And WaterSprayDensity(fireroom) = 0 Then HRR_Power = powerlawHRR
 
-            If sprink_mode = 1 And HRR_Power > dummy Then HRR_Power = dummy
+            If sprink_mode = 1 And HRR_Power > powerlawHRR Then HRR_Power = powerlawHRR
 
-            dummy = HRR_Power
+            powerlawHRR = HRR_Power
 
         End If
 
         'make sure that HRR is >0 at first timestep
-        If tim = 0 And dummy < 1.0E-06 Then dummy = 1.0E-06
+        If tim = 0 And powerlawHRR < 1.0E-06 Then powerlawHRR = 1.0E-06
 
-        Get_HRR_powerlaw = dummy
+        Get_HRR_powerlaw = powerlawHRR
 
-        Q = dummy
+        Q = powerlawHRR
     End Function
 
     ''' Get_HRR(id, tim): heat release rate, IN KILOWATTS!
