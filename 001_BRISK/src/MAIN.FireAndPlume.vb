@@ -13,7 +13,7 @@ Partial Module MAIN
         'declaring variables
         Dim k, icount As Short
         Dim MinInhalationRate, MassToxicProduct As Single
-        Dim O2FED, MinimumLethalConcentration, CO2Effect, CO2Effect1, CO2Effect2 As Single
+        Dim O2FED, COppm, CO2Effect, CO2Effect1, CO2Effect2 As Single
         Dim COFED, HCNFED As Double
         Dim FlagMessageFED As Short
 
@@ -83,9 +83,9 @@ Partial Module MAIN
                     ' about 110 minutes to reach 1.
                     If COVolumeFraction(room, k, 1) > COVolumeFraction(room, 1, 1) Then
                         'voume fraction of CO in ppmv
-                        MinimumLethalConcentration = ((COVolumeFraction(room, k, 1) + COVolumeFraction(room, k + 1, 1)) / 2) * 1000000#
+                        COppm = ((COVolumeFraction(room, k, 1) + COVolumeFraction(room, k + 1, 1)) / 2) * 1000000#
                         'multiplies by the average of ppmv at timestep n and timestep n +1 by time step divided by the effect of CO2 on breathing rate
-                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * MinimumLethalConcentration ^ 1.036
+                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * COppm ^ 1.036
                     End If
 
                     'if HCN is greater than 2 gases everytime step
@@ -114,10 +114,10 @@ Partial Module MAIN
 
                     If COVolumeFraction(room, k, 2) > COVolumeFraction(room, 1, 2) Then
                         'voume fraction of CO in ppmv
-                        MinimumLethalConcentration = ((COVolumeFraction(room, k, 2) + COVolumeFraction(room, k + 1, 2)) / 2) * 1000000#
+                        COppm = ((COVolumeFraction(room, k, 2) + COVolumeFraction(room, k + 1, 2)) / 2) * 1000000#
                         'multiplies by the average of ppmv at timestep n and timestep n +1 by time step divided by the effect of CO2 on breathing rate
                         'coFED sum due to inhaleation of toxicants from equation reported in Purser - Handbook of Chemistry and Physics pp F-207
-                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * MinimumLethalConcentration ^ 1.036
+                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * COppm ^ 1.036
                     End If
 
                     'if HCN is greater than 2 gases everytime step
