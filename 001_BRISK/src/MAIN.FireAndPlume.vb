@@ -483,8 +483,7 @@ Error_Renamed:
             Q = 1000 * EnergyYield(id) * FuelBurningRate(0, fireroom, stepcount)
             If useCLTmodel = True And IntegralModel = True Then
             ElseIf useCLTmodel = True And KineticModel = True Then
-                Dim adummy As Double
-                adummy = MassLoss_Total_Kinetic(tim, MassLoss_wall, MassLoss_ceil)
+                Call MassLoss_Total_Kinetic(tim, MassLoss_wall, MassLoss_ceil)
                 Q = FuelMassLossRate(stepcount, fireroom) * 1000.0 * EnergyYield(1)
                 QWall = WallEffectiveHeatofCombustion(fireroom) * MassLoss_wall * 1000
                 QCeiling = CeilingEffectiveHeatofCombustion(fireroom) * MassLoss_ceil * 1000
