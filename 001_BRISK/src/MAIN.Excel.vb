@@ -313,7 +313,7 @@ Partial Module MAIN
                 sheet = workbook.ActiveSheet
                 sheet.name = "Char depth"
 
-                Dim x1tempC As Double
+                Dim charTempK As Double
                 Dim Cdepth As Double
                 Dim upperwallmm As Double
                 Dim ceilingmm As Double
@@ -330,7 +330,7 @@ Partial Module MAIN
                 Dim ychar As Double
 
                 'Calculate char depth for Upper Wall and Ceiling
-                x1tempC = chartemp + 273
+                charTempK = chartemp + 273
                 ReDim UWallCharDepth(NumberTimeSteps + 1)
                 ReDim CeilingCharDepth(NumberTimeSteps + 1)
                 fluxperp_UWCh = 0
@@ -358,9 +358,9 @@ Partial Module MAIN
                         'print time and depth
                         xi3(nodeNoUWall - x + 1) = Tstamp * Timestep
                     Next
-                    ' ychar receives the depth interpolated for the char temperature x1tempC from
+                    ' ychar receives the depth interpolated for the char temperature charTempK from
                     ' the temperature and depth tables.
-                    Interpolate_D(xi1UWCh, xi2UWCh, nodeNoUWall, x1tempC, ychar)
+                    Interpolate_D(xi1UWCh, xi2UWCh, nodeNoUWall, charTempK, ychar)
                     UWallCharDepth(Tstamp) = ychar
                     'Ensure depth continues to increase while temp decreases at UWall back
                     If Tstamp > 1 Then
@@ -383,7 +383,7 @@ Partial Module MAIN
                         'print time and depth
                         xi3(nodeNoceiling - x + 1) = Tstamp * Timestep
                     Next
-                    Interpolate_D(xi1Ch, xi2Ch, nodeNoceiling, x1tempC, ychar)
+                    Interpolate_D(xi1Ch, xi2Ch, nodeNoceiling, charTempK, ychar)
                     CeilingCharDepth(Tstamp) = ychar
                     'Ensure depth continues to increase while temp decreases at Ceiling Surface
                     If Tstamp > 1 Then
