@@ -17,7 +17,7 @@ Partial Module MAIN
         Dim formatstr As String
         Dim room As Integer
         Dim Tstamp As Integer
-        Dim chartime As Integer
+        Dim nextRow As Integer
         Dim ExcelObj, workbook, sheet As Object
         Dim ResFile As String
         Dim outtext As String
@@ -143,8 +143,8 @@ Partial Module MAIN
                         ExcelInterval = ExcelInterval * 2
                     End While
 
-                    ' Sampled rows start at index 1 (chartime - 1) because row 0 holds the header.
-                    chartime = 2
+                    ' Sampled rows start at index 1 (nextRow - 1) because row 0 holds the header.
+                    nextRow = 2
                     For Tstamp = 1 To stepcount
 
                         tsamp = tsamp + 1
@@ -156,112 +156,112 @@ Partial Module MAIN
                             ' tsamp is not reset per room, so progress runs across all rooms; with
                             ' 2 rooms of 1000 steps, tsamp 1500 shows 75%.
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait - " & Format(tsamp / (NumberRooms * NumberTimeSteps) * 100, "0") & "%"
-                            excelresults(chartime - 1, 0) = Format(tim(Tstamp, 1), "general number")
-                            excelresults(chartime - 1, 1) = Format(layerheight(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 0) = Format(tim(Tstamp, 1), "general number")
+                            excelresults(nextRow - 1, 1) = Format(layerheight(room, Tstamp), formatstr)
                             ' Subtracting 273 converts kelvin to Celsius here and in every other
                             ' temperature column.
-                            excelresults(chartime - 1, 2) = Format(uppertemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 3) = Format(HeatRelease(room, Tstamp, 2), formatstr)
+                            excelresults(nextRow - 1, 2) = Format(uppertemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 3) = Format(HeatRelease(room, Tstamp, 2), formatstr)
                             ' Fuel mass loss rate is not indexed by room, so every room sheet
                             ' shows the same values; the plume array on the next line takes time
                             ' before room.
-                            excelresults(chartime - 1, 4) = Format(FuelMassLossRate(Tstamp, 1), formatstr)
-                            excelresults(chartime - 1, 5) = Format(massplumeflow(Tstamp, room), formatstr)
-                            excelresults(chartime - 1, 6) = Format(ventfire(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 7) = Format(CO2VolumeFraction(room, Tstamp, 1) * 100, formatstr)
+                            excelresults(nextRow - 1, 4) = Format(FuelMassLossRate(Tstamp, 1), formatstr)
+                            excelresults(nextRow - 1, 5) = Format(massplumeflow(Tstamp, room), formatstr)
+                            excelresults(nextRow - 1, 6) = Format(ventfire(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 7) = Format(CO2VolumeFraction(room, Tstamp, 1) * 100, formatstr)
                             ' Volume fractions are scaled by 1000000 for the ppm columns and by
                             ' 100 for the percent columns.
-                            excelresults(chartime - 1, 8) = Format(COVolumeFraction(room, Tstamp, 1) * 1000000, formatstr)
-                            excelresults(chartime - 1, 9) = Format(O2VolumeFraction(room, Tstamp, 1) * 100, formatstr)
-                            excelresults(chartime - 1, 10) = Format(CO2VolumeFraction(room, Tstamp, 2) * 100, formatstr)
-                            excelresults(chartime - 1, 11) = Format(COVolumeFraction(room, Tstamp, 2) * 1000000, formatstr)
-                            excelresults(chartime - 1, 12) = Format(O2VolumeFraction(room, Tstamp, 2) * 100, formatstr)
-                            excelresults(chartime - 1, 13) = Format(FEDSum(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 14) = Format(Upperwalltemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 15) = Format(CeilingTemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 16) = Format(Target(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 17) = Format(lowertemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 18) = Format(LowerWallTemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 19) = Format(FloorTemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 20) = Format(Y_pyrolysis(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 21) = Format(X_pyrolysis(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 22) = Format(Z_pyrolysis(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 23) = Format(FlameVelocity(room, 1, Tstamp), formatstr)
-                            excelresults(chartime - 1, 24) = Format(FlameVelocity(room, 2, Tstamp), formatstr)
-                            excelresults(chartime - 1, 25) = Format(RoomPressure(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 26) = Format(Visibility(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 27) = Format(FlowToUpper(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 28) = Format(FlowToLower(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 29) = Format(SurfaceRad(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 30) = Format(FEDRadSum(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 31) = Format(OD_upper(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 32) = Format(OD_lower(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 8) = Format(COVolumeFraction(room, Tstamp, 1) * 1000000, formatstr)
+                            excelresults(nextRow - 1, 9) = Format(O2VolumeFraction(room, Tstamp, 1) * 100, formatstr)
+                            excelresults(nextRow - 1, 10) = Format(CO2VolumeFraction(room, Tstamp, 2) * 100, formatstr)
+                            excelresults(nextRow - 1, 11) = Format(COVolumeFraction(room, Tstamp, 2) * 1000000, formatstr)
+                            excelresults(nextRow - 1, 12) = Format(O2VolumeFraction(room, Tstamp, 2) * 100, formatstr)
+                            excelresults(nextRow - 1, 13) = Format(FEDSum(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 14) = Format(Upperwalltemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 15) = Format(CeilingTemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 16) = Format(Target(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 17) = Format(lowertemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 18) = Format(LowerWallTemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 19) = Format(FloorTemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 20) = Format(Y_pyrolysis(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 21) = Format(X_pyrolysis(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 22) = Format(Z_pyrolysis(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 23) = Format(FlameVelocity(room, 1, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 24) = Format(FlameVelocity(room, 2, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 25) = Format(RoomPressure(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 26) = Format(Visibility(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 27) = Format(FlowToUpper(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 28) = Format(FlowToLower(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 29) = Format(SurfaceRad(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 30) = Format(FEDRadSum(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 31) = Format(OD_upper(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 32) = Format(OD_lower(room, Tstamp), formatstr)
                             ' 2.3 approximates ln 10, converting optical density per metre to the
                             ' natural-log extinction coefficient; OD 0.5 gives k 1.15.
-                            excelresults(chartime - 1, 33) = Format(2.3 * OD_upper(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 34) = Format(2.3 * OD_lower(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 35) = Format(UFlowToOutside(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 36) = Format(HCNVolumeFraction(room, Tstamp, 1) * 1000000, formatstr)
-                            excelresults(chartime - 1, 37) = Format(HCNVolumeFraction(room, Tstamp, 2) * 1000000, formatstr)
-                            excelresults(chartime - 1, 38) = Format(SPR(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 39) = Format(UnexposedUpperwalltemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 40) = Format(UnexposedLowerwalltemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 41) = Format(UnexposedCeilingtemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 42) = Format(UnexposedFloortemp(room, Tstamp) - 273, formatstr)
-                            excelresults(chartime - 1, 49) = Format(NHL(1, room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 50) = Format(QCeiling(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 51) = Format(QUpperWall(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 52) = Format(QLowerWall(room, Tstamp), formatstr)
-                            excelresults(chartime - 1, 53) = Format(QFloor(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 33) = Format(2.3 * OD_upper(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 34) = Format(2.3 * OD_lower(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 35) = Format(UFlowToOutside(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 36) = Format(HCNVolumeFraction(room, Tstamp, 1) * 1000000, formatstr)
+                            excelresults(nextRow - 1, 37) = Format(HCNVolumeFraction(room, Tstamp, 2) * 1000000, formatstr)
+                            excelresults(nextRow - 1, 38) = Format(SPR(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 39) = Format(UnexposedUpperwalltemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 40) = Format(UnexposedLowerwalltemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 41) = Format(UnexposedCeilingtemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 42) = Format(UnexposedFloortemp(room, Tstamp) - 273, formatstr)
+                            excelresults(nextRow - 1, 49) = Format(NHL(1, room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 50) = Format(QCeiling(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 51) = Format(QUpperWall(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 52) = Format(QLowerWall(room, Tstamp), formatstr)
+                            excelresults(nextRow - 1, 53) = Format(QFloor(room, Tstamp), formatstr)
                             If room = fireroom Then
-                                excelresults(chartime - 1, 43) = Format(CJetTemp(Tstamp, 1, 0) - 273, formatstr)
-                                excelresults(chartime - 1, 44) = Format(CJetTemp(Tstamp, 2, 0) - 273, formatstr)
-                                excelresults(chartime - 1, 45) = Format(GlobalER(Tstamp), formatstr)
+                                excelresults(nextRow - 1, 43) = Format(CJetTemp(Tstamp, 1, 0) - 273, formatstr)
+                                excelresults(nextRow - 1, 44) = Format(CJetTemp(Tstamp, 2, 0) - 273, formatstr)
+                                excelresults(nextRow - 1, 45) = Format(GlobalER(Tstamp), formatstr)
                                 ' Detector columns are written only when at least one smoke
                                 ' detector exists, and only detector 1 is reported.
                                 If NumSmokeDetectors > 0 Then
-                                    excelresults(chartime - 1, 46) = Format(OD_outsideSD(1, Tstamp), formatstr)
-                                    excelresults(chartime - 1, 47) = Format(OD_insideSD(1, Tstamp), formatstr)
+                                    excelresults(nextRow - 1, 46) = Format(OD_outsideSD(1, Tstamp), formatstr)
+                                    excelresults(nextRow - 1, 47) = Format(OD_insideSD(1, Tstamp), formatstr)
                                 End If
-                                excelresults(chartime - 1, 48) = Format(LinkTemp(room, Tstamp) - 273, formatstr)
-                                excelresults(chartime - 1, 54) = Format(FuelBurningRate(0, room, Tstamp), formatstr)
-                                excelresults(chartime - 1, 55) = Format(FuelBurningRate(1, room, Tstamp), formatstr)
-                                excelresults(chartime - 1, 56) = Format(FuelBurningRate(2, room, Tstamp), formatstr)
-                                excelresults(chartime - 1, 57) = Format(FuelBurningRate(3, room, Tstamp), formatstr)
-                                excelresults(chartime - 1, 58) = Format(FuelBurningRate(4, room, Tstamp), formatstr)
-                                excelresults(chartime - 1, 59) = Format(FuelBurningRate(5, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 48) = Format(LinkTemp(room, Tstamp) - 273, formatstr)
+                                excelresults(nextRow - 1, 54) = Format(FuelBurningRate(0, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 55) = Format(FuelBurningRate(1, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 56) = Format(FuelBurningRate(2, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 57) = Format(FuelBurningRate(3, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 58) = Format(FuelBurningRate(4, room, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 59) = Format(FuelBurningRate(5, room, Tstamp), formatstr)
                                 ' Index 1 of HeatRelease feeds the unconstrained HRR column; index
                                 ' 2 feeds the HRR column.
-                                excelresults(chartime - 1, 60) = Format(HeatRelease(room, Tstamp, 1), formatstr)
+                                excelresults(nextRow - 1, 60) = Format(HeatRelease(room, Tstamp, 1), formatstr)
                                 ' Index 0 of the AST arrays feeds the incident radiant flux
                                 ' columns 61 to 64; index 1 feeds the convective coefficient
                                 ' columns 66 to 69.
-                                excelresults(chartime - 1, 61) = Format(QCeilingAST(room, 0, Tstamp), formatstr)
-                                excelresults(chartime - 1, 62) = Format(QUpperWallAST(room, 0, Tstamp), formatstr)
-                                excelresults(chartime - 1, 63) = Format(QLowerWallAST(room, 0, Tstamp), formatstr)
-                                excelresults(chartime - 1, 64) = Format(QFloorAST(room, 0, Tstamp), formatstr)
-                                excelresults(chartime - 1, 66) = Format(QCeilingAST(room, 1, Tstamp), formatstr)
-                                excelresults(chartime - 1, 67) = Format(QUpperWallAST(room, 1, Tstamp), formatstr)
-                                excelresults(chartime - 1, 68) = Format(QLowerWallAST(room, 1, Tstamp), formatstr)
-                                excelresults(chartime - 1, 69) = Format(QFloorAST(room, 1, Tstamp), formatstr)
-                                excelresults(chartime - 1, 70) = Format(Ceilingtempi(room, Tstamp) - 273, formatstr)
-                                excelresults(chartime - 1, 71) = Format(Upperwalltempi(room, Tstamp) - 273, formatstr)
-                                excelresults(chartime - 1, 72) = Format(Lowerwalltempi(room, Tstamp) - 273, formatstr)
-                                excelresults(chartime - 1, 73) = Format(Floortempi(room, Tstamp) - 273, formatstr)
-                                excelresults(chartime - 1, 65) = Format(TotalFuel(Tstamp), formatstr)
+                                excelresults(nextRow - 1, 61) = Format(QCeilingAST(room, 0, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 62) = Format(QUpperWallAST(room, 0, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 63) = Format(QLowerWallAST(room, 0, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 64) = Format(QFloorAST(room, 0, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 66) = Format(QCeilingAST(room, 1, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 67) = Format(QUpperWallAST(room, 1, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 68) = Format(QLowerWallAST(room, 1, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 69) = Format(QFloorAST(room, 1, Tstamp), formatstr)
+                                excelresults(nextRow - 1, 70) = Format(Ceilingtempi(room, Tstamp) - 273, formatstr)
+                                excelresults(nextRow - 1, 71) = Format(Upperwalltempi(room, Tstamp) - 273, formatstr)
+                                excelresults(nextRow - 1, 72) = Format(Lowerwalltempi(room, Tstamp) - 273, formatstr)
+                                excelresults(nextRow - 1, 73) = Format(Floortempi(room, Tstamp) - 273, formatstr)
+                                excelresults(nextRow - 1, 65) = Format(TotalFuel(Tstamp), formatstr)
                             End If
                             ' Lets the form repaint the status label and stay responsive during a
                             ' long export.
                             System.Windows.Forms.Application.DoEvents()
 
 
-                            chartime = chartime + 1
+                            nextRow = nextRow + 1
                         End If
                     Next
-                    ' chartime ends two past the last filled index, so excellastrow - 1 rows
+                    ' nextRow ends two past the last filled index, so excellastrow - 1 rows
                     ' covers the header and all samples; with 3 samples it is 5 and 4 rows are
                     ' written. It is a Short, so it must stay below 32768.
-                    excellastrow = chartime
+                    excellastrow = nextRow
                 End If
 
                 ' One bulk Range.Value assignment per sheet; the Resize trims the unused trailing
@@ -288,20 +288,20 @@ Partial Module MAIN
             excelresults(0, 1) = "Vent Fire (kW)"
 
             If NumberTimeSteps > 0 Then
-                chartime = 2
+                nextRow = 2
                 For Tstamp = 1 To stepcount
                     If Int(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval = 0 Then
-                        excelresults(chartime - 1, 0) = Format(tim(Tstamp, 1), formatstr)
-                        excelresults(chartime - 1, 1) = Format(ventfire(room, Tstamp), formatstr)
+                        excelresults(nextRow - 1, 0) = Format(tim(Tstamp, 1), formatstr)
+                        excelresults(nextRow - 1, 1) = Format(ventfire(room, Tstamp), formatstr)
 
-                        chartime = chartime + 1
+                        nextRow = nextRow + 1
                     End If
                 Next
             End If
 
             ' Only the first two columns are written, so leftover room data in the other columns
             ' is left out of this sheet.
-            sheet.Range("A1").Resize(chartime - 1, 2).Value = excelresults
+            sheet.Range("A1").Resize(nextRow - 1, 2).Value = excelresults
 
             Erase excelresults
 
@@ -408,7 +408,7 @@ Partial Module MAIN
                     End While
 
                     tsamp = 0
-                    chartime = 2
+                    nextRow = 2
                     ' The char arrays run from 0 while tim runs from 1, so Tstamp - 1 pairs each
                     ' sampled time with its char depth.
                     For Tstamp = 1 To stepcount
@@ -416,16 +416,16 @@ Partial Module MAIN
                         If Math.Round(Int(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait"
 
-                            excelresultschar(chartime - 1, 0) = Format(tim(Tstamp, 1) / 60, "general number")
+                            excelresultschar(nextRow - 1, 0) = Format(tim(Tstamp, 1) / 60, "general number")
                             ' Depths go in as numbers rather than formatted text.
-                            excelresultschar(chartime - 1, 1) = UWallCharDepth(Tstamp - 1)
-                            excelresultschar(chartime - 1, 2) = CeilingCharDepth(Tstamp - 1)
-                            chartime = chartime + 1
+                            excelresultschar(nextRow - 1, 1) = UWallCharDepth(Tstamp - 1)
+                            excelresultschar(nextRow - 1, 2) = CeilingCharDepth(Tstamp - 1)
+                            nextRow = nextRow + 1
                         End If
                     Next
                 End If
 
-                sheet.Range("A1").Resize(chartime - 1, 3).Value = excelresultschar
+                sheet.Range("A1").Resize(nextRow - 1, 3).Value = excelresultschar
                 Erase excelresultschar
                 Erase UWallCharDepth
                 Erase CeilingCharDepth
