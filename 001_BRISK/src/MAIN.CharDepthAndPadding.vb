@@ -7,7 +7,7 @@ Partial Module MAIN
     Public Function Chardepth_ceil(ByVal idr As Integer, ByRef cFLED As Double)
         Try
             ' Converted to kelvin before matching against the node temperatures.
-            Dim cLayerTemp As Double = chartemp + 273.0
+            Dim cCharTempK As Double = chartemp + 273.0
             Dim stepcount As Integer = GLOBAL_Renamed.stepcount
             Dim cDens As Double = CeilingDensity(idr)
             Dim cDeltaHc As Double = CeilingEffectiveHeatofCombustion(idr)
@@ -39,9 +39,9 @@ Partial Module MAIN
             Next idx
 
             'Calculate ceiling layer depth interpolating between node temperature values
-            Dim cFLET As Double
-            Interpolate_D(CeilingTemps, CeilingNodePositions, node, cLayerTemp, cFLET)
-            Chardepth_ceil = cFLET
+            Dim cCharDepth As Double
+            Interpolate_D(CeilingTemps, CeilingNodePositions, node, cCharTempK, cCharDepth)
+            Chardepth_ceil = cCharDepth
 
             Dim CeilingLayerArea As Double = RoomLength(idr) * RoomWidth(idr) * CLTaperc
             ' With length 5, width 4, 50% and depth 12, the volume is 10 * 12 / 1000 = 0.12.
