@@ -367,10 +367,10 @@ Partial Module MAIN
       Dim tablelength As Short, Qchar As Double, Qmax As Double, QULT As Double, burntime As Double, totalmass As Double, firstArea As Double, secondArea As Double
       Dim StandardCone(20) As Double
       Dim TFdelta As Double, CCF As Single
-      Dim b, m, FTPmax, TFNmax, varx As Double
+      Dim b, m, R2max, TFNmax, varx As Double
       Dim lnN(20) As Double
-      Dim sumlogarithmicError As Double
-      Dim openness As Short
+      Dim correlation As Double
+      Dim row As Short
       ' The outputs are reset first, so the "null.txt" early exit returns them as zero. FTP and
       ' Nmax are left as passed in.
       AreaUnderCurve = 0
@@ -396,25 +396,25 @@ Partial Module MAIN
          ' The regression needs at least two points. With fewer, FTP is 0 and Nmax keeps the
          ' caller's value.
          If tablelength > 1 Then
-            FTPmax = 0 : Nmax = 0
+            R2max = 0 : Nmax = 0
 
             ' The exponent is searched upward from 0.547 to 1 in steps of 0.001. The CCF kept is
-            ' the one with the largest squared sumlogarithmicError, and its slope m goes to
+            ' the one with the largest squared correlation, and its slope m goes to
             ' TFNmax. Strict ">" keeps the first of equal values.
             If IgnCorrelation = 0 Then
                CCF = 0.547
                Do
-                  For openness = 1 To tablelength
+                  For row = 1 To tablelength
                      ' Entries with time <= 0 are skipped but keep their previous value (0 on the
                      ' first pass). They are still passed to the regression.
-                     If time(openness) > 0 Then
-                        lnN(openness) = (1 / time(openness)) ^ (CCF)
+                     If time(row) > 0 Then
+                        lnN(row) = (1 / time(row)) ^ (CCF)
                      End If
-                  Next openness
+                  Next row
 
-                  Call RegressionL(hrrq, lnN, tablelength, varx, m, sumlogarithmicError)
-                  If sumlogarithmicError * sumlogarithmicError > FTPmax Then
-                     FTPmax = sumlogarithmicError * sumlogarithmicError
+                  Call RegressionL(hrrq, lnN, tablelength, varx, m, correlation)
+                  If correlation * correlation > R2max Then
+                     R2max = correlation * correlation
                      Nmax = CCF : TFNmax = m
                   End If
                   CCF += 0.001!
@@ -422,18 +422,18 @@ Partial Module MAIN
             Else
                CCF = 1.0
                Do
-                  For openness = 1 To tablelength
-                     If time(openness) > 0 Then
-                        lnN(openness) = (1 / time(openness)) ^ (CCF)
+                  For row = 1 To tablelength
+                     If time(row) > 0 Then
+                        lnN(row) = (1 / time(row)) ^ (CCF)
                      End If
-                  Next openness
+                  Next row
 
-                  Call RegressionL(hrrq, lnN, tablelength, varx, m, sumlogarithmicError)
+                  Call RegressionL(hrrq, lnN, tablelength, varx, m, correlation)
                   ' The squared value is rounded to two decimals before comparing. This search
                   ' runs downward from 1 to 0.5 in steps of 0.01, so among rounded ties the
                   ' largest CCF wins.
-                  If CStr(VB6.Format(sumlogarithmicError * sumlogarithmicError, "0.00")) > FTPmax Then
-                     FTPmax = CStr(VB6.Format(sumlogarithmicError * sumlogarithmicError, "0.00"))
+                  If CStr(VB6.Format(correlation * correlation, "0.00")) > R2max Then
+                     R2max = CStr(VB6.Format(correlation * correlation, "0.00"))
                      Nmax = CCF : TFNmax = m
                   End If
                   CCF += -0.01
@@ -443,11 +443,11 @@ Partial Module MAIN
             FTP = (1 / TFNmax) ^ (1 / Nmax)
             ' lnN still holds the last exponent tried, so it is rebuilt with the chosen one before
             ' the ignition correlation.
-            For openness = 1 To tablelength
-               If time(openness) > 0 Then
-                  lnN(openness) = (1 / time(openness)) ^ (Nmax)
+            For row = 1 To tablelength
+               If time(row) > 0 Then
+                  lnN(row) = (1 / time(row)) ^ (Nmax)
                End If
-            Next openness
+            Next row
 
             'Calculates the Ignition Correlation and Thermal Inertia, taking into account sample orientation. But this procedure does not adjust
             'the time delay for the standard geometry. That is fialled in the Time2Ingnition function.
@@ -481,10 +481,10 @@ Partial Module MAIN
       Dim tablelength As Short, Qchar As Double, Qmax As Double, QULT As Double, burntime As Double, totalmass As Double, firstArea As Double, secondArea As Double
       Dim StandardCone(20) As Double
       Dim TFdelta As Double, CCF As Single
-      Dim b, m, FTPmax, TFNmax, varx As Double
+      Dim b, m, R2max, TFNmax, varx As Double
       Dim lnN(20) As Double
-      Dim sumlogarithmicError As Double
-      Dim openness As Short
+      Dim correlation As Double
+      Dim row As Short
       Dim Q1stMinimum As Double
       AreaUnderCurve = 0
       IgnitionTemp = 0
@@ -510,27 +510,27 @@ Partial Module MAIN
          End If
 
          If tablelength > 1 Then
-            FTPmax = 0 : Nmax = 0
+            R2max = 0 : Nmax = 0
             If IgnCorrelation = 0 Then
             Else
                CCF = 0.5
                Do
                   CCF = CDec(CCF)
-                  For openness = 1 To tablelength
-                     If time(openness) > 0 Then
-                        lnN(openness) = 1 / ((time(openness)) ^ (1 / CCF))
+                  For row = 1 To tablelength
+                     If time(row) > 0 Then
+                        lnN(row) = 1 / ((time(row)) ^ (1 / CCF))
                      End If
-                  Next openness
+                  Next row
 
-                  Call RegressionL(lnN, hrrq, tablelength, b, m, sumlogarithmicError)
+                  Call RegressionL(lnN, hrrq, tablelength, b, m, correlation)
 
                   ' A fit whose intercept exceeds the first flux is never kept, however good its
                   ' error.
                   If Q1stMinimum < b Then
                      'Do nothing
                   Else
-                     If CStr(VB6.Format(sumlogarithmicError * sumlogarithmicError, "0.00")) > FTPmax Then
-                        FTPmax = CStr(VB6.Format(sumlogarithmicError * sumlogarithmicError, "0.00")) : Nmax = CCF : TFNmax = m : Qchar = b
+                     If CStr(VB6.Format(correlation * correlation, "0.00")) > R2max Then
+                        R2max = CStr(VB6.Format(correlation * correlation, "0.00")) : Nmax = CCF : TFNmax = m : Qchar = b
                      End If
                   End If
                   ' Search from 0.5 to 3 in steps of 0.1, with the first of equal rounded values
@@ -542,11 +542,11 @@ Partial Module MAIN
             ' For example, slope 30 and Nmax 2 give FTP = 30^2 = 900.
             FTP = (TFNmax) ^ (Nmax)
             QCritical = Qchar
-            For openness = 1 To tablelength
-               If time(openness) > 0 Then
-                  lnN(openness) = 1 / ((time(openness)) ^ (1 / Nmax))
+            For row = 1 To tablelength
+               If time(row) > 0 Then
+                  lnN(row) = 1 / ((time(row)) ^ (1 / Nmax))
                End If
-            Next openness
+            Next row
 
             'Calculates the Ignition Correlation and Thermal Inertia, taking into account sample orientation. But this procedure does not adjust
             'the time delay for the standard geometry. That is fialled in the Time2Ingnition function.
