@@ -432,8 +432,8 @@ Partial Module MAIN
                   ' The squared value is rounded to two decimals before comparing. This search
                   ' runs downward from 1 to 0.5 in steps of 0.01, so among rounded ties the
                   ' largest CCF wins.
-                  If CStr(VB6.Format(correlation * correlation, "0.00")) > R2max Then
-                     R2max = CStr(VB6.Format(correlation * correlation, "0.00"))
+                  If VB6.Format(correlation * correlation, "0.00") > R2max Then
+                     R2max = VB6.Format(correlation * correlation, "0.00")
                      Nmax = CCF : TFNmax = m
                   End If
                   CCF += -0.01
@@ -529,8 +529,8 @@ Partial Module MAIN
                   If Q1stMinimum < b Then
                      'Do nothing
                   Else
-                     If CStr(VB6.Format(correlation * correlation, "0.00")) > R2max Then
-                        R2max = CStr(VB6.Format(correlation * correlation, "0.00")) : Nmax = CCF : TFNmax = m : Qchar = b
+                     If VB6.Format(correlation * correlation, "0.00") > R2max Then
+                        R2max = VB6.Format(correlation * correlation, "0.00") : Nmax = CCF : TFNmax = m : Qchar = b
                      End If
                   End If
                   ' Search from 0.5 to 3 in steps of 0.1, with the first of equal rounded values
