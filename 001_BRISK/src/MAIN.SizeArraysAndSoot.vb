@@ -161,7 +161,6 @@ Partial Module MAIN
         'This computes total rate of soot mass generation (burning rate x soot yield for each fuel object)
         Dim Sumsootmass As Double      'local variable for summing soot mass for all objects in a given room
         Dim sootmass As Double      'mass of soot produced 
-        Dim BurnRate_Renamed As Double
         Dim dummy1 As Double
         Dim dummywall As Double
         Dim dummyceilig As Double
@@ -199,7 +198,7 @@ Partial Module MAIN
                 ' Qburner, dummywall and dummyceilig are read right after this call, so it must
                 ' run before the branches below. The returned rate itself is not used in this
                 ' branch.
-                BurnRate_Renamed = MassLoss_Object(j, T, Qburner, dummy1, dummywall, dummyceilig)
+                Call MassLoss_Object(j, T, Qburner, dummy1, dummywall, dummyceilig)
 
                 ' Only object 1 reaches this branch, and only when a room corner option is
                 ' selected. Its soot is taken from the burner heat release divided by
@@ -260,7 +259,6 @@ Partial Module MAIN
         'This computes total rate of soot mass generation (burning rate x soot yield for each fuel object)
         Dim Sumsootmass As Double      'local variable for summing soot mass for all objects in a given room
         Dim sootmass As Double      'mass of soot produced 
-        Dim BurnRate_Renamed As Double
         Dim dummy1 As Double
         Dim dummywall As Double
         Dim dummyceilig As Double
@@ -303,7 +301,7 @@ Partial Module MAIN
             Else        '(Bring in frmoptions setting for specified RoomType.  Assume value in room object first.)
 
 
-                BurnRate_Renamed = MassLoss_ObjectwithFuelResponse(j, T, Qburner, ox, ambT, plumeflow, E, 0, 0, 0)
+                Call MassLoss_ObjectwithFuelResponse(j, T, Qburner, ox, ambT, plumeflow, E, 0, 0, 0)
 
                 If WallEffectiveHeatofCombustion(fireroom) > 0.0# And CeilingEffectiveHeatofCombustion(fireroom) > 0.0# Then
                     If sootmode Then
