@@ -165,9 +165,7 @@ Partial Module MAIN
         Dim dummywall As Double
         Dim dummyceilig As Double
         Dim j As Integer
-        Dim NumberObjects1 As Integer
-        NumberObjects1 = GLOBAL_Renamed.NumberObjects
-        For j = 1 To NumberObjects1
+        For j = 1 To GLOBAL_Renamed.NumberObjects
             'Generate soot based on frmoptions settings, but before first object ignites soot yield is zero.
             If frmOptions1.optRCNone.Checked Or j > 1 Then
                 ' With sootmode on, the same two-stage yield applies to every object. postSoot is
@@ -263,7 +261,6 @@ Partial Module MAIN
         Dim dummywall As Double
         Dim dummyceilig As Double
         Dim j As Integer
-        Dim NumberObjects1 As Integer
         Dim ox As Double
         Dim E As Double
         Dim plumeflow As Double
@@ -275,8 +272,7 @@ Partial Module MAIN
         E = Target(fireroom, stepcount)
         plumeflow = massplumeflow(stepcount, fireroom)
         ambT = lowertemp(fireroom, stepcount)
-        NumberObjects1 = GLOBAL_Renamed.NumberObjects
-        For j = 1 To NumberObjects1
+        For j = 1 To GLOBAL_Renamed.NumberObjects
             'Generate soot based on frmoptions settings, but before first object ignites soot yield is zero.
             If frmOptions1.optRCNone.Checked Or j > 1 Then
                 If sootmode Then
