@@ -37,8 +37,8 @@ Partial Public Class frmInputs
         ' Only the first smoke detector (row 0) is plotted; the axis label shows it as detector 1.
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDRadialDist.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDRadialDist.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             ' The For variable room is a local that hides the form field of the same name, so this
             ' loop leaves the field unchanged. The buffer is sized from the array, but the loop
@@ -74,8 +74,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDZ.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDZ.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -110,8 +110,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDOD.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDOD.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -344,8 +344,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDcharlength.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDcharlength.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -445,8 +445,8 @@ Partial Public Class frmInputs
         Try
             ' Row count comes from the array's second dimension, but the fill loop below runs to
             ' NumberIterations.
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_fanflowrate.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_fanflowrate.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
                 tempdatain(room - 1) = GLOBAL_Renamed.mc_fanflowrate(isec - 1, room - 1)      'put values in tempdata
             Next
