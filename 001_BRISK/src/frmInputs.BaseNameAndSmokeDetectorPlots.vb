@@ -135,8 +135,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub RadialDistanceToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles RadialDistanceToolStripMenuItem2.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         ' NumberTimeSteps below 1 is treated as "no simulation run yet". The frequency plots have
         ' no such check.
@@ -177,7 +176,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             ' The axis label format matches the f1 format of the 90th percentile title below.
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.0"
@@ -213,8 +212,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub DistanceBelowCeilingToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles DistanceBelowCeilingToolStripMenuItem1.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -248,7 +246,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             ' Three decimals here, matching the f3 format of the percentile title below.
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
@@ -281,8 +279,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpticalDensityAtAlarmToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpticalDensityAtAlarmToolStripMenuItem.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -316,7 +313,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
 
@@ -369,8 +366,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub CharacteristicLengthToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CharacteristicLengthToolStripMenuItem1.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -404,7 +400,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.0"
 
