@@ -167,11 +167,9 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpeningTimeToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OpeningTimeToolStripMenuItem1.Click
-        Dim sdum As String
-        Dim ddum As Double
+        Dim chartTitle As String
         Dim iroom As Integer
-        sdum = ""
-        ddum = 0.01
+        chartTitle = ""
         Dim itemp As Integer
         itemp = CInt(NumericUpDownCounter.Value)
 
@@ -222,11 +220,10 @@ Partial Public Class frmInputs
             counter = 1
             iroom = 1 'room
             Dim fout As Double = 0.0
-            cdf_include_input(xtitle & " - Vent " & CStr(itemp), sdum, fout, iroom)
+            cdf_include_input(xtitle & " - Vent " & CStr(itemp), chartTitle, fout, iroom)
             ' room is taken from iroom after cdf_include_input runs. It picks both the cdftempdata
             ' slice and the "Room n" series name.
             room = iroom
-            ddum = fout
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
             Dim j As Integer
@@ -266,11 +263,9 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpeningDurationToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OpeningDurationToolStripMenuItem1.Click
-        Dim sdum As String
-        Dim ddum As Double
+        Dim chartTitle As String
         Dim iroom As Integer
-        sdum = ""
-        ddum = 0.01
+        chartTitle = ""
         Dim itemp As Integer
         itemp = CInt(NumericUpDownCounter.Value)
 
@@ -320,9 +315,8 @@ Partial Public Class frmInputs
             counter = 1
             iroom = 1 'room
             Dim fout As Double = 0.0
-            cdf_include_input(xtitle & " - Vent " & CStr(itemp), sdum, fout, iroom)
+            cdf_include_input(xtitle & " - Vent " & CStr(itemp), chartTitle, fout, iroom)
             room = iroom
-            ddum = fout
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
             Dim j As Integer
