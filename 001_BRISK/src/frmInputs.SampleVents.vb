@@ -58,10 +58,10 @@ skip:
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
                 ' varvalue is the value used when the distribution is not one of the named ones.
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
                 ' The id is 1-based; it selects row id - 1 of the output table. An id of 0 or past
                 ' the table's rows throws inside the shuffle loop.
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' If two entries share a vent id and this name, the later entry overwrites the
                 ' earlier one's row.
@@ -69,7 +69,7 @@ skip:
 
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         ' Stratum k covers [(k-1)/N, k/N), and one uniform draw places the point
@@ -146,7 +146,7 @@ skip:
                         ' gets the same varvalue. The string produced by ToString is converted
                         ' back to Double on assignment because Option Strict is Off.
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -187,15 +187,15 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' This pass has no Gamma branch, so an entry marked Gamma is treated as a constant
                 ' here.
                 If loc_variable_name = "width" Then
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         ' Same stratum formula as the height pass. All N entries of tempdatain are
@@ -245,7 +245,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -276,15 +276,15 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' An entry marked Gamma falls to the constant branch in this pass.
                 If loc_variable_name = "prob" Then
 
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -331,7 +331,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -360,15 +360,15 @@ skip:
             For Each oCurrentVent In oVentDistributions
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "HOreliability" Then
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -414,7 +414,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -444,8 +444,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "integrity" Then
@@ -453,7 +453,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -499,7 +499,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -529,8 +529,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "maxopening" Then
@@ -538,7 +538,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -584,7 +584,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -614,8 +614,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' The name must match exactly. A maxopening entry is handled only by the pass
                 ' above, not here.
@@ -624,7 +624,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -670,7 +670,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -700,8 +700,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "gastemp" Then
@@ -709,7 +709,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -755,7 +755,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -785,8 +785,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "opentime" Then
@@ -794,7 +794,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -840,7 +840,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -871,8 +871,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "duration" Then
@@ -880,7 +880,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -926,7 +926,7 @@ skip:
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
