@@ -83,11 +83,11 @@ skip:
                     If loc_variable_distribution = "Normal" Then
                         ' The NMath NormalDistribution constructor takes the variance, not the
                         ' standard deviation, so variance is passed as stored.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
                         ' From here ubound and lbound hold cumulative probabilities, not values in
                         ' the variable's units.
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             ' Clamping probabilities to [CDF(lbound), CDF(ubound)] keeps every
                             ' inverse-CDF result within the entry's bounds. Strata falling outside
@@ -101,7 +101,7 @@ skip:
                             ' The inverse CDF is non-decreasing, so Yinput comes out in stratum
                             ' order, with the smallest values first. The shuffle below is what
                             ' breaks this ordering across iterations.
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
@@ -110,18 +110,18 @@ skip:
                         ' The uniform inverse CDF is lbound + p × (ubound − lbound). For example,
                         ' bounds 1 and 3 with p = 0.625 give 2.25. No clamping is needed because
                         ' every p already lies in [0, 1).
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
                         ' Argument order is lower, upper, mode, and the mode is expected to lie
                         ' between the two bounds.
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
@@ -130,9 +130,9 @@ skip:
                         ' The NMath LognormalDistribution constructor takes a standard deviation
                         ' as its second argument, so the stored variance is square-rooted here.
                         ' This differs from the normal branch, which passes the variance directly.
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'START Gamma DISTRIBUTION
@@ -206,30 +206,30 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly, as in the height pass.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
@@ -237,9 +237,9 @@ skip:
                     ElseIf loc_variable_distribution = "Log Normal" Then
                         ' The standard deviation comes from the square root of the variance, as in
                         ' the height pass.
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -294,38 +294,38 @@ skip:
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly here, while the Log Normal branch takes
                         ' its square root.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -377,38 +377,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -462,38 +462,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -547,38 +547,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -633,38 +633,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -718,38 +718,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -803,38 +803,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
@@ -889,38 +889,38 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
