@@ -135,29 +135,29 @@ Partial Public Class frmInputs
 
             ReDim mc_sprnum(NumberRooms, maxpt + 1, maxiter - 1)
 
-            Dim soltr(maxiter) As String
-            Dim solval As String
+            Dim outputFiles(maxiter) As String
+            Dim fileNumber As String
             iter = 0
 
 
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(RiskDataDirectory, FileIO.SearchOption.SearchTopLevelOnly, "output*.xml")
-                solval = My.Computer.FileSystem.GetName(foundFile)
-                solval = solval.Replace(".xml", "")
-                solval = solval.Replace("output", "")
+                fileNumber = My.Computer.FileSystem.GetName(foundFile)
+                fileNumber = fileNumber.Replace(".xml", "")
+                fileNumber = fileNumber.Replace("output", "")
                 ' Files are placed by the number in their name, not by the order they are listed.
                 ' For example, "output3.xml" becomes "3" and goes to slot 2. A name that is not a
                 ' number after stripping raises an error and ends the whole read.
-                soltr(CInt(solval) - 1) = foundFile
+                outputFiles(CInt(fileNumber) - 1) = foundFile
                 iter = iter + 1
             Next
 
             iter = 0
-            ' The loop stops at the first empty slot. soltr has one more slot than there are
+            ' The loop stops at the first empty slot. outputFiles has one more slot than there are
             ' files, so that last slot stays Nothing and ends the loop. A gap in the file
             ' numbering also ends reading at that gap.
-            While soltr(iter) <> Nothing
+            While outputFiles(iter) <> Nothing
 
-                temp_str = soltr(iter)
+                temp_str = outputFiles(iter)
 
                 If temp_str <> "" Then
                 filtest = Dir(temp_str, FileAttribute.Normal)
