@@ -1,7 +1,7 @@
 Option Strict On
 
 Imports System.ComponentModel
-Imports NMathStats
+Imports CenterSpace.NMath.Stats
 Imports System.Math
 Imports System.Data.SqlClient
 Imports System.Web

@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic.FileIO.FileSystem
 Imports System.Object
 Imports Microsoft.VisualBasic.Compatibility
 Imports System.Math
-Imports NMathStats
+Imports CenterSpace.NMath.Stats
 Partial Module MAIN
 
     ''' <summary>

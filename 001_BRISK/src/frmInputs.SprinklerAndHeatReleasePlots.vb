@@ -1,5 +1,4 @@
 Imports System.Windows.Forms.DataVisualization.Charting
-Imports NMathStats
 Imports CenterSpace.NMath.Core
 Imports CenterSpace.NMath.Matrix
 Imports System.ComponentModel
