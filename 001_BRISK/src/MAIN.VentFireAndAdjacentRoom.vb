@@ -30,7 +30,7 @@ Partial Module MAIN
             End If
             For i = 1 To GLOBAL_Renamed.NumberTimeSteps
                 graphdata(i, j) = GLOBAL_Renamed.tim(i, 1)
-                graphdata(i, j + 1) = CType(datatobeplotted(room, i) * DataMultiplier + DataShift, Double)
+                graphdata(i, j + 1) = datatobeplotted(room, i) * DataMultiplier + DataShift
             Next i
             If room = GLOBAL_Renamed.NumberRooms + 1 Then graphdata(0, j) = "Outside"
             room = room + 1
@@ -136,7 +136,7 @@ Partial Module MAIN
                     For ii = 1 To NumberTimeSteps
                         ' Here datatobeplotted is indexed (time step, room), the reverse of
                         ' Graph_data_ventfire.
-                        tempx(ii) = CType((datatobeplotted(ii, j) * DataMultiplier + DataShift), Double)
+                        tempx(ii) = datatobeplotted(ii, j) * DataMultiplier + DataShift
                         With frmPlot.Chart1.Series("Room " & j)
                             ' Only a timeunit of 60 is labelled minutes; any other value divides
                             ' the time but is labelled seconds.
