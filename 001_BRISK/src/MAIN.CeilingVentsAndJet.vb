@@ -64,12 +64,12 @@ Partial Module MAIN
         z = CSng(RoomHeight(fireroom) - FireHeight(1))
         If FireLocation(1) = 0 Then
             ' Example: Q = 1000, z = 2 gives a rise of about 532 above InteriorTemp.
-            Return CDbl(16.9 * Q ^ (2 / 3) * z ^ (-5 / 3)) + InteriorTemp
+            Return 16.9 * Q ^ (2 / 3) * z ^ (-5 / 3) + InteriorTemp
         ElseIf FireLocation(1) = 1 Then
             ' A wall fire is treated as double the heat release, a corner fire as four times.
-            Return CDbl(16.9 * (2 * Q) ^ (2 / 3) * z ^ (-5 / 3)) + InteriorTemp
+            Return 16.9 * (2 * Q) ^ (2 / 3) * z ^ (-5 / 3) + InteriorTemp
         Else
-            Return CDbl(16.9 * (4 * Q) ^ (2 / 3) * z ^ (-5 / 3)) + InteriorTemp
+            Return 16.9 * (4 * Q) ^ (2 / 3) * z ^ (-5 / 3) + InteriorTemp
         End If
     End Function
 

@@ -688,8 +688,8 @@ Label0:
                     'sets the value of Q for tenability and fre model inputs if useCLT is True and FO is False
 
                     If useCLTmodel = True And postFlashoverOption = False Then
-                        QWall = CDbl(wall_char(stepcount, 1) * WallEffectiveHeatofCombustion(fireroom) * 1000.0)
-                        QCeiling = CDbl(ceil_char(stepcount, 1) * CeilingEffectiveHeatofCombustion(fireroom) * 1000.0)
+                        QWall = wall_char(stepcount, 1) * WallEffectiveHeatofCombustion(fireroom) * 1000.0
+                        QCeiling = ceil_char(stepcount, 1) * CeilingEffectiveHeatofCombustion(fireroom) * 1000.0
                         ' With CLT before flashover the returned value includes wall and ceiling
                         ' char burning, while Q holds only the object's own rate.
                         Get_HRR = answer + QWall + QCeiling

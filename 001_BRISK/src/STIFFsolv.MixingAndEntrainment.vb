@@ -31,10 +31,10 @@ ReDim ye(2)
                 'bottom vent    
                 If j <> NumberRooms + 1 Then
                     'Use Heskestad's plume entrainment (corner doorway)
-                    ye(1) = 0.5 * TL(2) / TU(1) * (1 - ylay(1) / (dz)) * CDbl(WallLength2(i, j, m) / VentWidth(i, j, m)) ^ (1 / 4) * r1l
+                    ye(1) = 0.5 * TL(2) / TU(1) * (1 - ylay(1) / (dz)) * (WallLength2(i, j, m) / VentWidth(i, j, m)) ^ (1 / 4) * r1l
                 Else
                     'Use Heskestad's plume entrainment (1/2 length from center)
-                    ye(1) = 0.5 * TL(2) / TU(1) * (1 - ylay(1) / (dz)) * CDbl((2 ^ 0.5)) * r1l
+                    ye(1) = 0.5 * TL(2) / TU(1) * (1 - ylay(1) / (dz)) * (2 ^ 0.5) * r1l
                 End If
                 ' Mass ye(1) moves from the upper to the lower layer of side 1 and carries the
                 ' upper-layer state (cpu, TU, conu). Each pair of updates adds to one layer
@@ -60,7 +60,7 @@ ReDim ye(2)
             If dz <= ylay(1) And dz >= ylay(2) Then
                 'bottom vent 
                 'Use Heskestad's plume entrainment (corner doorway)
-                ye(2) = 0.5 * TL(1) / TU(2) * (1 - ylay(2) / (dz)) * CDbl(WallLength1(i, j, m) / VentWidth(i, j, m)) ^ (1 / 4) * r2l
+                ye(2) = 0.5 * TL(1) / TU(2) * (1 - ylay(2) / (dz)) * (WallLength1(i, j, m) / VentWidth(i, j, m)) ^ (1 / 4) * r2l
                 r2u = r2u - ye(2)
                 r2l = r2l + ye(2)
                 e2u = e2u - 1000 * cpu(2) * ye(2) * TU(2)
