@@ -279,7 +279,7 @@ errhandler:
                     RESULTLOG = "FED(gases) Exceeded " & VB6.Format(FEDEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblFED.Text = RESULTLOG
                     ' The newest message is put at the top of the log.
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i
@@ -385,7 +385,7 @@ errhandler:
                     Dim RESULTLOG As String
                     RESULTLOG = "FED(CO) Exceeded " & VB6.Format(FEDEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblFED.Text = RESULTLOG
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i
@@ -478,7 +478,7 @@ errhandler:
                     Dim RESULTLOG As String
                     RESULTLOG = "FED(thermal) Exceeded " & VB6.Format(TargetEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblTarget.Text = RESULTLOG
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i

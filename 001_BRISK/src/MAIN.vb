@@ -219,7 +219,7 @@ line:
                     Dim msg As String = tim & " sec.  Upper layer temperature exceeds " & Format(TempEndPoint, "") & " C in room " & cc.ToString
                     ' The log is only written when the project directory is the risk data
                     ' directory. New lines are prepended, so the newest comes first.
-                    If ProjectDirectory = RiskDataDirectory Then frmInputs.rtb_log.Text = msg.ToString & vbCr & frmInputs.rtb_log.Text
+                    If ProjectDirectory = RiskDataDirectory Then frmInputs.rtb_log.Text = msg & vbCr & frmInputs.rtb_log.Text
                     VM2UpperTemp = 1
                 End If
             End If
@@ -232,11 +232,11 @@ line:
                 ' instead. The label above still shows MonitorHeight.
                 If MonitorHeight > RoomHeight(cc) Then
                     Dim msg As String = tim & " sec. Visibility at " & RoomHeight(cc) & "m above floor reduced to " & VB6.Format(VisibilityEndPoint, "") & " m in room " & cc.ToString
-                    If ProjectDirectory = RiskDataDirectory Then frmInputs.rtb_log.Text = msg.ToString & vbCr & frmInputs.rtb_log.Text
+                    If ProjectDirectory = RiskDataDirectory Then frmInputs.rtb_log.Text = msg & vbCr & frmInputs.rtb_log.Text
                 Else
                     Dim msg As String = tim & " sec. Visibility at " & MonitorHeight & "m above floor reduced to " & VB6.Format(VisibilityEndPoint, "") & " m in room " & cc.ToString
                     If ProjectDirectory = RiskDataDirectory Then  ' if the call is made from 'risk'...
-                        frmInputs.rtb_log.Text = msg.ToString & vbCr & frmInputs.rtb_log.Text    ' then write to log file.
+                        frmInputs.rtb_log.Text = msg & vbCr & frmInputs.rtb_log.Text    ' then write to log file.
                     End If
                 End If
             End If

@@ -227,7 +227,7 @@ Partial Module STIFFsolv
                 VentilationLimitFlag = True
                 Flagstring2 = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(FlagVar, "0") & " kW."
                 If ProjectDirectory = RiskDataDirectory Then
-                    frmInputs.rtb_log.Text = Flagstring2.ToString & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = Flagstring2 & vbCr & frmInputs.rtb_log.Text
                 End If
                 If VM2 = True Then
                     ' For example, a 1000 kW limit with a 2000 kW original peak gives a peak of

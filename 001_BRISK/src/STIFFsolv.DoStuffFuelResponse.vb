@@ -136,7 +136,7 @@ Partial Module STIFFsolv
                 ventilationlimitflag = True
                 ventilationtxt = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(alphavalue, "0") & " kW."
                 If (ProjectDirectory = RiskDataDirectory) Then
-                    frmInputs.rtb_log.Text = ventilationtxt.ToString & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = ventilationtxt & vbCr & frmInputs.rtb_log.Text
                 End If
                 ' Caps the peak: a limit of 400 kW gives a cap of 600 kW unless originalpeakhrr is
                 ' lower.
