@@ -86,7 +86,7 @@ Partial Public Class frmInputs
             ' example, room 2, iterations 1 to 10 and base name "run" give ProjectDirectory &
             ' "excel_dump_R2_1_10_run".
             Dim OutFileName As String = ProjectDirectory & "excel_dump_R" + System.Convert.ToString(iRoomNo) + "_" +
-                                        System.Convert.ToString(iFromIter) + "_" + System.Convert.ToString(iToIter) + "_" + System.Convert.ToString(txtBaseName.Text)
+                                        System.Convert.ToString(iFromIter) + "_" + System.Convert.ToString(iToIter) + "_" + txtBaseName.Text
 			saveFileDialog1.FileName = VB.Mid(OutFileName, 1, Len(OutFileName))
 
 

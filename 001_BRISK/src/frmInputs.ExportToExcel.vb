@@ -50,17 +50,17 @@ Partial Public Class frmInputs
             '***************************************************
 
             Select Case Chart3.ChartAreas("ChartArea1").AxisY.Title
-                Case "Upper Layer Temperature (C)" : paramName = RiskDataDirectory & "excel_UT_" & Convert.ToString(txtBaseName.Text)
-                Case "Heat Release Rate (kW)" : paramName = RiskDataDirectory & "excel_HRR_" & Convert.ToString(txtBaseName.Text)
-                Case "Lower Layer Temperature (C)" : paramName = RiskDataDirectory & "excel_LT_" & Convert.ToString(txtBaseName.Text)
-                Case "Layer Height (m)" : paramName = RiskDataDirectory & "excel_LH_" & Convert.ToString(txtBaseName.Text)
-                Case "FED gases (-)" : paramName = RiskDataDirectory & "excel_FEDGases_" & Convert.ToString(txtBaseName.Text)
-                Case "FED thermal (-)" : paramName = RiskDataDirectory & "excel_FEDThermal_" & Convert.ToString(txtBaseName.Text)
-                Case "Visibility (m)" : paramName = RiskDataDirectory & "excel_Visi_" & Convert.ToString(txtBaseName.Text)
-                Case "No. Sprinklers Activated" : paramName = RiskDataDirectory & "excel_SPR_" & Convert.ToString(txtBaseName.Text)
-                Case "Sprinkler Response Time" : paramName = RiskDataDirectory & "excel_SRT_" & Convert.ToString(txtBaseName.Text)
-                Case "FLED (Actual) MJ/m2" : paramName = RiskDataDirectory & "excel_FLEDactual_" & Convert.ToString(txtBaseName.Text)
-                Case "Fire Growth Alpha Coefficient Fitted (kW/s2)" : paramName = RiskDataDirectory & "excel_misc_" & Convert.ToString(txtBaseName.Text)
+                Case "Upper Layer Temperature (C)" : paramName = RiskDataDirectory & "excel_UT_" & txtBaseName.Text
+                Case "Heat Release Rate (kW)" : paramName = RiskDataDirectory & "excel_HRR_" & txtBaseName.Text
+                Case "Lower Layer Temperature (C)" : paramName = RiskDataDirectory & "excel_LT_" & txtBaseName.Text
+                Case "Layer Height (m)" : paramName = RiskDataDirectory & "excel_LH_" & txtBaseName.Text
+                Case "FED gases (-)" : paramName = RiskDataDirectory & "excel_FEDGases_" & txtBaseName.Text
+                Case "FED thermal (-)" : paramName = RiskDataDirectory & "excel_FEDThermal_" & txtBaseName.Text
+                Case "Visibility (m)" : paramName = RiskDataDirectory & "excel_Visi_" & txtBaseName.Text
+                Case "No. Sprinklers Activated" : paramName = RiskDataDirectory & "excel_SPR_" & txtBaseName.Text
+                Case "Sprinkler Response Time" : paramName = RiskDataDirectory & "excel_SRT_" & txtBaseName.Text
+                Case "FLED (Actual) MJ/m2" : paramName = RiskDataDirectory & "excel_FLEDactual_" & txtBaseName.Text
+                Case "Fire Growth Alpha Coefficient Fitted (kW/s2)" : paramName = RiskDataDirectory & "excel_misc_" & txtBaseName.Text
 
             End Select
 

@@ -504,7 +504,7 @@ Partial Public Class frmInputs
         End If
 
         Try
-            paramName = RiskDataDirectory & tag & Convert.ToString(txtBaseName.Text)
+            paramName = RiskDataDirectory & tag & txtBaseName.Text
             objApp = CreateObject("Excel.Application")
             objBook = objApp.Workbooks.Add
             objSheet = objBook.ActiveSheet
