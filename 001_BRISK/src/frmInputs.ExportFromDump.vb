@@ -87,7 +87,7 @@ Partial Public Class frmInputs
             ' "excel_dump_R2_1_10_run".
             Dim OutFileName As String = ProjectDirectory & "excel_dump_R" + System.Convert.ToString(iRoomNo) + "_" +
                                         System.Convert.ToString(iFromIter) + "_" + System.Convert.ToString(iToIter) + "_" + txtBaseName.Text
-			saveFileDialog1.FileName = VB.Mid(OutFileName, 1, Len(OutFileName))
+			saveFileDialog1.FileName = OutFileName
 
 
 			If myFileInUse((saveFileDialog1.FileName)) = True Then
