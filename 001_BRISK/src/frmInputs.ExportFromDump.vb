@@ -162,11 +162,9 @@ Partial Public Class frmInputs
 
                 'Workbook identifier - changes for different iteration results. 
                 sName = file_dump.ReadString
-                Dim sEnv As String
-                sEnv = sName
                 ' The layout of the record header depends on the identifier: when it contains
                 ' "201", one extra Int32 follows it and must be consumed before the counts.
-                If VB.InStrRev(sEnv, "201") <> 0 Then
+                If VB.InStrRev(sName, "201") <> 0 Then
                     Dim this_random_number As Integer = file_dump.ReadInt32
                 End If
 
