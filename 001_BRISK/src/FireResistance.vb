@@ -41,7 +41,7 @@ Partial Module MAIN
     ''' <summary>sigma T^4 (kW/m2) of the ISO 834 furnace at s seconds.</summary>
     Private Function ISO834_EmissivePower(ByVal s As Double) As Double
         Dim Tk As Double = 293 + 345 * Log10(8 * s / 60 + 1)
-        Return 0.0000000566961 * Tk ^ 4 / 1000
+        Return StefanBoltzmann * Tk ^ 4 / 1000
     End Function
 
     ''' <summary>
