@@ -200,7 +200,7 @@ errhandler:
                     Exit Sub
                 End If
                 If tim(i, 1) > StartOccupied And tim(i, 1) <= EndOccupied Then
-                    'If you are in the lower layer
+                    'If you are in the upper layer
                     'After start and before End time loop
                     If layerheight(OccupiedRoom, i) <= MonitorHeight Then
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 1)) < 0.13 Then
@@ -237,7 +237,7 @@ errhandler:
                                 FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average * (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 1) + HCNVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000))))
                             End If
                         End If
-                    Else 'if below the plume layer otherwise (upper layer) ..
+                    Else 'if below the plume layer otherwise (lower layer) ..
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 2)) < 0.13 Then
                             FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
                         End If
@@ -279,7 +279,7 @@ errhandler:
                     RESULTLOG = "FED(gases) Exceeded " & VB6.Format(FEDEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblFED.Text = RESULTLOG
                     ' The newest message is put at the top of the log.
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i
@@ -293,7 +293,7 @@ errhandler:
 
     Sub FED_CO_iso13571_multi()
         Dim i, j As Integer
-        Dim FEDCO As Single
+        Dim FEDO2Sum As Single
         Dim FEDCOSum As Double
         Dim FEDCO2Average As Single
         Dim OccupiedRoom As Integer
@@ -301,9 +301,9 @@ errhandler:
         Try
             If IsNothing(tim) = True Then Exit Sub
             If NumberTimeSteps < 1 Then Exit Sub
-            ' In this routine FEDCO accumulates the low-oxygen term, not a CO constant. Both sums
-            ' restart at zero on each call, so redrawing does not add to the previous result.
-            FEDCO = 0 'in case of multiple redraws
+            ' Both sums restart at zero on each call, so redrawing does not add to the previous
+            ' result.
+            FEDO2Sum = 0 'in case of multiple redraws
             FEDCOSum = 0
             For i = 1 To NumberTimeSteps + 1
                 ' This stops the loop if NumberTimeSteps + 1 goes past the rows held in tim.
@@ -331,11 +331,11 @@ errhandler:
                     Exit Sub
                 End If
                 If tim(i, 1) > StartOccupied And tim(i, 1) <= EndOccupied Then
-                    'If you are in the lower layer
+                    'If you are in the upper layer
                     'After start and before End time loop
                     If layerheight(OccupiedRoom, i) <= MonitorHeight Then
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 1)) < 0.13 Then
-                            FEDCO = FEDCO + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 1) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 1) * 100) / 2)))))
+                            FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 1) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 1) * 100) / 2)))))
                         End If
                         ' Unlike FED_gases_multi, any CO2 above zero applies the exp(0.2*%CO2)
                         ' factor here.
@@ -355,9 +355,9 @@ errhandler:
                             ' factor.
                             FEDCOSum = FEDCOSum + timestep / 2100000 * FEDCO2Average * ((COVolumeFraction(OccupiedRoom, i, 1) + COVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000)
                         End If
-                    Else 'if below the plume layer otherwise (upper layer) ..
+                    Else 'if below the plume layer otherwise (lower layer) ..
                         If CSng(O2VolumeFraction(OccupiedRoom, i, 2)) < 0.13 Then
-                            FEDCO = FEDCO + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
+                            FEDO2Sum = FEDO2Sum + (((timestep / 60) / Math.Exp(8.13 - (0.54 * (20.9 - (O2VolumeFraction(OccupiedRoom, i, 2) * 100 + O2VolumeFraction(OccupiedRoom, i - 1, 2) * 100) / 2)))))
                         End If
                         If CO2VolumeFraction(OccupiedRoom, i, 2) > 0 Then
                             FEDD1 = Math.Exp(0.2 * CO2VolumeFraction(OccupiedRoom, i, 2) * 100)
@@ -375,8 +375,8 @@ errhandler:
                     End If
                 End If ' before time > Start, After < t < End conditional
 
-                If FEDCO + FEDCOSum < 1 Then
-                    FEDSum(fireroom, i) = FEDCO + FEDCOSum
+                If FEDO2Sum + FEDCOSum < 1 Then
+                    FEDSum(fireroom, i) = FEDO2Sum + FEDCOSum
                 Else
                     FEDSum(fireroom, i) = 1
                 End If
@@ -385,7 +385,7 @@ errhandler:
                     Dim RESULTLOG As String
                     RESULTLOG = "FED(CO) Exceeded " & VB6.Format(FEDEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblFED.Text = RESULTLOG
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i
@@ -478,7 +478,7 @@ errhandler:
                     Dim RESULTLOG As String
                     RESULTLOG = "FED(thermal) Exceeded " & VB6.Format(TargetEndPoint, "") & " at " & VB6.Format(tim(i, 1), "0.0") & " Seconds."
                     frmEndPoints.lblTarget.Text = RESULTLOG
-                    frmInputs.rtb_log.Text = RESULTLOG.ToString() & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = RESULTLOG & vbCr & frmInputs.rtb_log.Text
                     j = 1
                 End If
             Next i

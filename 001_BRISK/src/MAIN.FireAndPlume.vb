@@ -13,7 +13,7 @@ Partial Module MAIN
         'declaring variables
         Dim k, icount As Short
         Dim MinInhalationRate, MassToxicProduct As Single
-        Dim O2FED, MinimumLethalConcentration, CO2Effect, CO2Effect1, CO2Effect2 As Single
+        Dim O2FED, COppm, CO2Effect, CO2Effect1, CO2Effect2 As Single
         Dim COFED, HCNFED As Double
         Dim FlagMessageFED As Short
 
@@ -83,9 +83,9 @@ Partial Module MAIN
                     ' about 110 minutes to reach 1.
                     If COVolumeFraction(room, k, 1) > COVolumeFraction(room, 1, 1) Then
                         'voume fraction of CO in ppmv
-                        MinimumLethalConcentration = ((COVolumeFraction(room, k, 1) + COVolumeFraction(room, k + 1, 1)) / 2) * 1000000#
+                        COppm = ((COVolumeFraction(room, k, 1) + COVolumeFraction(room, k + 1, 1)) / 2) * 1000000#
                         'multiplies by the average of ppmv at timestep n and timestep n +1 by time step divided by the effect of CO2 on breathing rate
-                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * MinimumLethalConcentration ^ 1.036
+                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * COppm ^ 1.036
                     End If
 
                     'if HCN is greater than 2 gases everytime step
@@ -114,10 +114,10 @@ Partial Module MAIN
 
                     If COVolumeFraction(room, k, 2) > COVolumeFraction(room, 1, 2) Then
                         'voume fraction of CO in ppmv
-                        MinimumLethalConcentration = ((COVolumeFraction(room, k, 2) + COVolumeFraction(room, k + 1, 2)) / 2) * 1000000#
+                        COppm = ((COVolumeFraction(room, k, 2) + COVolumeFraction(room, k + 1, 2)) / 2) * 1000000#
                         'multiplies by the average of ppmv at timestep n and timestep n +1 by time step divided by the effect of CO2 on breathing rate
                         'coFED sum due to inhaleation of toxicants from equation reported in Purser - Handbook of Chemistry and Physics pp F-207
-                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * MinimumLethalConcentration ^ 1.036
+                        COFED = COFED + Timestep / 60 * CO2Effect * 0.00003317 * MinInhalationRate / MassToxicProduct * COppm ^ 1.036
                     End If
 
                     'if HCN is greater than 2 gases everytime step
@@ -316,35 +316,35 @@ Error_Renamed:
         'uses power law for flames in open (vertical) and horizontal directions
 
         'declaring variables
-        Dim dummy As Double
+        Dim powerlawHRR As Double
         Dim HRR_Power, HRR_decay As Double
-        Static fLimitedHRRpreFO As Boolean
+        Static postFlashoverOption As Boolean
 
         ' The post-flashover option is read only when tim = 0 and kept in a Static, so changing it
         ' mid-run has no effect until a run starts again at zero.
-        If tim = 0 Then fLimitedHRRpreFO = frmOptions1.optPostFlashover.Checked
+        If tim = 0 Then postFlashoverOption = frmOptions1.optPostFlashover.Checked
 
         'if postflashover is checked
-        If Flashover And fLimitedHRRpreFO = True Then
+        If Flashover And postFlashoverOption = True Then
             'calculates massloss_total and the limits the maximum heat release rate, Q, to the flashover condition, based on ventilation
             'if setting pre-flashover fls to true
             'Q is limited to what is produced by flashover.
-            dummy = MassLoss_Total(tim) * NewHoC_fuel * 1000
+            powerlawHRR = MassLoss_Total(tim) * NewHoC_fuel * 1000
             ' After flashover with that option the rate comes from MassLoss_Total times
             ' NewHoC_fuel, bypassing the growth curve, the sprinkler and PeakHRR.
-            Get_HRR_powerlaw = dummy
-            Q = dummy
+            Get_HRR_powerlaw = powerlawHRR
+            Q = powerlawHRR
             Exit Function
         End If
         'calculates Q based on the if statements below
-        If fLimitedHRRpreFO = False And stepcount > 1 Then
+        If postFlashoverOption = False And stepcount > 1 Then
             ' Without the post-flashover option, once the fuel burned by the previous step exceeds
             ' InitialFuelMass the rate is zero.
             If TotalFuel(stepcount - 1) > InitialFuelMass Then
                 'postflashover is not checked
                 'if time is not the first time set
                 'Q depends upon total amounts of fuel mass
-                'if the total_fuel is greater than the initial fuel mass then set dummy and hrr to 0.0
+                'if the total_fuel is greater than the initial fuel mass then set powerlawHRR and hrr to 0.0
                 Get_HRR_powerlaw = 0.0#
                 Q = 0.0#
                 Exit Function
@@ -396,12 +396,12 @@ Error_Renamed:
                     ' Linear ramp over 15 s from the growth value at flashover, capped at PeakHRR,
                     ' up to PeakHRR. Example: AlphaT 0.0117 with flashover at 300 s gives 1053;
                     ' with PeakHRR 5000, 7.5 s later the rate is 1053 + 0.5 * 3947 ≈ 3027.
-                    dummy = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
+                    powerlawHRR = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
                 Else
-                    dummy = PeakHRR
+                    powerlawHRR = PeakHRR
                 End If
             Else
-                dummy = AlphaT * tim ^ 2  'This is Danger, should not happen.
+                powerlawHRR = AlphaT * tim ^ 2  'This is Danger, should not happen.
             End If
         Else
             'if useT2fire= false
@@ -412,39 +412,39 @@ Error_Renamed:
                     Dim dummy2 As Double = 0
                     dummy2 = AlphaT * flashover_time ^ 3 * StoreHeight
                     If PeakHRR < dummy2 Then dummy2 = PeakHRR
-                    dummy = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
+                    powerlawHRR = dummy2 + (tim - flashover_time) / 15 * (PeakHRR - dummy2)
                 Else
-                    dummy = PeakHRR
+                    powerlawHRR = PeakHRR
                 End If
             Else
                 ' Without the t-squared option growth is cubic in time and scaled by StoreHeight.
-                dummy = AlphaT * tim ^ 3 * StoreHeight
+                powerlawHRR = AlphaT * tim ^ 3 * StoreHeight
             End If
         End If
         'Q will reflect if the user wants to limit the heat released based on the fuel load
-        If PeakHRR < dummy Then dummy = PeakHRR
+        If PeakHRR < powerlawHRR Then powerlawHRR = PeakHRR
         'if sprinkler is active
         If SprinklerFlag = 1 Then
 
             ' With the sprinkler active, mode 0 and mode 2 with no spray keep the growth value.
             ' Mode 1 takes the lower of SprinklerHRR and the growth value, and mode 2 with spray
             ' takes the decay value even if the growth curve is lower.
-            If sprink_mode = 0 Then HRR_Power = dummy
+            If sprink_mode = 0 Then HRR_Power = powerlawHRR
 
-            If sprink_mode = 2 And WaterSprayDensity(fireroom) = 0 Then HRR_Power = dummy
+            If sprink_mode = 2 And WaterSprayDensity(fireroom) = 0 Then HRR_Power = powerlawHRR
 
-            If sprink_mode = 1 And HRR_Power > dummy Then HRR_Power = dummy
+            If sprink_mode = 1 And HRR_Power > powerlawHRR Then HRR_Power = powerlawHRR
 
-            dummy = HRR_Power
+            powerlawHRR = HRR_Power
 
         End If
 
         'make sure that HRR is >0 at first timestep
-        If tim = 0 And dummy < 1.0E-06 Then dummy = 1.0E-06
+        If tim = 0 And powerlawHRR < 1.0E-06 Then powerlawHRR = 1.0E-06
 
-        Get_HRR_powerlaw = dummy
+        Get_HRR_powerlaw = powerlawHRR
 
-        Q = dummy
+        Q = powerlawHRR
     End Function
 
     ''' Get_HRR(id, tim): heat release rate, IN KILOWATTS!
@@ -464,9 +464,9 @@ Error_Renamed:
         Static temp_wall As Double
         Static temp_ceiling As Double
         Static temp_floor As Double
-        Static fBurningItemsPreFO As Boolean
+        Static postFlashoverOption As Boolean
         Static RCNO As Boolean
-        Static VAIL As Boolean
+        Static useQuintiere As Boolean
 
         Dim cnt As Short
         Dim answer As Double
@@ -483,8 +483,7 @@ Error_Renamed:
             Q = 1000 * EnergyYield(id) * FuelBurningRate(0, fireroom, stepcount)
             If useCLTmodel = True And IntegralModel = True Then
             ElseIf useCLTmodel = True And KineticModel = True Then
-                Dim adummy As Double
-                adummy = MassLoss_Total_Kinetic(tim, MassLoss_wall, MassLoss_ceil)
+                Call MassLoss_Total_Kinetic(tim, MassLoss_wall, MassLoss_ceil)
                 Q = FuelMassLossRate(stepcount, fireroom) * 1000.0 * EnergyYield(1)
                 QWall = WallEffectiveHeatofCombustion(fireroom) * MassLoss_wall * 1000
                 QCeiling = CeilingEffectiveHeatofCombustion(fireroom) * MassLoss_ceil * 1000
@@ -516,14 +515,14 @@ Error_Renamed:
 
 
         If tim = 0 Then
-            fBurningItemsPreFO = frmOptions1.optPostFlashover.Checked
+            postFlashoverOption = frmOptions1.optPostFlashover.Checked
             RCNO = frmOptions1.optRCNone.Checked
-            VAIL = frmOptions1.optQuintiere.Checked
+            useQuintiere = frmOptions1.optQuintiere.Checked
         End If
         'if flashover has occurred
         'flashover can never change false to true at a time in the middle of the simulation.
         'calculates the heat release rate for flaming objects times the effective heat of combustion of those items in a compartment that has flashed over
-        If Flashover And fBurningItemsPreFO = True Then
+        If Flashover And postFlashoverOption = True Then
 
             ' IEEERemainder is zero only when tim is an exact multiple of Timestep, so the
             ' flashover rate is recomputed only at those times and any time in between gets the
@@ -588,7 +587,7 @@ Error_Renamed:
         End If
         'if there is no flashover
         'if flashover has not occurred and stepcount is greater than 1
-        If fBurningItemsPreFO = False And stepcount > 1 Then
+        If postFlashoverOption = False And stepcount > 1 Then
             If RCNO Then
                 'if radio button for RCN is set to True
                 'sets the answers equal to zero if the total fuel is greater than the total fuel available when RCN mode has been selected
@@ -688,9 +687,9 @@ Label0:
                     If tim = 0 And answer < 1.0E-06 Then answer = 1.0E-06
                     'sets the value of Q for tenability and fre model inputs if useCLT is True and FO is False
 
-                    If useCLTmodel = True And fBurningItemsPreFO = False Then
-                        QWall = CDbl(wall_char(stepcount, 1) * WallEffectiveHeatofCombustion(fireroom) * 1000.0)
-                        QCeiling = CDbl(ceil_char(stepcount, 1) * CeilingEffectiveHeatofCombustion(fireroom) * 1000.0)
+                    If useCLTmodel = True And postFlashoverOption = False Then
+                        QWall = wall_char(stepcount, 1) * WallEffectiveHeatofCombustion(fireroom) * 1000.0
+                        QCeiling = ceil_char(stepcount, 1) * CeilingEffectiveHeatofCombustion(fireroom) * 1000.0
                         ' With CLT before flashover the returned value includes wall and ceiling
                         ' char burning, while Q holds only the object's own rate.
                         Get_HRR = answer + QWall + QCeiling
@@ -734,7 +733,7 @@ Label0:
         GoTo Label2
 Label1:
         If id = Max(1, burner_id) Then
-            If VAIL = True Then
+            If useQuintiere = True Then
                 answer = HRR_Quintiere2(id, tim, Q, Qburner, QFloor, QWall, QCeiling)
             Else
                 answer = HRR_ModelA(id, tim, Q)

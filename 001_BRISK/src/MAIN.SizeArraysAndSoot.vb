@@ -5,7 +5,7 @@ Imports Microsoft.VisualBasic.FileIO.FileSystem
 Imports System.Object
 Imports Microsoft.VisualBasic.Compatibility
 Imports System.Math
-Imports NMathStats
+Imports CenterSpace.NMath.Stats
 Partial Module MAIN
 
     ''' <summary>
@@ -161,14 +161,11 @@ Partial Module MAIN
         'This computes total rate of soot mass generation (burning rate x soot yield for each fuel object)
         Dim Sumsootmass As Double      'local variable for summing soot mass for all objects in a given room
         Dim sootmass As Double      'mass of soot produced 
-        Dim BurnRate_Renamed As Double
         Dim dummy1 As Double
         Dim dummywall As Double
         Dim dummyceilig As Double
         Dim j As Integer
-        Dim NumberObjects1 As Integer
-        NumberObjects1 = GLOBAL_Renamed.NumberObjects
-        For j = 1 To NumberObjects1
+        For j = 1 To GLOBAL_Renamed.NumberObjects
             'Generate soot based on frmoptions settings, but before first object ignites soot yield is zero.
             If frmOptions1.optRCNone.Checked Or j > 1 Then
                 ' With sootmode on, the same two-stage yield applies to every object. postSoot is
@@ -199,7 +196,7 @@ Partial Module MAIN
                 ' Qburner, dummywall and dummyceilig are read right after this call, so it must
                 ' run before the branches below. The returned rate itself is not used in this
                 ' branch.
-                BurnRate_Renamed = MassLoss_Object(j, T, Qburner, dummy1, dummywall, dummyceilig)
+                Call MassLoss_Object(j, T, Qburner, dummy1, dummywall, dummyceilig)
 
                 ' Only object 1 reaches this branch, and only when a room corner option is
                 ' selected. Its soot is taken from the burner heat release divided by
@@ -260,12 +257,10 @@ Partial Module MAIN
         'This computes total rate of soot mass generation (burning rate x soot yield for each fuel object)
         Dim Sumsootmass As Double      'local variable for summing soot mass for all objects in a given room
         Dim sootmass As Double      'mass of soot produced 
-        Dim BurnRate_Renamed As Double
         Dim dummy1 As Double
         Dim dummywall As Double
         Dim dummyceilig As Double
         Dim j As Integer
-        Dim NumberObjects1 As Integer
         Dim ox As Double
         Dim E As Double
         Dim plumeflow As Double
@@ -277,8 +272,7 @@ Partial Module MAIN
         E = Target(fireroom, stepcount)
         plumeflow = massplumeflow(stepcount, fireroom)
         ambT = lowertemp(fireroom, stepcount)
-        NumberObjects1 = GLOBAL_Renamed.NumberObjects
-        For j = 1 To NumberObjects1
+        For j = 1 To GLOBAL_Renamed.NumberObjects
             'Generate soot based on frmoptions settings, but before first object ignites soot yield is zero.
             If frmOptions1.optRCNone.Checked Or j > 1 Then
                 If sootmode Then
@@ -303,7 +297,7 @@ Partial Module MAIN
             Else        '(Bring in frmoptions setting for specified RoomType.  Assume value in room object first.)
 
 
-                BurnRate_Renamed = MassLoss_ObjectwithFuelResponse(j, T, Qburner, ox, ambT, plumeflow, E, 0, 0, 0)
+                Call MassLoss_ObjectwithFuelResponse(j, T, Qburner, ox, ambT, plumeflow, E, 0, 0, 0)
 
                 If WallEffectiveHeatofCombustion(fireroom) > 0.0# And CeilingEffectiveHeatofCombustion(fireroom) > 0.0# Then
                     If sootmode Then

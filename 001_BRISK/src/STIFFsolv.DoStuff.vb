@@ -9,8 +9,8 @@ Partial Module STIFFsolv
 
         ''set up temporary arrays to hold output
 
-        Dim m As Double ''fire heating
-        Dim n As Double ''nonfire heating
+        Dim absorblower As Double ''heat gained by the lower layer
+        Dim absorbupper As Double ''heat gained by the upper layer
         Dim MM As Integer
         Dim fireradius As Double
         Dim FlameHeight As Double
@@ -43,10 +43,7 @@ Partial Module STIFFsolv
         Dim OxygenTimeStep As Double
         Dim O2combustion As Double
         Dim Oxygenlimit As Double
-        Dim huc_a As Double
-        Dim temp_O2_2 As Double
 
-        Dim newsissac As Integer
         Dim [type] As String
         Dim OxygenFlow As Double
         Dim AirFlow As Double
@@ -76,25 +73,19 @@ Partial Module STIFFsolv
         Dim Choc(4, 1) As Double
         Dim Tobj(NumberObjects) As Double
         Dim tempair(NumberObjects) As Double
-        Dim carbon_monoxidemasstoone As Double
-        Dim carbon_dioxidemasstoone As Double
-        Dim carbon_monoxidemasstotwo As Double
-        Dim carbon_dioxidemasstotwo As Double
-        Dim stoich_O2_oneF As Double
-        Dim stoich_O2_twoF As Double
+        Dim mwUpper As Double
+        Dim mwLower As Double
         Dim NewROOMHoc As Double
         Dim NewCumROOMHoc As Double
-        Dim ventflowupperume As Double
-        Dim ventflowlowervolume As Double
 
         ' Mean molecular weight (g/mol) of the fire room's upper layer (the first) and lower layer
         ' (the second). Whatever mass fraction is not O2, CO, CO2, H2O or HCN is counted as
         ' nitrogen at 28, so a layer with no tracked species gives 28. The upper value turns the
         ' upper-layer volume into kg with the ideal-gas law: for example, 101.325 kPa /
         ' (8.3145/28) / 293 K gives about 1.16 kg/m3.
-        carbon_monoxidemasstoone = (COMassFraction(fireroom, stepcount, 1) * 28 + CO2MassFraction(fireroom, stepcount, 1) * 44 + H2OMassFraction(fireroom, stepcount, 1) * 18 + HCNMassFraction(fireroom, stepcount, 1) * 27 + O2MassFraction(fireroom, stepcount, 1) * 32 + (1 - O2MassFraction(fireroom, stepcount, 1) - COMassFraction(fireroom, stepcount, 1) - CO2MassFraction(fireroom, stepcount, 1) - H2OMassFraction(fireroom, stepcount, 1) - HCNMassFraction(fireroom, stepcount, 1)) * 28)
+        mwUpper = (COMassFraction(fireroom, stepcount, 1) * 28 + CO2MassFraction(fireroom, stepcount, 1) * 44 + H2OMassFraction(fireroom, stepcount, 1) * 18 + HCNMassFraction(fireroom, stepcount, 1) * 27 + O2MassFraction(fireroom, stepcount, 1) * 32 + (1 - O2MassFraction(fireroom, stepcount, 1) - COMassFraction(fireroom, stepcount, 1) - CO2MassFraction(fireroom, stepcount, 1) - H2OMassFraction(fireroom, stepcount, 1) - HCNMassFraction(fireroom, stepcount, 1)) * 28)
 
-        carbon_monoxidemasstotwo = (COMassFraction(fireroom, stepcount, 2) * 28 + CO2MassFraction(fireroom, stepcount, 2) * 44 + H2OMassFraction(fireroom, stepcount, 2) * 18 + HCNMassFraction(fireroom, stepcount, 2) * 27 + O2MassFraction(fireroom, stepcount, 2) * 32 + (1 - O2MassFraction(fireroom, stepcount, 2) - COMassFraction(fireroom, stepcount, 2) - CO2MassFraction(fireroom, stepcount, 2) - H2OMassFraction(fireroom, stepcount, 2) - HCNMassFraction(fireroom, stepcount, 2)) * 28)
+        mwLower = (COMassFraction(fireroom, stepcount, 2) * 28 + CO2MassFraction(fireroom, stepcount, 2) * 44 + H2OMassFraction(fireroom, stepcount, 2) * 18 + HCNMassFraction(fireroom, stepcount, 2) * 27 + O2MassFraction(fireroom, stepcount, 2) * 32 + (1 - O2MassFraction(fireroom, stepcount, 2) - COMassFraction(fireroom, stepcount, 2) - CO2MassFraction(fireroom, stepcount, 2) - H2OMassFraction(fireroom, stepcount, 2) - HCNMassFraction(fireroom, stepcount, 2)) * 28)
 
         k = 0
 
@@ -103,7 +94,7 @@ Partial Module STIFFsolv
         End If
 
         ''Convert vol flow to kg/s of air at upper gas layer condition
-        OxygenTimeStep = UpperVolume(fireroom, i) * (101.325 + RoomPressure(fireroom, i) / 1000) / (8.3145 / carbon_monoxidemasstoone) / uppertemp(fireroom, i)
+        OxygenTimeStep = UpperVolume(fireroom, i) * (101.325 + RoomPressure(fireroom, i) / 1000) / (8.3145 / mwUpper) / uppertemp(fireroom, i)
 
         If (Flashover = True And g_post = True) Then
 
@@ -168,7 +159,7 @@ Partial Module STIFFsolv
         o = Mass_Plume_2012(tim(i, 1), layerheight(fireroom, i), HeatRelease(fireroom, stepcount, 1), uppertemp(fireroom, i), lowertemp(fireroom, i))
 
         ''Comparison of O2 consumed to available O2 starts hear.....
-        HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, HeatRelease(fireroom, i, 1), o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), carbon_monoxidemasstoone, carbon_monoxidemasstotwo, LA)
+        HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, HeatRelease(fireroom, i, 1), o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), mwUpper, mwLower, LA)
 
         ''Calculate the plume mass flow if flow is reduced due to lack of O2
         If LA > 0.0# Then
@@ -201,7 +192,7 @@ Partial Module STIFFsolv
                 ''Calculate the plume mass flow if flow is reduced due to lack of O2
                 o = Mass_Plume_2012(tim(i, 1), layerheight(fireroom, i), LA, uppertemp(fireroom, i), lowertemp(fireroom, i))
 
-                HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, originalHRR, o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), carbon_monoxidemasstoone, carbon_monoxidemasstotwo, LA)
+                HeatRelease(fireroom, i, 2) = O2_limit_cfast(fireroom, OxygenTimeStep, originalHRR, o, uppertemp(fireroom, i), O2MassFraction(fireroom, i, 1), O2MassFraction(fireroom, i, 2), mwUpper, mwLower, LA)
 
                 ''Iteration to improve estimate of Heat release
                 k = k + 1
@@ -234,9 +225,9 @@ Partial Module STIFFsolv
                     FlagVar = alphaTfitted(3, itcounter - 1)
                 End If
                 VentilationLimitFlag = True
-                Flagstring2 = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(CType(FlagVar, Single), "0") & " kW."
+                Flagstring2 = tim(i - 1, 1) & " sec. Ventilation Limit " & Format(FlagVar, "0") & " kW."
                 If ProjectDirectory = RiskDataDirectory Then
-                    frmInputs.rtb_log.Text = Flagstring2.ToString & vbCr & frmInputs.rtb_log.Text
+                    frmInputs.rtb_log.Text = Flagstring2 & vbCr & frmInputs.rtb_log.Text
                 End If
                 If VM2 = True Then
                     ' For example, a 1000 kW limit with a 2000 kW original peak gives a peak of
@@ -254,15 +245,15 @@ Partial Module STIFFsolv
 
             If J = fireroom Then
                 ' Only the fire room is given the fire's HRR; every other room gets 0.
-                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), HeatRelease(fireroom, i, 2), n, m, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
+                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), HeatRelease(fireroom, i, 2), absorbupper, absorblower, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
             Else
-                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), 0.0, n, m, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
+                heat_losses_stiff(J, tim(i, 1), layerheight(J, i), uppertemp(J, i), lowertemp(J, i), Upperwalltemp(J, i), CeilingTemp(J, i), LowerWallTemp(J, i), FloorTemp(J, i), 0.0, absorbupper, absorblower, Choc, CO2MassFraction(J, i, 1), H2OMassFraction(J, i, 1), CO2MassFraction(J, i, 2), H2OMassFraction(J, i, 2), UpperVolume(J, i))
             End If
 
             Target(J, i) = Choc(4, 1)
 
-            absorb(J, i, 1) = n
-            absorb(J, i, 2) = m
+            absorb(J, i, 1) = absorbupper
+            absorb(J, i, 2) = absorblower
 
             If calcFRR = True Then
                 Normalised_Heat_Load(J, i, Choc)

@@ -37,8 +37,8 @@ Partial Public Class frmInputs
         ' Only the first smoke detector (row 0) is plotted; the axis label shows it as detector 1.
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDRadialDist.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDRadialDist.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             ' The For variable room is a local that hides the form field of the same name, so this
             ' loop leaves the field unchanged. The buffer is sized from the array, but the loop
@@ -74,8 +74,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDZ.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDZ.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -110,8 +110,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDOD.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDOD.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -135,8 +135,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub RadialDistanceToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles RadialDistanceToolStripMenuItem2.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         ' NumberTimeSteps below 1 is treated as "no simulation run yet". The frequency plots have
         ' no such check.
@@ -177,7 +176,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             ' The axis label format matches the f1 format of the 90th percentile title below.
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.0"
@@ -213,8 +212,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub DistanceBelowCeilingToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles DistanceBelowCeilingToolStripMenuItem1.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -248,7 +246,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             ' Three decimals here, matching the f3 format of the percentile title below.
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
@@ -281,8 +279,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpticalDensityAtAlarmToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpticalDensityAtAlarmToolStripMenuItem.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -316,7 +313,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
 
@@ -344,8 +341,8 @@ Partial Public Class frmInputs
         Dim graphtitle As String
         Dim isec As Integer = 0
         Try
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_SDcharlength.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_SDcharlength.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
 
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
 
@@ -369,8 +366,7 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub CharacteristicLengthToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CharacteristicLengthToolStripMenuItem1.Click
-        Dim ratemp As String = ""       'Activation Response Albedo
-        Dim treftemp As Double = 0.01       'Reference temperature to equal 0.01 Kelvin
+        Dim chartTitle As String = ""
         Dim isec As Integer = 0
         If GLOBAL_Renamed.NumberTimeSteps < 1 Then
             MsgBox("There is no data to plot, please run the simulation first.", vbExclamation)
@@ -404,7 +400,7 @@ Partial Public Class frmInputs
             counter = 1
             room = 1
             Dim treftemp1 As Double = 0
-            Call cdf_include_input(xtitle, ratemp, treftemp1, room)
+            Call cdf_include_input(xtitle, chartTitle, treftemp1, room)
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.0"
 
@@ -445,8 +441,8 @@ Partial Public Class frmInputs
         Try
             ' Row count comes from the array's second dimension, but the fill loop below runs to
             ' NumberIterations.
-            Dim numiteratonssd As Integer = GLOBAL_Renamed.mc_fanflowrate.GetLength(1)
-            ReDim tempdatain(numiteratonssd - 1)
+            Dim numIterations As Integer = GLOBAL_Renamed.mc_fanflowrate.GetLength(1)
+            ReDim tempdatain(numIterations - 1)
             For room As Integer = 1 To GLOBAL_Renamed.NumberIterations 'do the number of room
                 tempdatain(room - 1) = GLOBAL_Renamed.mc_fanflowrate(isec - 1, room - 1)      'put values in tempdata
             Next

@@ -86,8 +86,8 @@ Partial Public Class frmInputs
             ' example, room 2, iterations 1 to 10 and base name "run" give ProjectDirectory &
             ' "excel_dump_R2_1_10_run".
             Dim OutFileName As String = ProjectDirectory & "excel_dump_R" + System.Convert.ToString(iRoomNo) + "_" +
-                                        System.Convert.ToString(iFromIter) + "_" + System.Convert.ToString(iToIter) + "_" + System.Convert.ToString(txtBaseName.Text)
-			saveFileDialog1.FileName = VB.Mid(OutFileName, 1, Len(OutFileName))
+                                        System.Convert.ToString(iFromIter) + "_" + System.Convert.ToString(iToIter) + "_" + txtBaseName.Text
+			saveFileDialog1.FileName = OutFileName
 
 
 			If myFileInUse((saveFileDialog1.FileName)) = True Then
@@ -162,11 +162,9 @@ Partial Public Class frmInputs
 
                 'Workbook identifier - changes for different iteration results. 
                 sName = file_dump.ReadString
-                Dim sEnv As String
-                sEnv = sName
                 ' The layout of the record header depends on the identifier: when it contains
                 ' "201", one extra Int32 follows it and must be consumed before the counts.
-                If VB.InStrRev(sEnv, "201") <> 0 Then
+                If VB.InStrRev(sName, "201") <> 0 Then
                     Dim this_random_number As Integer = file_dump.ReadInt32
                 End If
 

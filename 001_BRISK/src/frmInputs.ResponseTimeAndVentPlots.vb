@@ -167,11 +167,9 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpeningTimeToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OpeningTimeToolStripMenuItem1.Click
-        Dim sdum As String
-        Dim ddum As Double
+        Dim chartTitle As String
         Dim iroom As Integer
-        sdum = ""
-        ddum = 0.01
+        chartTitle = ""
         Dim itemp As Integer
         itemp = CInt(NumericUpDownCounter.Value)
 
@@ -222,11 +220,10 @@ Partial Public Class frmInputs
             counter = 1
             iroom = 1 'room
             Dim fout As Double = 0.0
-            cdf_include_input(xtitle & " - Vent " & CStr(itemp), sdum, fout, iroom)
+            cdf_include_input(xtitle & " - Vent " & CStr(itemp), chartTitle, fout, iroom)
             ' room is taken from iroom after cdf_include_input runs. It picks both the cdftempdata
             ' slice and the "Room n" series name.
             room = iroom
-            ddum = fout
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
             Dim j As Integer
@@ -244,10 +241,10 @@ Partial Public Class frmInputs
                 ' The fraction j / (N - 1) runs from 0 to 1 inclusive. For example, N = 5 gives 0,
                 ' 0.25, 0.5, 0.75, 1. With N = 1, Double division gives 0/0 = NaN rather than an
                 ' exception.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, CDbl(j) / CDbl(IterationsCompleted - 1))
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
                 ' The "Room n" series must already exist in Chart2. Points are appended, not
                 ' cleared, so repeated clicks stack onto the same series.
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), CDbl(j) / CDbl(IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
 
             Next
 
@@ -266,11 +263,9 @@ Partial Public Class frmInputs
     End Sub
 
     Private Sub OpeningDurationToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OpeningDurationToolStripMenuItem1.Click
-        Dim sdum As String
-        Dim ddum As Double
+        Dim chartTitle As String
         Dim iroom As Integer
-        sdum = ""
-        ddum = 0.01
+        chartTitle = ""
         Dim itemp As Integer
         itemp = CInt(NumericUpDownCounter.Value)
 
@@ -320,9 +315,8 @@ Partial Public Class frmInputs
             counter = 1
             iroom = 1 'room
             Dim fout As Double = 0.0
-            cdf_include_input(xtitle & " - Vent " & CStr(itemp), sdum, fout, iroom)
+            cdf_include_input(xtitle & " - Vent " & CStr(itemp), chartTitle, fout, iroom)
             room = iroom
-            ddum = fout
 
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.000"
             Dim j As Integer
@@ -339,8 +333,8 @@ Partial Public Class frmInputs
             For j = 0 To IterationsCompleted - 1
                 ' Same 0-to-1 fraction as for open time. For example, 11 iterations step by 0.1,
                 ' and one iteration yields NaN.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, CDbl(j) / CDbl(IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), CDbl(j) / CDbl(IterationsCompleted - 1))
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
 
             Next
 

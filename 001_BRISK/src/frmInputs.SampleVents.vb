@@ -58,10 +58,10 @@ skip:
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
                 ' varvalue is the value used when the distribution is not one of the named ones.
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
                 ' The id is 1-based; it selects row id - 1 of the output table. An id of 0 or past
                 ' the table's rows throws inside the shuffle loop.
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' If two entries share a vent id and this name, the later entry overwrites the
                 ' earlier one's row.
@@ -69,7 +69,7 @@ skip:
 
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         ' Stratum k covers [(k-1)/N, k/N), and one uniform draw places the point
@@ -83,11 +83,11 @@ skip:
                     If loc_variable_distribution = "Normal" Then
                         ' The NMath NormalDistribution constructor takes the variance, not the
                         ' standard deviation, so variance is passed as stored.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
                         ' From here ubound and lbound hold cumulative probabilities, not values in
                         ' the variable's units.
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             ' Clamping probabilities to [CDF(lbound), CDF(ubound)] keeps every
                             ' inverse-CDF result within the entry's bounds. Strata falling outside
@@ -101,7 +101,7 @@ skip:
                             ' The inverse CDF is non-decreasing, so Yinput comes out in stratum
                             ' order, with the smallest values first. The shuffle below is what
                             ' breaks this ordering across iterations.
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
@@ -110,18 +110,18 @@ skip:
                         ' The uniform inverse CDF is lbound + p × (ubound − lbound). For example,
                         ' bounds 1 and 3 with p = 0.625 give 2.25. No clamping is needed because
                         ' every p already lies in [0, 1).
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
                         ' Argument order is lower, upper, mode, and the mode is expected to lie
                         ' between the two bounds.
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
@@ -130,9 +130,9 @@ skip:
                         ' The NMath LognormalDistribution constructor takes a standard deviation
                         ' as its second argument, so the stored variance is square-rooted here.
                         ' This differs from the normal branch, which passes the variance directly.
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'START Gamma DISTRIBUTION
@@ -146,7 +146,7 @@ skip:
                         ' gets the same varvalue. The string produced by ToString is converted
                         ' back to Double on assignment because Option Strict is Off.
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -187,15 +187,15 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' This pass has no Gamma branch, so an entry marked Gamma is treated as a constant
                 ' here.
                 If loc_variable_name = "width" Then
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         ' Same stratum formula as the height pass. All N entries of tempdatain are
@@ -206,30 +206,30 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly, as in the height pass.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
@@ -237,15 +237,15 @@ skip:
                     ElseIf loc_variable_distribution = "Log Normal" Then
                         ' The standard deviation comes from the square root of the variance, as in
                         ' the height pass.
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -276,15 +276,15 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' An entry marked Gamma falls to the constant branch in this pass.
                 If loc_variable_name = "prob" Then
 
 
                     'define samples with Latin Hypercube Sampling
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -294,44 +294,44 @@ skip:
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly here, while the Log Normal branch takes
                         ' its square root.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -360,15 +360,15 @@ skip:
             For Each oCurrentVent In oVentDistributions
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "HOreliability" Then
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -377,44 +377,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -444,8 +444,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "integrity" Then
@@ -453,7 +453,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -462,44 +462,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -529,8 +529,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "maxopening" Then
@@ -538,7 +538,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -547,44 +547,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -614,8 +614,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' The name must match exactly. A maxopening entry is handled only by the pass
                 ' above, not here.
@@ -624,7 +624,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -633,44 +633,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -700,8 +700,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "gastemp" Then
@@ -709,7 +709,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -718,44 +718,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -785,8 +785,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "opentime" Then
@@ -794,7 +794,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -803,44 +803,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
@@ -871,8 +871,8 @@ skip:
 
                 Dim loc_variable_distribution As String = oCurrentVent.distribution
                 Dim loc_variable_name As String = oCurrentVent.varname
-                Dim loc_variable_lower_bound As Single = oCurrentVent.varvalue
-                Dim loc_compartment_number As Integer = oCurrentVent.id
+                Dim loc_variable_value As Single = oCurrentVent.varvalue
+                Dim loc_vent_id As Integer = oCurrentVent.id
 
                 ' Gamma entries are treated as constants in this pass.
                 If loc_variable_name = "duration" Then
@@ -880,7 +880,7 @@ skip:
 
                     'define samples with Latin Hypercube Sampling
 
-                    Dim tempvent As Integer = loc_compartment_number
+                    Dim tempvent As Integer = loc_vent_id
                     Dim numberlhsbins As Integer = numberiterations
                     For k = 1 To numberlhsbins
                         tempdatain(k - 1) = (1 / numberiterations * lhsrandom.Next() + (k - 1) / numberiterations)
@@ -889,44 +889,44 @@ skip:
                     'START NORMAL DISTRIBUTION
                     If loc_variable_distribution = "Normal" Then
                         ' The variance is passed directly to the normal distribution.
-                        Dim tempdiv As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
-                        ubound = tempdiv.CDF(oCurrentVent.ubound)
-                        lbound = tempdiv.CDF(oCurrentVent.lbound)
+                        Dim dist As NormalDistribution = New NormalDistribution(oCurrentVent.mean, oCurrentVent.variance)
+                        ubound = dist.CDF(oCurrentVent.ubound)
+                        lbound = dist.CDF(oCurrentVent.lbound)
                         For k = 0 To numberiterations - 1
                             If tempdatain(k) < lbound Then tempdatain(k) = lbound
                             If tempdatain(k) > ubound Then tempdatain(k) = ubound
                         Next k
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END NORMAL DISTRIBUTION
                         'START UNIFORM DISTRIBUTION
                     ElseIf loc_variable_distribution = "Uniform" Then
 
-                        Dim tempdiv As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
+                        Dim dist As UniformDistribution = New UniformDistribution(oCurrentVent.lbound, oCurrentVent.ubound)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END UNIFORM DISTRIBUTION
                         'START TRIANGULAR DISTRIBUTION
                     ElseIf loc_variable_distribution = "Triangular" Then
-                        Dim tempdiv As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
+                        Dim dist As TriangularDistribution = New TriangularDistribution(oCurrentVent.lbound, oCurrentVent.ubound, oCurrentVent.mode)
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
 
                         'END TRIANGULAR DISTRIBUTION
                         'START LOG NORMAL DISTRIBUTION
                     ElseIf loc_variable_distribution = "Log Normal" Then
-                        Dim tempdiv As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
+                        Dim dist As LognormalDistribution = New LognormalDistribution(oCurrentVent.mean, Math.Sqrt(oCurrentVent.variance))
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = tempdiv.InverseCDF(tempdatain(j))
+                            Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         For j = 0 To numberiterations - 1
-                            Yinput(j) = loc_variable_lower_bound.ToString
+                            Yinput(j) = loc_variable_value.ToString
                         Next j
                     End If
                     'NEXT STEP IS TO CONDUCT LSH
