@@ -71,12 +71,7 @@ namespace CenterSpace.NMath.Stats
 
             // The grand mean here is the average of the group means weighted by group size, which
             // equals the pooled mean. For example, means of 1 and 4 with sizes 1 and 3 give 3.25.
-            grandMean_ = 0.0;
-            for ( int i = 0; i < numGroups; i++ )
-            {
-                grandMean_ += groupSizes_[i] * groupMeans_[i];
-            }
-            grandMean_ /= total;
+            grandMean_ = StatsFunctions.WeightedMean( groupMeans_.ToArray(), groupSizes_ );
 
             anovaTable_[anovaTable_.IndexOfKey( OneWayAnovaTable.BetweenGroupsRowKey ),
                 anovaTable_.IndexOfColumn( OneWayAnovaTable.DegressOfFreedomColName )] =
