@@ -50,6 +50,11 @@ Partial Module MAIN
 				' NaN returns the X maximum to automatic scaling. This undoes the fixed maximum
 				' that Graph_Ign_Data leaves on the same shared chart.
 				.ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
+				.ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
+				.Legends("Legend1").Enabled = True
 				
 				.ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -112,6 +117,11 @@ Partial Module MAIN
 				
 				.ChartAreas("ChartArea1").AxisY.Title = Title
 				.ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
+				.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
+				.ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
+				.Legends("Legend1").Enabled = True
 				
 			.ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -162,7 +172,7 @@ Partial Module MAIN
 
                     'set the color like in Main work space
 
-                    If Not roomcolor(roomnum - 1).IsEmpty Then
+                    If id > 0 AndAlso Not roomcolor(roomnum - 1).IsEmpty Then
                         .Series(SurfaceNM).Color = roomcolor(id - 1)
                     End If
 
@@ -181,6 +191,11 @@ Partial Module MAIN
 
                 .ChartAreas("ChartArea1").AxisY.Title = Title
                 .ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
+                .ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
+                .Legends("Legend1").Enabled = True
                 .ChartAreas("ChartArea1").AxisX.Title = "Time (minutes)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
 
@@ -237,6 +252,11 @@ Partial Module MAIN
 
                 .ChartAreas("ChartArea1").AxisY.Title = Title
                 .ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
+                .ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
+                .ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
+                .Legends("Legend1").Enabled = True
 
                 .ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -265,16 +285,18 @@ Partial Module MAIN
         Dim y1 As Double
         Dim y2 As Double
         Dim ht(CurveNumber_W(fireroom)) As Double
+        Dim curveStep As Integer
 
         For nn = 1 To CurveNumber_W(fireroom)
             If surface = "wall" Then
-                ' step_Renamed is lowered in place and never raised again. A later curve is
-                ' therefore read at a step no higher than the shortest earlier curve allows.
-                If step_Renamed > ConeNumber_W(nn, fireroom) Then step_Renamed = ConeNumber_W(nn, fireroom)
-                ht(nn) = ConeXW(fireroom, nn, step_Renamed)
+                ' Each curve is read at step_Renamed, limited to that curve's own length.
+                curveStep = step_Renamed
+                If curveStep > ConeNumber_W(nn, fireroom) Then curveStep = ConeNumber_W(nn, fireroom)
+                ht(nn) = ConeXW(fireroom, nn, curveStep)
             ElseIf surface = "ceiling" Then
-                If step_Renamed > ConeNumber_C(nn, fireroom) Then step_Renamed = ConeNumber_C(nn, fireroom)
-                ht(nn) = ConeXC(fireroom, nn, step_Renamed)
+                curveStep = step_Renamed
+                If curveStep > ConeNumber_C(nn, fireroom) Then curveStep = ConeNumber_C(nn, fireroom)
+                ht(nn) = ConeXC(fireroom, nn, curveStep)
             Else
 
             End If
@@ -304,7 +326,7 @@ Partial Module MAIN
                 'too low - choose lowest
                 yinterp = ht(nn)
                 Exit For
-            ElseIf Xint > X(nn + 1) Then
+            ElseIf Xint > X(nn + 1) And nn = CurveNumber_W(fireroom) - 1 Then
                 'too high - choose highest
                 yinterp = ht(nn + 1)
                 Exit For

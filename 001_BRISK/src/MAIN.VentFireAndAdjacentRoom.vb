@@ -156,6 +156,10 @@ Partial Module MAIN
                     .AxisY.Title = Title
                     ' NaN lets the chart pick the axis maximum.
                     .AxisX.Maximum = Double.NaN
+                    .AxisY.Maximum = Double.NaN
+                    .AxisY.Minimum = Double.NaN
+                    .AxisX.LabelStyle.Format = ""
+                    .AxisY.LabelStyle.Format = ""
     
                     If timeunit = 60 Then
                         .AxisX.Title = "Time (min)"
@@ -167,6 +171,7 @@ Partial Module MAIN
                 End With
 
                 With frmPlot.Chart1.Legends("Legend1")
+                    .Enabled = True
                     .BorderWidth = 1
                     .BackColor = Color.White
                     .BorderDashStyle = ChartDashStyle.Solid
