@@ -94,7 +94,7 @@ Partial Module MAIN
                         If ((HCNVolumeFraction(room, k, 1) + HCNVolumeFraction(room, k + 1, 1)) / 2) * 1000000# > 80 Then
                             ' from Purser - Handbook of Chemistry and Physics pp F-207
                             'hcnfedsum due to inhaleation of toxicants
-                            HCNFED = HCNFED + Timestep / 60 * CO2Effect * Exp(5.396 - 0.023 * ((HCNVolumeFraction(room, k, 1) + HCNVolumeFraction(room, k + 1, 1)) / 2 * 1000000))
+                            HCNFED = HCNFED + Timestep / 60 * CO2Effect / Exp(5.396 - 0.023 * ((HCNVolumeFraction(room, k, 1) + HCNVolumeFraction(room, k + 1, 1)) / 2 * 1000000))
                         End If
                     End If
                 Else
@@ -126,7 +126,7 @@ Partial Module MAIN
                         If ((HCNVolumeFraction(room, k, 2) + HCNVolumeFraction(room, k + 1, 2)) / 2) * 1000000 > 80 Then
                             'hcnfedsum due to inhaleation of toxicants
                             ' from Purser - Handbook of Chemistry and Physics pp F-207
-                            HCNFED = HCNFED + Timestep / 60 * CO2Effect * Exp(5.396 - 0.023 * ((HCNVolumeFraction(room, k, 2) + HCNVolumeFraction(room, k + 1, 2)) / 2 * 1000000))
+                            HCNFED = HCNFED + Timestep / 60 * CO2Effect / Exp(5.396 - 0.023 * ((HCNVolumeFraction(room, k, 2) + HCNVolumeFraction(room, k + 1, 2)) / 2 * 1000000))
                         End If
                     End If
                 End If
@@ -181,7 +181,7 @@ Partial Module MAIN
                     If HCNVolumeFraction(room, k, 1) * 1000000 > 80 Then
                         ' from Purser - Handbook of Chemistry and Physics pp F-207
                         'hcnfedsum due to inhalation of toxicants
-                        HCNFED = HCNFED + Timestep / 60 * CO2Effect * Exp(5.396 - 0.023 * (HCNVolumeFraction(room, k, 1) * 1000000))
+                        HCNFED = HCNFED + Timestep / 60 * CO2Effect / Exp(5.396 - 0.023 * (HCNVolumeFraction(room, k, 1) * 1000000))
                     End If
                 End If
             Else
@@ -207,7 +207,7 @@ Partial Module MAIN
                     If HCNVolumeFraction(room, k, 2) * 1000000 > 80 Then
                         'hcnfedsum due to inhaleation of toxicants
                         ' from Purser - Handbook of Chemistry and Physics pp F-207
-                        HCNFED = HCNFED + Timestep / 60 * CO2Effect * Exp(5.396 - 0.023 * (HCNVolumeFraction(room, k, 2) * 1000000))
+                        HCNFED = HCNFED + Timestep / 60 * CO2Effect / Exp(5.396 - 0.023 * (HCNVolumeFraction(room, k, 2) * 1000000))
                     End If
                 End If
             End If
