@@ -303,6 +303,8 @@ Partial Module MAIN
                         ' Closes the items element, so the time elements above are written inside
                         ' it.
                         writer.WriteEndElement()
+                        ' Closes the room element.
+                        writer.WriteEndElement()
                     Next rm
                 End If
                 writer.WriteEndElement()
