@@ -111,7 +111,7 @@ Partial Module MAIN
             ' fireroom.
             cr = String.Format("{0:E4}", GLOBAL_Renamed.ObjDimX(i) + GLOBAL_Renamed.ObjLength(i) / 2)
             wx = String.Format("{0:E4}", GLOBAL_Renamed.ObjDimY(i) + GLOBAL_Renamed.ObjWidth(i) / 2)
-            wy = String.Format("{0:E4}", GLOBAL_Renamed.FloorElevation(GLOBAL_Renamed.fireroom) + GLOBAL_Renamed.FireHeight(i))
+            wy = String.Format("{0:E4}", GLOBAL_Renamed.FireHeight(i))
             streamW.WriteLine("{0,4}{1,12}{2,12}{3,12}", cc, cr, wx, wy)
          Next
 
