@@ -189,11 +189,10 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
-					' p moves only for rooms with TwoZones true. A room without it gets no value
-					' and no column, so the values of later rooms print one column further left
-					' than their headings.
+					' p moves for every room, but only rooms with TwoZones true get a value. A
+					' room without it leaves its column blank.
+					p += 10
 					If TwoZones(room) = True Then
-						p += 10
 						If frmprintvar.chkLT.CheckState = CheckState.Checked Then
 							
 							Print(1, TAB(p), Format(lowertemp(room, out_ind) - 273, "0.0"))
@@ -464,11 +463,11 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
-					' Among rooms 2 and up, only the fire room prints and moves p. Its value
-					' therefore lands in the column right after room 1, whatever its room number.
-					If room = fireroom Then
+					' As with lower temperature, p moves for every room and rooms without TwoZones
+					' are left blank.
+					p += 10
+					If TwoZones(room) = True Then
 						
-						p += 10
 						If frmprintvar.chkLCO.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(COVolumeFraction(room, out_ind, 2) * 1000000.0#, "0"))
 						End If
@@ -524,10 +523,10 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
-					' As with lower temperature, rooms without TwoZones are skipped without moving
-					' p.
+					' As with lower temperature, p moves for every room and rooms without TwoZones
+					' are left blank.
+					p += 10
 					If TwoZones(room) = True Then
-						p += 10
 						
 						If frmprintvar.chkLhcn.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(HCNVolumeFraction(room, out_ind, 2) * 1000000.0#, "0.0"))
@@ -585,8 +584,8 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
+					p += 10
 					If TwoZones(room) = True Then
-						p += 10
 						
 						If frmprintvar.chkLCO2.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(CO2VolumeFraction(room, out_ind, 2) * 100, "0.0"))
@@ -642,9 +641,8 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
+					p += 10
 					If TwoZones(room) = True Then
-						
-						p += 10
 						
 						If frmprintvar.chkLO.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(O2VolumeFraction(room, out_ind, 2) * 100, "0.0"))
@@ -697,9 +695,9 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
+					p += 10
 					If TwoZones(room) = True Then
 						
-						p += 10
 						If frmprintvar.chkLH2O.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(H2OVolumeFraction(room, out_ind, 2) * 100, "0.0"))
 						End If
@@ -990,9 +988,8 @@ Partial Module MAIN
 					p += 10
 					If frmprintvar.chkGER.CheckState = CheckState.Checked And room = fireroom Then
 						Print(1, TAB(p), VB6.Format(GlobalER(out_ind), "0.0"))
-					Else
-						' This Else also runs when the box is unticked, so it moves the print
-						' position without writing any text.
+					ElseIf frmprintvar.chkGER.CheckState = CheckState.Checked Then
+						' This branch moves the print position without writing any text.
 						Print(1, TAB(p))
 					End If
 					
@@ -1041,9 +1038,8 @@ Partial Module MAIN
 					p += 10
 					If frmprintvar.chkCOYield.CheckState = CheckState.Checked And room = fireroom Then
 						Print(1, TAB(p), VB6.Format(coyield, "0.000"))
-					Else
-						' As with GER, this Else moves the print position even when the box is
-						' unticked.
+					ElseIf frmprintvar.chkCOYield.CheckState = CheckState.Checked Then
+						' As with GER, this branch moves the print position.
 						Print(1, TAB(p))
 					End If
 					
@@ -1092,10 +1088,10 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
-					' Single-zone rooms are skipped here too, so later values shift left.
+					' Single-zone rooms are left blank here too, while p still moves.
+					p += 10
 					If TwoZones(room) = True Then
 						
-						p += 10
 						If frmprintvar.chkODlower.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(OD_lower(room, out_ind), "0.000"))
 						End If
@@ -1152,9 +1148,8 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
+					p += 10
 					If TwoZones(room) = True Then
-						
-						p += 10
 						
 						If frmprintvar.chkExtLower.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(OD_lower(room, out_ind) * 2.3, "0.000"))
@@ -1627,10 +1622,10 @@ Partial Module MAIN
 				
 				For room = 2 To NumberRooms
 					
-					' Lower unburned fuel also skips single-zone rooms without moving p.
+					' Lower unburned fuel also leaves single-zone rooms blank, while p still moves.
+					p += 10
 					If TwoZones(room) = True Then
 						
-						p += 10
 						If frmprintvar.chk_L_tuhc.CheckState = CheckState.Checked Then
 							Print(1, TAB(p), VB6.Format(TUHC(room, out_ind, 2), "0.000"))
 						End If
