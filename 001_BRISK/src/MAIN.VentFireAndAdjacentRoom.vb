@@ -70,7 +70,7 @@ Partial Module MAIN
 
 
         ' With no positive flame height, qrad is left as the caller passed it.
-        If flameheight <= 0 Then Exit Sub
+        If Not (flameheight > 0) Then Exit Sub
         radiantfactor = GLOBAL_Renamed.ObjectRLF(1) 'assume that wall emissivity is already 1
         ' Qop is the surface area of a box with faces vwidth by flameheight, projection by
         ' flameheight and projection by vwidth, counting each face twice.
