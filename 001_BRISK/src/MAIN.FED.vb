@@ -135,6 +135,7 @@ errhandler:
         Next i
         Exit Sub
 errhandler:
+        MsgBox(Err.Description, , "Exception in FED_thermal_iso13571")
     End Sub
 
     Sub FED_gases_multi()
@@ -234,7 +235,7 @@ errhandler:
                             ' HCN adds to the dose only when the mean of this step and the
                             ' previous one is above 80 ppm.
                             If CSng(HCNVolumeFraction(OccupiedRoom, i, 1) + HCNVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000.0# > 80 Then
-                                FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average * (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 1) + HCNVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000))))
+                                FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average / (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 1) + HCNVolumeFraction(OccupiedRoom, i - 1, 1)) / 2 * 1000000))))
                             End If
                         End If
                     Else 'if below the plume layer otherwise (lower layer) ..
@@ -251,16 +252,16 @@ errhandler:
                         'Give the FED in terms of reaching the level assuming a constant
                         'concentration
                         FEDCO2Average = (FEDD1 + FEDD2) / 2
-                    End If
-                    If CSng(COVolumeFraction(OccupiedRoom, i, 2)) > CSng(COVolumeFraction(OccupiedRoom, 1, 2)) Then
-                        COppm = ((COVolumeFraction(OccupiedRoom, i, 2) + COVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000)
-                        FEDCOSum = FEDCOSum + (((timestep / 60) * FEDCO2Average * 0.00003317 * RMV / FEDCO * COppm ^ 1.036))
-                    End If
-                    If CSng(HCNVolumeFraction(OccupiedRoom, i, 2)) > CSng(HCNVolumeFraction(OccupiedRoom, 1, 2)) Then
-                        If CSng(HCNVolumeFraction(OccupiedRoom, i, 2) + HCNVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000.0# > 80 Then
-                            FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average * (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 2) + HCNVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000))))
+                        If CSng(COVolumeFraction(OccupiedRoom, i, 2)) > CSng(COVolumeFraction(OccupiedRoom, 1, 2)) Then
+                            COppm = ((COVolumeFraction(OccupiedRoom, i, 2) + COVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000)
+                            FEDCOSum = FEDCOSum + (((timestep / 60) * FEDCO2Average * 0.00003317 * RMV / FEDCO * COppm ^ 1.036))
                         End If
+                        If CSng(HCNVolumeFraction(OccupiedRoom, i, 2)) > CSng(HCNVolumeFraction(OccupiedRoom, 1, 2)) Then
+                            If CSng(HCNVolumeFraction(OccupiedRoom, i, 2) + HCNVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000.0# > 80 Then
+                                FEDHCNSum = FEDHCNSum + ((timestep / 60) * FEDCO2Average / (Math.Exp(5.396 - 0.023 * ((HCNVolumeFraction(OccupiedRoom, i, 2) + HCNVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000))))
+                            End If
 
+                        End If
                     End If
                 End If ' before time > Start, After < t < End conditional
                 ' The gas total is capped at 1 and is always stored in the fireroom row, whichever
@@ -369,9 +370,9 @@ errhandler:
                         'Give the FED in terms of reaching the level assuming a constant
                         'concentration
                         FEDCO2Average = (FEDD1 + FEDD2) / 2
-                    End If
-                    If CSng(COVolumeFraction(OccupiedRoom, i, 2)) > CSng(COVolumeFraction(OccupiedRoom, 1, 2)) Then
-                        FEDCOSum = FEDCOSum + timestep / 2100000 * FEDCO2Average * ((COVolumeFraction(OccupiedRoom, i, 2) + COVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000)
+                        If CSng(COVolumeFraction(OccupiedRoom, i, 2)) > CSng(COVolumeFraction(OccupiedRoom, 1, 2)) Then
+                            FEDCOSum = FEDCOSum + timestep / 2100000 * FEDCO2Average * ((COVolumeFraction(OccupiedRoom, i, 2) + COVolumeFraction(OccupiedRoom, i - 1, 2)) / 2 * 1000000)
+                        End If
                     End If
                 End If ' before time > Start, After < t < End conditional
 

@@ -312,9 +312,9 @@ line:
                         expo2 = 1
                     End If
                     avg_CO2_expon = (expo1 + expo2) / 2
-                End If
-                If COVolumeFraction(room, i, 2) > COVolumeFraction(room, 1, 2) Then
-                    FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 2) + COVolumeFraction(room, i + 1, 2)) / 2 * 1000000)  ' lower layer
+                    If COVolumeFraction(room, i, 2) > COVolumeFraction(room, 1, 2) Then
+                        FEDSum_CO = FEDSum_CO + Timestep / 2100000 * avg_CO2_expon * ((COVolumeFraction(room, i, 2) + COVolumeFraction(room, i + 1, 2)) / 2 * 1000000)  ' lower layer
+                    End If
                 End If
             End If
 
