@@ -48,7 +48,7 @@ Partial Module MAIN
     ''' Normalised heat load of a room at step i from the net fluxes (kW/m2) into its ceiling, upper
     ''' wall, lower wall and floor (Choc(k, 0), k = 1 to 4, from heat_losses_stiff), each divided by
     ''' the square root of its lining's thermal inertia (k rho c): NHL(0) is their area-weighted mean
-    ''' (K/s^½), which the step integrates into NHL(1) (s^½ K; carried over from step i - 1 first);
+    ''' (K/s^½), which the step integrates into NHL(1) (s^½ K);
     ''' NHL(2 + k) sums surface k's while it takes in heat. NHLte(k) is the fire room's in furnace minutes.
     ''' </summary>
     Public Sub Normalised_Heat_Load(ByVal room As Integer, ByVal i As Integer, ByRef Choc(,) As Double)
@@ -57,7 +57,6 @@ Partial Module MAIN
         Dim b() As Double = {0, ThermalInertiaCeiling(room), ThermalInertiaWall(room), ThermalInertiaWall(room), ThermalInertiaFloor(room)}
         Dim Atot As Double = 2 * RoomFloorArea(room) + perim * RoomHeight(room)
         NHL(0, room, i) = 0
-        NHL(1, room, i) = NHL(1, room, i - 1)
         For k As Integer = 1 To 4
             Dim q As Double = If(b(k) > 0, Choc(k, 0) / Sqrt(b(k)), 0)
             NHL(0, room, i) += q * A(k) / Atot

@@ -262,8 +262,10 @@ Partial Module STIFFsolv
                 energy(J, i) = energy(J, i - 1) + Timestep * 5.66961E-08 / 1000 * QCeilingAST(J, 2, i) ^ 4.0#
 
                 If NHL(0, J, i) > 0.0 Then
-                    ' Trapezoidal integral of NHL(0), updated only while it is positive.
+                    ' Trapezoidal integral of NHL(0), increased only while it is positive.
                     NHL(1, J, i) = NHL(1, J, i - 1) + (NHL(0, J, i) + NHL(0, J, i - 1)) / 2.0 * Timestep
+                Else
+                    NHL(1, J, i) = NHL(1, J, i - 1)
                 End If
                 NHL(2, J, i) = NHL_Minutes(NHL(1, J, i))
             End If
