@@ -168,6 +168,8 @@ Partial Module STIFFsolv
                     ' Trapezoid rule; when NHL(0) is not positive the running total is left
                     ' unchanged.
                     NHL(1, u, i) = NHL(1, u, i - 1) + (NHL(0, u, i) + NHL(0, u, i - 1)) / 2 * timestep
+                Else
+                    NHL(1, u, i) = NHL(1, u, i - 1)
                 End If
                 NHL(2, u, i) = NHL_Minutes(NHL(1, u, i))
             End If
