@@ -178,8 +178,8 @@ Partial Public Class frmInputs
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotSeries") = "Series1"
             ' Whiskers reach the 5th and 95th percentiles.
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotWhiskerPercentile") = "5"
-            ' The box spans the 30th to 70th percentiles.
-            frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotPercentile") = "30"
+            ' The box spans the 25th to 75th percentiles.
+            frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotPercentile") = "25"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowAverage") = "false"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowMedian") = "true"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowUnusualValues") = "true"
@@ -312,8 +312,8 @@ Partial Public Class frmInputs
         Dim roomnum As Integer
         Dim iterationnum As Integer
         Dim titletext As String
-        ' Sized from counter as it stands on entry, before it is recomputed below. The loops index
-        ' up to the recomputed counter.
+        ' Resized below once counter is recomputed, since the loops index up to the recomputed
+        ' counter.
         Dim tempdataout(counter + 1) As Double
 
         Try
@@ -329,6 +329,7 @@ Partial Public Class frmInputs
             Else
                 Exit Sub
             End If
+            ReDim tempdataout(counter + 1)
             Chart3.Series.Clear()
             Panel1.BringToFront() 'Needed for Time-series plots
 
