@@ -152,7 +152,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                                 Case "Log Normal"
                                     t_dist = logndist.InverseCDF(ip / 100)
-                                    Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
+                                    If ip < 100 Then Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                             End Select
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' may cause loss of significance.
                         End If
@@ -305,7 +305,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                                 Case "Log Normal"
                                     t_dist = logndist.InverseCDF(ip / 100)
-                                    Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
+                                    If ip < 100 Then Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                             End Select
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' may cause loss of significance.
                         End If

@@ -134,7 +134,7 @@ Partial Public Class frmInputs
                                     Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
                                 ElseIf dist = "Log Normal" Then
                                     theory_x = LogNormal_dist.InverseCDF((j) / 100)
-                                    Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
+                                    If j < 100 Then Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
                                 End If
                             Else
                                 theory_x = Normal_dist.InverseCDF((j) / 100)
@@ -384,7 +384,7 @@ Partial Public Class frmInputs
                                     Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
                                 ElseIf dist = "Log Normal" Then
                                     theory_x = LogNormal_dist.InverseCDF((j) / 100)
-                                    Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
+                                    If j < 100 Then Me.Chart2.Series("theory").Points.AddXY(theory_x, (j) / 100)
                                 End If
                             Else
                                 theory_x = Normal_dist.InverseCDF((j) / 100)
