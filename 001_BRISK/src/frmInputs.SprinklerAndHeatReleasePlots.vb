@@ -22,9 +22,11 @@ Partial Public Class frmInputs
         Try
             alen = mc_RadialDist.GetLength(0)
             ReDim tempdatain(alen - 1)
-            ' Array.Copy reads the 2-D source in row-major order, so this takes its first alen
+            ' The 2-D source is read in row-major order, so this takes its first alen
             ' elements as a flat run.
-            Array.Copy(mc_RadialDist, 0, tempdatain, 0, alen)
+            For i = 0 To alen - 1
+                tempdatain(i) = mc_RadialDist(i \ mc_RadialDist.GetLength(1), i Mod mc_RadialDist.GetLength(1))
+            Next i
 
             xtitle = " Radial Distance (m)"
             Chart1.ChartAreas("ChartArea1").AxisX.Title = xtitle
@@ -56,10 +58,10 @@ Partial Public Class frmInputs
         Dim asize, i As Integer
 
         Try
-            ' Total element count across all three dimensions. Array.Copy reads a multidimensional
+            ' Total element count across both dimensions. Array.Copy reads a multidimensional
             ' array as one flat row-major run, so tempdata_SPR must hold at least this many
             ' elements.
-            asize = mc_sat.GetLength(0) * mc_sat.GetLength(1) * mc_sat.GetLength(2)
+            asize = mc_sat.GetLength(0) * mc_sat.GetLength(1)
             Array.Copy(mc_sat, tempdata_SPR, asize)
             xtitle = " Sprinkler Activation Time (sec)"
 
@@ -336,7 +338,9 @@ Partial Public Class frmInputs
         Try
             alen = mc_RTI.GetLength(0)
             ReDim tempdatain(alen - 1)
-            Array.Copy(mc_RTI, tempdatain, alen)
+            For i = 0 To alen - 1
+                tempdatain(i) = mc_RTI(i \ mc_RTI.GetLength(1), i Mod mc_RTI.GetLength(1))
+            Next i
 
             xtitle = " Response Time Index"
             Chart1.ChartAreas("ChartArea1").AxisX.Title = xtitle
