@@ -75,6 +75,8 @@ Partial Public Class frmInputs
                 MsgBox("No data")
             Else
                 x = mc_InteriorTemp.GetLength(0)
+                ReDim tempdatain(0 To x - 1)
+                Array.Copy(mc_InteriorTemp, tempdatain, x)
                 xtitle = " Interior Ambient Temperature (K)"
                 ' This relies on each distribution id being its list position plus one, so id 3
                 ' reads oDistributions(2). If no entry is named "Interior Temperature", dis stays
