@@ -193,12 +193,11 @@ Partial Public Class frmInputs
             For iteration = 0 To GLOBAL_Renamed.IterationsCompleted - 1
                 ' The Y value is the rank fraction i / (n - 1), so the first sorted sample sits at
                 ' 0 and the last at 1. With 5 completed iterations the steps are 0, 0.25, 0.5,
-                ' 0.75 and 1. With one completed iteration this is 0/0, which gives NaN in Double
-                ' division rather than an exception.
-                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
+                ' 0.75 and 1. With one completed iteration the single sample sits at 0.
+                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
                 ' This looks up Chart2's series by the name "Room 1", so that series must exist by
                 ' now. If it does not, the failure lands in the Catch below.
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
             Next
 
             ' The percentile is taken from the sorted samples at 0.9, formatted to one decimal
@@ -258,8 +257,8 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
 
             For iteration = 0 To GLOBAL_Renamed.IterationsCompleted - 1
-                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
+                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
             Next
 
             ' Three decimals, to match the "0.000" axis labels.
@@ -324,8 +323,8 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
 
             For iteration = 0 To GLOBAL_Renamed.IterationsCompleted - 1
-                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
+                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
             Next
 
             Dim param As String = String.Format("{0:f3}", StatsFunctions.Percentile(tempdatain, 0.9))
@@ -411,8 +410,8 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
 
             For iteration = 0 To GLOBAL_Renamed.IterationsCompleted - 1
-                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / (GLOBAL_Renamed.IterationsCompleted - 1))
+                cdftempdata(0, 0, iteration) = StatsFunctions.Percentile(tempdatain, iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(iteration), iteration / Math.Max(GLOBAL_Renamed.IterationsCompleted - 1, 1))
             Next
 
             Dim param As String = String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))

@@ -167,11 +167,11 @@ Partial Public Class frmInputs
             For j As Integer = 0 To IterationsCompleted - 1
 
                 ' cdftempdata must already hold at least IterationsCompleted entries in its third
-                ' dimension. With IterationsCompleted = 1 the level is 0/0, which is NaN.
-                cdftempdata(0, 0, j) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, (j / (IterationsCompleted - 1)))
+                ' dimension. With IterationsCompleted = 1 the level is 0.
+                cdftempdata(0, 0, j) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, (j / Math.Max(IterationsCompleted - 1, 1)))
                 ' room is 1 here, so the points go to the series "Room 1", which must already
                 ' exist in Chart2.
-                Chart2.Series("Room " + CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " + CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' Taken from the sorted sample and shown with two decimals.
             Dim titlestr = String.Format("{0:f2}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))

@@ -187,12 +187,11 @@ Partial Public Class frmInputs
             ' The y value j/(n-1) then runs from 0 at the smallest sample to 1 at the largest.
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             ' Here is a worked example with 11 completed iterations: j = 5 is plotted at y = 5/10
-            ' = 0.5. With only one completed iteration the divisor is zero and the y value becomes
-            ' NaN rather than raising an error.
+            ' = 0.5. With only one completed iteration the single sample is plotted at y = 0.
             For j = 0 To IterationsCompleted - 1
                 ' The percentile at each rank is kept in cdftempdata alongside the plotted points.
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The 90th percentile is formatted to three decimals in the chart title, so 12.34567
             ' shows as 12.346.
@@ -334,8 +333,8 @@ Partial Public Class frmInputs
             ' runs from 0 to 1 over the sorted samples.
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr
@@ -414,9 +413,9 @@ Partial Public Class frmInputs
             Next j
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
 
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr
@@ -508,8 +507,8 @@ Partial Public Class frmInputs
             Next j
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr

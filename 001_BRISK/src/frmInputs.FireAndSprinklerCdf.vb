@@ -114,14 +114,14 @@ Partial Public Class frmInputs
 
             ' The plotting position is index2 / (n - 1), so the sorted samples run from 0 to 1
             ' inclusive; with n = 5 the y values are 0, 0.25, 0.5, 0.75 and 1. With a single
-            ' completed iteration this is 0 / 0, which gives NaN.
+            ' completed iteration the sample sits at 0.
             For index2 As Integer = 0 To IterationsCompleted - 1
                 ' Only slot (0, 0) of cdftempdata is written. Its third dimension must hold at
                 ' least IterationsCompleted entries.
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
                 ' The series named "Room 1" must already exist in Chart2, because this method
                 ' never adds it. Looking up a missing name throws, and the Catch below reports it.
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             ' The 90th percentile is taken from the sorted sample and shown to one decimal place.
@@ -281,8 +281,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))
@@ -407,8 +407,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))
@@ -482,8 +482,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))

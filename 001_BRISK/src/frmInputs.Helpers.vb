@@ -199,8 +199,8 @@ Partial Public Class frmInputs
         tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
         Chart2.Series("Room " & room).Points.Clear()
         For i As Integer = 0 To IterationsCompleted - 1
-            cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-            Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+            cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+            Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
         Next
         Chart2.Titles("Title2").Text = "90-percentile for sample = " & String.Format(strFormat, StatsFunctions.Percentile(tempdatain, 0.9))
     End Sub

@@ -287,13 +287,13 @@ Partial Public Class frmInputs
             Next i
 
             ' Sorting ascending lets sample i be plotted at cumulative fraction i / (n - 1). With
-            ' 5 iterations the fractions are 0, 0.25, 0.5, 0.75 and 1. This needs at least two
-            ' completed iterations.
+            ' 5 iterations the fractions are 0, 0.25, 0.5, 0.75 and 1. A single iteration plots
+            ' at 0.
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For i As Integer = 0 To IterationsCompleted - 1
                 ' Only slot (0, 0) is written, whatever the chosen room and time.
-                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                Chart2.Series("Room " & roomnum).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & roomnum).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' Despite its name, average holds the formatted 90th percentile.
             average = String.Format(strFormat, StatsFunctions.Percentile(tempdatain, 0.9))

@@ -105,12 +105,11 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain)
             For p = 0 To IterationsCompleted - 1
                 ' p / (N - 1) spreads the sorted samples from probability 0 to 1. For N = 5 this
-                ' gives 0, 0.25, 0.5, 0.75, 1. With N = 1 it is 0 / 0, which is NaN in VB floating
-                ' division.
-                cdftempdata(0, 0, p) = StatsFunctions.Percentile(tempdatain, p / (IterationsCompleted - 1))
+                ' gives 0, 0.25, 0.5, 0.75, 1. With N = 1 the single sample sits at 0.
+                cdftempdata(0, 0, p) = StatsFunctions.Percentile(tempdatain, p / Math.Max(IterationsCompleted - 1, 1))
                 ' This needs Chart2 to already hold a series named "Room 1". A missing name throws
                 ' and lands in the Catch.
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(p), p / (IterationsCompleted - 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(p), p / Math.Max(IterationsCompleted - 1, 1))
 
             Next
 
@@ -361,9 +360,9 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain)
             For p = 0 To IterationsCompleted - 1
                 ' Same spacing as the humidity plot. The smallest sample sits at 0 and the largest
-                ' at 1, and one iteration gives NaN.
-                cdftempdata(0, 0, p) = StatsFunctions.Percentile(tempdatain, p / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(p), p / (IterationsCompleted - 1))
+                ' at 1, and one iteration sits at 0.
+                cdftempdata(0, 0, p) = StatsFunctions.Percentile(tempdatain, p / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(p), p / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             ' One decimal, matching the axis format set above.

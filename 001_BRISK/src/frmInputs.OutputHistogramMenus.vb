@@ -340,10 +340,10 @@ Partial Public Class frmInputs
                 'all this setup does is gives the cumative distribution
                 For i = 0 To IterationsCompleted - 1
                     'cum probability stored at (0,0,timestep)
-                    cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
+                    cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
                     ' This looks up the series "Room 1" by name, so it must already exist in
                     ' Chart2 or an exception is raised.
-                    Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                    Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
 
                 Next
                 ' This is the 90th percentile of the sorted sample, shown to one decimal place.

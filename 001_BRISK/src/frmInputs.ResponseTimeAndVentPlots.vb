@@ -239,12 +239,11 @@ Partial Public Class frmInputs
 
             For j = 0 To IterationsCompleted - 1
                 ' The fraction j / (N - 1) runs from 0 to 1 inclusive. For example, N = 5 gives 0,
-                ' 0.25, 0.5, 0.75, 1. With N = 1, Double division gives 0/0 = NaN rather than an
-                ' exception.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
+                ' 0.25, 0.5, 0.75, 1. With N = 1 the single sample sits at 0.
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
                 ' The "Room n" series must already exist in Chart2. Points are appended, not
                 ' cleared, so repeated clicks stack onto the same series.
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
 
             Next
 
@@ -332,9 +331,9 @@ Partial Public Class frmInputs
 
             For j = 0 To IterationsCompleted - 1
                 ' Same 0-to-1 fraction as for open time. For example, 11 iterations step by 0.1,
-                ' and one iteration yields NaN.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                ' and one iteration sits at 0.
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
 
             Next
 

@@ -129,8 +129,8 @@ Partial Public Class frmInputs
                 ' Each sorted sample is paired with its cumulative fraction i/(n-1), which runs
                 ' evenly from 0 to 1. With 5 iterations that gives 0, 0.25, 0.5, 0.75 and 1, so at
                 ' least two completed iterations are needed for the fractions to span that range.
-                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The sample's 90th percentile, shown to one decimal place in the chart title.
             Dim z As String = " " & String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))
@@ -318,8 +318,8 @@ Partial Public Class frmInputs
                     tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending) 'ascending order
                     Chart2.Series("Room " & room).Points.Clear()
                     For i = 0 To IterationsCompleted - 1
-                        cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                        Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                        cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                        Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
                     Next
                 Next
             Next

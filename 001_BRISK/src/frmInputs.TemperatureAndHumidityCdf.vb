@@ -93,12 +93,11 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
                 ' Sorted samples are spread evenly from 0 to 1: with 5 iterations the fractions
-                ' are 0, 0.25, 0.5, 0.75 and 1. At least two iterations are needed for the
-                ' fraction to be defined.
-                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
+                ' are 0, 0.25, 0.5, 0.75 and 1. A single iteration plots at 0.
+                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
                 ' The sample curve goes into the "Room 1" series, which must already exist on
                 ' Chart2.
-                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The 90th percentile is taken from the sorted sample, not from the theoretical curve.
             title = "90-percentile for sample = " & String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))
@@ -238,8 +237,8 @@ Partial Public Class frmInputs
             Next
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             title = "90-percentile for sample = " & String.Format("{0:f2}", StatsFunctions.Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = title
