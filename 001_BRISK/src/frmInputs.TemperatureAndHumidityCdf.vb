@@ -113,7 +113,8 @@ Partial Public Class frmInputs
                                 Case "Normal"
                                     h = normalDist.InverseCDF((k / 100)) ' temperature is mapped to the percentile inversed
                                     ' The inverse normal CDF is infinite at 0 and 1, so only k = 1
-                                    ' to 99 is plotted; the other distributions are bounded and
+                                    ' to 99 is plotted; the inverse log-normal CDF is infinite at 1,
+                                    ' so k = 100 is skipped; the other distributions are bounded and
                                     ' plot all 101 points.
                                     If k > 0 And k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Uniform"
@@ -124,7 +125,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Log Normal"
                                     h = lognormalDist.InverseCDF(k / 100)
-                                    Chart2.Series("theory").Points.AddXY(h, k / 100)
+                                    If k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                             End Select
                         End If
                     Next
@@ -138,19 +139,19 @@ Partial Public Class frmInputs
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, normalDist)
                     ' Only the statistic is shown, and the statistic does not depend on the
                     ' significance level, so Alpha changes only the test decision.
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Uniform"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, unifDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Triangular"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, triangularDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Log Normal"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, lognormalDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
             End Select
 
@@ -258,7 +259,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Log Normal"
                                     h = lognormalDist.InverseCDF(k / 100)
-                                    Chart2.Series("theory").Points.AddXY(h, k / 100)
+                                    If k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                             End Select
                         End If
                     Next
