@@ -97,6 +97,9 @@ Partial Public Class frmInputs
         itemlist = ItemDB.GetItemsv2
         NumItems = itemlist.Count
 
+        Dim file As FileStream = Nothing
+        Dim reader As BinaryReader = Nothing
+
         Try
 
             ' The count of input*.xml files is taken as the number of completed runs.
@@ -109,9 +112,6 @@ Partial Public Class frmInputs
             If num_files = 0 Then
                 Exit Sub
             End If
-
-            Dim file As FileStream
-            Dim reader As BinaryReader
 
             MAIN.Number_TimeSteps()
 
@@ -415,6 +415,8 @@ Partial Public Class frmInputs
             Exit Sub
 
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
+            If file IsNot Nothing Then file.Close()
             MsgBox(Err.Description & " Line " & Err.Erl, MsgBoxStyle.Exclamation, "Exception in Read_InputFile_dat ")
         End Try
 
@@ -428,7 +430,7 @@ Partial Public Class frmInputs
     Public Sub Read_InputFile_xml(ByRef opendatafile As String)
         'Read input file in xml
         Dim i As Integer
-        Dim vers As Single
+        Dim vers As Double
         Dim descrip As String
         Dim item_ID As Integer
 
