@@ -316,19 +316,19 @@ Partial Public Class frmInputs
             Select Case distname
                 Case "Normal"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, normaldist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Uniform"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, udist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Triangular"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, tridist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Log Normal"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, logndist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
             End Select
 
