@@ -285,9 +285,9 @@ Partial Public Class frmInputs
 
             ' Without a base file there is no log name to derive, so nothing is saved.
             If basefile = "" Then Exit Sub
-            ' Every ".xml" in the path is replaced, e.g. "run.xml" becomes "run_log.rtf". SaveFile
+            ' The file extension is replaced, e.g. "run.xml" becomes "run_log.rtf". SaveFile
             ' with a path alone writes RTF.
-            Dim logfile As String = basefile.Replace(".xml", "_log.rtf")
+            Dim logfile As String = Path.ChangeExtension(basefile, Nothing) + "_log.rtf"
             rtb_log.SaveFile(logfile)
         Catch ex As Exception
             MsgBox(Err.Description, , "Exception in  SaveLogTortfFileToolStripMenuItem_Click")
