@@ -119,12 +119,12 @@ Partial Public Class frmInputs
 
             For i = 0 To IterationsCompleted - 1
                 ' The plotted fraction i / (IterationsCompleted - 1) runs from 0 to 1 across the
-                ' sorted sample, so it needs at least two iterations. With 5 iterations the points
+                ' sorted sample, and a single iteration plots at 0. With 5 iterations the points
                 ' sit at 0, 0.25, 0.5, 0.75 and 1.
-                cdftempdata(room - 1, counter - 1, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1)) 'x-axis
+                cdftempdata(room - 1, counter - 1, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1)) 'x-axis
                 ' This relies on a series named "Room 1" already being on Chart2. If it is not
                 ' there, the lookup throws and the Catch below reports it.
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))     'y-axis   
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))     'y-axis   
             Next
 
             'Add label for 90-th Percentile
@@ -620,9 +620,9 @@ Partial Public Class frmInputs
 
     Private Sub txtSimTime_LostFocus(sender As Object, e As EventArgs) Handles txtSimTime.LostFocus
 
-        If IsNumeric(txtSimTime.Text) Then
-            ' This takes any numeric text, including zero or negative values. The
-            ' greater-than-zero rule is applied only in Validating.
+        If IsNumeric(txtSimTime.Text) AndAlso CInt(txtSimTime.Text) > 0 Then
+            ' This takes only numeric text that passes the same greater-than-zero rule as
+            ' Validating.
             SimTime = txtSimTime.Text
         End If
 
@@ -681,9 +681,9 @@ Partial Public Class frmInputs
 
     Private Sub txtExcelInterval_LostFocus(sender As Object, e As EventArgs) Handles txtExcelInterval.LostFocus
 
-        If IsNumeric(txtExcelInterval.Text) Then
-            ' Any numeric text is taken here, as with the simulation time, and the positive check
-            ' happens only in Validating.
+        If IsNumeric(txtExcelInterval.Text) AndAlso CInt(txtExcelInterval.Text) > 0 Then
+            ' As with the simulation time, only text that passes Validating's greater-than-zero
+            ' rule is taken.
             ExcelInterval = txtExcelInterval.Text
         End If
 
@@ -712,7 +712,7 @@ Partial Public Class frmInputs
 
     Private Sub txtDisplayInterval_LostFocus(sender As Object, e As EventArgs) Handles txtDisplayInterval.LostFocus
 
-        If IsNumeric(txtDisplayInterval.Text) Then
+        If IsNumeric(txtDisplayInterval.Text) AndAlso CInt(txtDisplayInterval.Text) >= Timestep Then
             DisplayInterval = txtDisplayInterval.Text
         End If
 

@@ -480,11 +480,12 @@ Partial Public Class frmInputs
     End Sub
 
     ''' <summary>
-    ''' The value is committed only on leaving the box and only if it is numeric. CInt rounds to
-    ''' even, so 12.5 becomes 12. Non-numeric text leaves NumberIterations unchanged.
+    ''' The value is committed only on leaving the box and only if it is numeric and, as Validating
+    ''' requires, above 0. CInt rounds to even, so 12.5 becomes 12. Other text leaves
+    ''' NumberIterations unchanged.
     ''' </summary>
     Private Sub txtNumberIterations_LostFocus(sender As Object, e As EventArgs) Handles txtNumberIterations.LostFocus
-        If (IsNumeric(txtNumberIterations.Text)) Then
+        If IsNumeric(txtNumberIterations.Text) AndAlso CInt(txtNumberIterations.Text) > 0 Then
             NumberIterations = CInt(txtNumberIterations.Text)
         End If
     End Sub
