@@ -434,6 +434,7 @@ Partial Public Class frmInputs
         Dim isec As Integer = Convert.ToInt32(NumericUpDownCounter.Value)
         ' This limits the selectable Fan ID to 1..NumFans, one per row of mc_fanflowrate.
         NumericUpDownCounter.Maximum = GLOBAL_Renamed.NumFans
+        isec = Convert.ToInt32(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"

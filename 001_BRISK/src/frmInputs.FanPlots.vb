@@ -18,10 +18,11 @@ Partial Public Class frmInputs
 
         fanid = CInt(NumericUpDownCounter.Value)
 
-        ' Reading fanid before the Maximum is set keeps the user's current choice. If NumFans is
+        ' fanid is read again after the Maximum is set. If NumFans is
         ' below the current Value, the control lowers Value and raises ValueChanged, which redraws
         ' this plot again.
         NumericUpDownCounter.Maximum = NumFans
+        fanid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -68,6 +69,7 @@ Partial Public Class frmInputs
         fanid = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = NumFans
+        fanid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -164,6 +166,7 @@ Partial Public Class frmInputs
             ' A minimum of 1 keeps fanid - 1 from going negative when the fan's row is indexed.
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -314,6 +317,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -396,6 +400,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -488,6 +493,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"

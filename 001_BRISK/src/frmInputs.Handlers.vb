@@ -95,6 +95,7 @@ Partial Public Class frmInputs
         Dim fanid As Integer = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = NumFans
+        fanid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -133,6 +134,7 @@ Partial Public Class frmInputs
         Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = NumberRooms
+        roomid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Room ID"
@@ -249,6 +251,7 @@ Partial Public Class frmInputs
         Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Minimum = 1
         NumericUpDownCounter.Maximum = Math.Max(1, NumberRooms)
+        roomid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Room ID"

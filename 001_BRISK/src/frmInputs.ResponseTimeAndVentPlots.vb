@@ -82,6 +82,7 @@ Partial Public Class frmInputs
         itemp = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = number_vents
+        itemp = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Vent ID"
@@ -132,6 +133,7 @@ Partial Public Class frmInputs
         itemp = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = number_vents
+        itemp = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Vent ID"
@@ -210,6 +212,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = number_vents
+            itemp = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Vent ID"
@@ -304,6 +307,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = number_vents
+            itemp = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Vent ID"
