@@ -371,7 +371,7 @@ Partial Public Class frmInputs
                                     ' or after its response time. For example, with an interval of
                                     ' 10, step 3 is 30 s and includes a sprinkler that responded
                                     ' at 25 s.
-                                    If (j * OutputInterval >= sresptm(n - 1)) Then
+                                    If sresptm(n - 1) <> 0 AndAlso (j * OutputInterval >= sresptm(n - 1)) Then
                                         mc_sprnum(r, j, iter) = mc_sprnum(r, j, iter) + 1
                                     End If
                                 Next
