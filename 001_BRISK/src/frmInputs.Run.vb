@@ -225,6 +225,7 @@ Partial Public Class frmInputs
             Next
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Exception in frmInputs.vb SampleGlobalData_LHS")
+            Throw
         End Try
     End Sub
 

@@ -98,7 +98,6 @@ Partial Public Class frmInputs
                         For j = 0 To N - 1
                             x(j) = dist.InverseCDF(tempdatain(j))
                         Next
-                    ElseIf distfam = "Gamma" Then
                     Else
 
                         ' Any other distribution name is treated as a fixed value, and every
@@ -445,10 +444,10 @@ Partial Public Class frmInputs
             Next
 
         Catch ex As Exception
-            ' On any failure the user is shown a message and the sub returns. Tables filled by
-            ' earlier passes keep their new values, and later ones keep their old values.
+            ' On any failure the user is shown a message and the exception goes on to the caller,
+            ' so no run starts from partly filled tables.
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Exception in frminputs.vb SampleCVentdata_LHS")
-            Exit Sub
+            Throw
         End Try
     End Sub
 

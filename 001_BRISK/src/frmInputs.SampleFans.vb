@@ -92,7 +92,6 @@ Partial Public Class frmInputs
                         For k = 0 To n - 1
                             temp(k) = tempdist.InverseCDF(tempdatain(k))
                         Next
-                    ElseIf fanfield.distribution = "Gamma" Then
                     Else
                         ' Any distribution name not matched above is treated as a fixed value. All
                         ' n samples are then equal, and the shuffle below has no effect.
@@ -168,7 +167,6 @@ Partial Public Class frmInputs
                         For k = 0 To n - 1
                             temp(k) = tempdist.InverseCDF(tempdatain(k))
                         Next
-                    ElseIf fanfield.distribution = "Gamma" Then
                     Else
                         For k = 0 To n - 1
                             temp(k) = CDec(fanfield.varvalue)
@@ -324,6 +322,7 @@ Partial Public Class frmInputs
             ' Any exception stops sampling for the remaining fields. Values already written for
             ' earlier fields stay in place.
             MsgBox(Err.Description, , "Exception in DFG.vb SampleFanData_LHS2")
+            Throw
         End Try
     End Sub
 

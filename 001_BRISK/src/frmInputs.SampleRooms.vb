@@ -122,7 +122,6 @@ Partial Public Class frmInputs
                         Next
 
 
-                    ElseIf distributionType = "Gamma" Then
 
 
 
@@ -261,8 +260,9 @@ Partial Public Class frmInputs
             Next
 
         Catch ex As System.Exception
-            ' Any exception stops both passes. Rows already written are kept.
+            ' Any exception stops both passes. After the message it goes on to the caller.
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Exception in frminputs.vb SampleRoomData_LHS")
+            Throw
         End Try
 
     End Sub

@@ -330,9 +330,10 @@ Partial Class frmInputs
             Next
 
         Catch ex As Exception
-            ' Any failure ends sampling for the remaining variables. Tables already filled keep
-            ' their values, and only the message is shown.
+            ' Any failure ends sampling for the remaining variables. The message is shown and the
+            ' exception goes on to the caller.
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Exception in DFG.vb SampleSmokeDetData_LHS2")
+            Throw
         End Try
 
     End Sub

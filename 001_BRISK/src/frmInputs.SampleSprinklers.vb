@@ -122,8 +122,6 @@ Partial Public Class frmInputs
                         For j = 0 To numSamples - 1
                             dVal(j) = LNTmp.InverseCDF(tempdatain(j))
                         Next
-                    ElseIf objtempDist.distribution = "Gamma" Then
-                        'This feature has been removed for now
                     Else
                         ' Any distribution name not matched above puts varvalue into every sample.
                         ' CSng narrows it to Single before it is stored as Double, so 0.1 is
@@ -484,8 +482,10 @@ Partial Public Class frmInputs
             Next
 
         Catch ex As Exception
-            ' Only the message is shown; the shared arrays may be partly filled when this runs.
+            ' The shared arrays may be partly filled when this runs, so the exception goes on to
+            ' the caller after the message.
             MsgBox(Err.Description, , "Exception in DFG.vb SampleSprinklerData_LHS2")
+            Throw
         End Try
 
     End Sub

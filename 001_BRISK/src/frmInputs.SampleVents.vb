@@ -135,11 +135,6 @@ skip:
                             Yinput(j) = dist.InverseCDF(tempdatain(j))
                         Next j
                         'END Log Normal DISTRIBUTION
-                        'START Gamma DISTRIBUTION
-                    ElseIf loc_variable_distribution = "Gamma" Then
-
-
-                        'END Gamma DISTRIBUTION
                         'END CONSTANT DISTRIBUTION
                     Else
                         ' Any distribution name not matched above lands here, and every iteration
@@ -952,10 +947,10 @@ skip:
             Next
 
         Catch ex As Exception
-            ' After the message the method returns normally. Tables filled before the failure keep
-            ' their new values, and later ones keep whatever they held before, so the caller gets
-            ' no signal that sampling stopped early.
+            ' After the message the exception goes on to the caller, which then starts no run
+            ' from the partly filled tables.
             MsgBox(Err.Description, , "Exception in frminputs.vb SampleVentData_LHS2")
+            Throw
         End Try
 
     End Sub
