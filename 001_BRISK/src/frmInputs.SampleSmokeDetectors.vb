@@ -98,7 +98,6 @@ Partial Class frmInputs
                         For i = 0 To c - 1
                             ead2(i) = distLognormal.InverseCDF(tempdatain(i))
                         Next i
-                    ElseIf item.distribution = "Gamma" Then
                     Else
                         ' Fixed-value input: every realization gets varvalue, converted through
                         ' Decimal to Double.
