@@ -77,6 +77,21 @@ Public Class MainWindowTests
                  Assert.Equal("room_fire.txt", viewer.Text)
                  Assert.Equal(text, viewer.Controls(0).Text)
                  viewer.Close()
+
+                 ' Two rooms: the lower CO row holds a value under each room's heading, and the
+                 ' unticked GER and CO yield rows leave no line of spaces.
+                 mdi.Open_Input_File(Sample().Replace("room_fire.xml", "two_rooms.xml"), True)
+                 Run_Short()
+                 Dim print = Global.BRISK.My.MyProject.Forms.frmprintvar
+                 print.chkGER.Checked = False : print.chkCOYield.Checked = False
+                 mdi.Show_Report(dir & "two_rooms.txt")
+                 print.chkGER.Checked = True : print.chkCOYield.Checked = True
+                 mdi.MdiChildren.Last().Close()
+                 Dim lines = File.ReadAllLines(dir & "two_rooms.txt")
+                 Dim coLower = lines.Where(Function(l) l.TrimStart().StartsWith("CO Lower (ppm)")).ToList()
+                 Assert.NotEmpty(coLower)
+                 Assert.All(coLower, Sub(l) Assert.Equal(2, l.Replace("CO Lower (ppm)", "").Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Length))
+                 Assert.DoesNotContain(lines, Function(l) l.Length > 0 AndAlso l.Trim() = "")
                  End Sub)
     End Sub
 

@@ -157,6 +157,27 @@ Public Class ModelProcedureTests
     End Sub
 
     <Fact>
+    Public Sub FED_CO_counts_only_the_layer_the_occupant_breathes()
+        NumberRooms = 1 : fireroom = 1 : NumberTimeSteps = 2 : Timestep = 60
+        ReDim tim(3, 1) : tim(2, 1) = 60 : tim(3, 1) = 120
+        StartOccupied = 0 : EndOccupied = 1000 : MonitorHeight = 1.5 : FEDEndPoint = 1
+        ReDim layerheight(1, 3) : ReDim FEDSum(1, 3)
+        ReDim O2VolumeFraction(1, 3, 2) : ReDim CO2VolumeFraction(1, 3, 2) : ReDim COVolumeFraction(1, 3, 2)
+        For i = 1 To 3
+            O2VolumeFraction(1, i, 1) = 0.209 : O2VolumeFraction(1, i, 2) = 0.209
+            layerheight(1, i) = 1 ' below the monitor: the occupant is in the upper layer
+        Next
+        ' From step 2: 1000 ppm of CO above the interface and 500 ppm below it.
+        COVolumeFraction(1, 2, 1) = 0.001 : COVolumeFraction(1, 3, 1) = 0.001
+        COVolumeFraction(1, 2, 2) = 0.0005 : COVolumeFraction(1, 3, 2) = 0.0005
+
+        FED_CO_13571(1)
+
+        ' 60 s at 1000 ppm over 35000 ppm min; the lower layer adds nothing.
+        Assert.Equal(60 * 1000 / 2100000.0, FEDSum(1, 2), 9)
+    End Sub
+
+    <Fact>
     Public Sub Regression_and_interpolation()
         Dim x() As Double = {0, 1, 2, 3, 4}, y() As Double = {0, 5, 8, 11, 14}
         Dim b, m, r As Double

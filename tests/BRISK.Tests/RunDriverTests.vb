@@ -64,11 +64,14 @@ Public Class RunDriverTests
         Assert.Equal(20.0, f.mc_Time(1, 2, 2))
         Assert.True(f.mc_HRR(1, 2, 2) > 0 And mc_ULTemp(1, 2, 2) > mc_ULTemp(1, 0, 2))
         Assert.Equal(293.0, InteriorTemp) ' the base model again
+        ' No sprinkler operates in 20 s, so none counts as operating at any output time.
+        Assert.All(f.mc_sprnum.Cast(Of Integer)(), Sub(v) Assert.Equal(0, v))
         ' Output XML of the last iteration holds the ceiling jet at its sprinkler step by step.
         DataFile = "last_input.xml"
         MAIN.Save_output_xml()
         Dim jet = XDocument.Load(dir & "last_output.xml")...<CJetTemp>.Select(Function(e) CDbl(e.@value)).ToList()
         Assert.True(jet.Distinct().Count() > 1 And jet.All(Function(t) t > 0), String.Join(",", jet))
+        Assert.Equal(2, XDocument.Load(dir & "last_output.xml").Root.Elements("room").Count())
 
         ' Opening the base model again (in a new session) reads the same results.
         Dim ult = mc_ULTemp.Clone(), temps = f.mc_InteriorTemp.Clone()
@@ -125,12 +128,28 @@ Public Class RunDriverTests
 
     <Fact>
     Public Sub Cdf_of_the_log_normal_fire_load_lies_on_its_samples()
+        ' A single iteration is plotted as its one sample.
+        f.txtNumberIterations.Text = "1"
+        Assert.Empty(Start())
+        Assert.Empty(Start(Sub() f.ToolStripMenuItem38.PerformClick()))
         f.txtNumberIterations.Text = "20"
         Assert.Empty(Start())
         Assert.Empty(Start(Sub() f.ToolStripMenuItem38.PerformClick()))
         ' Kolmogorov-Smirnov: the run's Latin hypercube puts one sample in each twentieth of the
         ' theory's probability.
         Assert.InRange(CDbl(f.Chart2.Titles("Title3").Text.Split("="c).Last()), 0, 0.0500001)
+        ' The theory curve stops short of probability 1, where the log-normal is unbounded.
+        Assert.False(f.Chart2.Series("theory").Points.Any(Function(p) Double.IsInfinity(p.XValue)))
+    End Sub
+
+    <Fact>
+    Public Sub Save_log_writes_beside_a_base_model_of_any_extension_and_keeps_it()
+        basefile = dir & "BASE_RUN.XML"
+        File.Copy(Sample, basefile)
+        f.rtb_log.Text = "run log"
+        f.SaveLogTortfFileToolStripMenuItem.PerformClick()
+        Assert.Equal(File.ReadAllText(Sample), File.ReadAllText(basefile))
+        Assert.True(File.Exists(dir & "BASE_RUN_log.rtf"))
     End Sub
 
     <Fact>
