@@ -70,7 +70,7 @@ Partial Module MAIN
 
 
         ' With no positive flame height, qrad is left as the caller passed it.
-        If flameheight <= 0 Then Exit Sub
+        If Not (flameheight > 0) Then Exit Sub
         radiantfactor = GLOBAL_Renamed.ObjectRLF(1) 'assume that wall emissivity is already 1
         ' Qop is the surface area of a box with faces vwidth by flameheight, projection by
         ' flameheight and projection by vwidth, counting each face twice.
@@ -156,6 +156,10 @@ Partial Module MAIN
                     .AxisY.Title = Title
                     ' NaN lets the chart pick the axis maximum.
                     .AxisX.Maximum = Double.NaN
+                    .AxisY.Maximum = Double.NaN
+                    .AxisY.Minimum = Double.NaN
+                    .AxisX.LabelStyle.Format = ""
+                    .AxisY.LabelStyle.Format = ""
     
                     If timeunit = 60 Then
                         .AxisX.Title = "Time (min)"
@@ -167,6 +171,7 @@ Partial Module MAIN
                 End With
 
                 With frmPlot.Chart1.Legends("Legend1")
+                    .Enabled = True
                     .BorderWidth = 1
                     .BackColor = Color.White
                     .BorderDashStyle = ChartDashStyle.Solid

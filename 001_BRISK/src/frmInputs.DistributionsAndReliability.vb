@@ -167,11 +167,11 @@ Partial Public Class frmInputs
             For j As Integer = 0 To IterationsCompleted - 1
 
                 ' cdftempdata must already hold at least IterationsCompleted entries in its third
-                ' dimension. With IterationsCompleted = 1 the level is 0/0, which is NaN.
-                cdftempdata(0, 0, j) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, (j / (IterationsCompleted - 1)))
+                ' dimension. With IterationsCompleted = 1 the level is 0.
+                cdftempdata(0, 0, j) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, (j / Math.Max(IterationsCompleted - 1, 1)))
                 ' room is 1 here, so the points go to the series "Room 1", which must already
                 ' exist in Chart2.
-                Chart2.Series("Room " + CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " + CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' Taken from the sorted sample and shown with two decimals.
             Dim titlestr = String.Format("{0:f2}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))
@@ -285,9 +285,9 @@ Partial Public Class frmInputs
 
             ' Without a base file there is no log name to derive, so nothing is saved.
             If basefile = "" Then Exit Sub
-            ' Every ".xml" in the path is replaced, e.g. "run.xml" becomes "run_log.rtf". SaveFile
+            ' The file extension is replaced, e.g. "run.xml" becomes "run_log.rtf". SaveFile
             ' with a path alone writes RTF.
-            Dim logfile As String = basefile.Replace(".xml", "_log.rtf")
+            Dim logfile As String = Path.ChangeExtension(basefile, Nothing) + "_log.rtf"
             rtb_log.SaveFile(logfile)
         Catch ex As Exception
             MsgBox(Err.Description, , "Exception in  SaveLogTortfFileToolStripMenuItem_Click")

@@ -18,10 +18,11 @@ Partial Public Class frmInputs
 
         fanid = CInt(NumericUpDownCounter.Value)
 
-        ' Reading fanid before the Maximum is set keeps the user's current choice. If NumFans is
+        ' fanid is read again after the Maximum is set. If NumFans is
         ' below the current Value, the control lowers Value and raises ValueChanged, which redraws
         ' this plot again.
         NumericUpDownCounter.Maximum = NumFans
+        fanid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -68,6 +69,7 @@ Partial Public Class frmInputs
         fanid = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = NumFans
+        fanid = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -164,6 +166,7 @@ Partial Public Class frmInputs
             ' A minimum of 1 keeps fanid - 1 from going negative when the fan's row is indexed.
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -187,12 +190,11 @@ Partial Public Class frmInputs
             ' The y value j/(n-1) then runs from 0 at the smallest sample to 1 at the largest.
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             ' Here is a worked example with 11 completed iterations: j = 5 is plotted at y = 5/10
-            ' = 0.5. With only one completed iteration the divisor is zero and the y value becomes
-            ' NaN rather than raising an error.
+            ' = 0.5. With only one completed iteration the single sample is plotted at y = 0.
             For j = 0 To IterationsCompleted - 1
                 ' The percentile at each rank is kept in cdftempdata alongside the plotted points.
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The 90th percentile is formatted to three decimals in the chart title, so 12.34567
             ' shows as 12.346.
@@ -315,6 +317,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -334,8 +337,8 @@ Partial Public Class frmInputs
             ' runs from 0 to 1 over the sorted samples.
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr
@@ -397,6 +400,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -414,9 +418,9 @@ Partial Public Class frmInputs
             Next j
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
 
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr
@@ -489,6 +493,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = NumFans
+            fanid = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Fan ID"
@@ -508,8 +513,8 @@ Partial Public Class frmInputs
             Next j
             tempdatain = Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             pstr = String.Format("{0:f3}", Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = "90-percentile for sample = " & pstr

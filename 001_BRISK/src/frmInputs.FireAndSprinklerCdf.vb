@@ -114,14 +114,14 @@ Partial Public Class frmInputs
 
             ' The plotting position is index2 / (n - 1), so the sorted samples run from 0 to 1
             ' inclusive; with n = 5 the y values are 0, 0.25, 0.5, 0.75 and 1. With a single
-            ' completed iteration this is 0 / 0, which gives NaN.
+            ' completed iteration the sample sits at 0.
             For index2 As Integer = 0 To IterationsCompleted - 1
                 ' Only slot (0, 0) of cdftempdata is written. Its third dimension must hold at
                 ' least IterationsCompleted entries.
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
                 ' The series named "Room 1" must already exist in Chart2, because this method
                 ' never adds it. Looking up a missing name throws, and the Catch below reports it.
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             ' The 90th percentile is taken from the sorted sample and shown to one decimal place.
@@ -152,7 +152,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                                 Case "Log Normal"
                                     t_dist = logndist.InverseCDF(ip / 100)
-                                    Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
+                                    If ip < 100 Then Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                             End Select
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' may cause loss of significance.
                         End If
@@ -281,8 +281,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))
@@ -305,7 +305,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                                 Case "Log Normal"
                                     t_dist = logndist.InverseCDF(ip / 100)
-                                    Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
+                                    If ip < 100 Then Chart2.Series("theory").Points.AddXY(t_dist, ip / 100)
                             End Select
 #Enable Warning BC42016 ' Conversion from 'Double' to 'Integer' may cause loss of significance.
                         End If
@@ -316,19 +316,19 @@ Partial Public Class frmInputs
             Select Case distname
                 Case "Normal"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, normaldist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Uniform"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, udist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Triangular"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, tridist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
                 Case "Log Normal"
                     Dim ks As New OneSampleKSTest(mc_HoC_fuel, logndist)
-                    ks.Alpha = palpha
+                    ks.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & CStr(ks.Statistic)
             End Select
 
@@ -407,8 +407,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))
@@ -482,8 +482,8 @@ Partial Public Class frmInputs
 
 
             For index2 As Integer = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / (IterationsCompleted - 1))
+                cdftempdata(0, 0, index2) = CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, index2 / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(index2), index2 / Math.Max(IterationsCompleted - 1, 1))
             Next
 
             Dim perc90 As String = String.Format("{0:f1}", CenterSpace.NMath.Stats.StatsFunctions.Percentile(tempdatain, 0.9))

@@ -178,8 +178,8 @@ Partial Public Class frmInputs
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotSeries") = "Series1"
             ' Whiskers reach the 5th and 95th percentiles.
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotWhiskerPercentile") = "5"
-            ' The box spans the 30th to 70th percentiles.
-            frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotPercentile") = "30"
+            ' The box spans the 25th to 75th percentiles.
+            frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotPercentile") = "25"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowAverage") = "false"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowMedian") = "true"
             frmPlot.Chart1.Series("BoxPlotSeries")("BoxPlotShowUnusualValues") = "true"
@@ -287,13 +287,13 @@ Partial Public Class frmInputs
             Next i
 
             ' Sorting ascending lets sample i be plotted at cumulative fraction i / (n - 1). With
-            ' 5 iterations the fractions are 0, 0.25, 0.5, 0.75 and 1. This needs at least two
-            ' completed iterations.
+            ' 5 iterations the fractions are 0, 0.25, 0.5, 0.75 and 1. A single iteration plots
+            ' at 0.
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For i As Integer = 0 To IterationsCompleted - 1
                 ' Only slot (0, 0) is written, whatever the chosen room and time.
-                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                Chart2.Series("Room " & roomnum).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & roomnum).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' Despite its name, average holds the formatted 90th percentile.
             average = String.Format(strFormat, StatsFunctions.Percentile(tempdatain, 0.9))
@@ -312,8 +312,8 @@ Partial Public Class frmInputs
         Dim roomnum As Integer
         Dim iterationnum As Integer
         Dim titletext As String
-        ' Sized from counter as it stands on entry, before it is recomputed below. The loops index
-        ' up to the recomputed counter.
+        ' Resized below once counter is recomputed, since the loops index up to the recomputed
+        ' counter.
         Dim tempdataout(counter + 1) As Double
 
         Try
@@ -329,6 +329,7 @@ Partial Public Class frmInputs
             Else
                 Exit Sub
             End If
+            ReDim tempdataout(counter + 1)
             Chart3.Series.Clear()
             Panel1.BringToFront() 'Needed for Time-series plots
 

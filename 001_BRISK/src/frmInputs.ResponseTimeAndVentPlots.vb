@@ -82,6 +82,7 @@ Partial Public Class frmInputs
         itemp = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = number_vents
+        itemp = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Vent ID"
@@ -132,6 +133,7 @@ Partial Public Class frmInputs
         itemp = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = number_vents
+        itemp = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Vent ID"
@@ -210,6 +212,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = number_vents
+            itemp = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Vent ID"
@@ -239,12 +242,11 @@ Partial Public Class frmInputs
 
             For j = 0 To IterationsCompleted - 1
                 ' The fraction j / (N - 1) runs from 0 to 1 inclusive. For example, N = 5 gives 0,
-                ' 0.25, 0.5, 0.75, 1. With N = 1, Double division gives 0/0 = NaN rather than an
-                ' exception.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
+                ' 0.25, 0.5, 0.75, 1. With N = 1 the single sample sits at 0.
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
                 ' The "Room n" series must already exist in Chart2. Points are appended, not
                 ' cleared, so repeated clicks stack onto the same series.
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
 
             Next
 
@@ -305,6 +307,7 @@ Partial Public Class frmInputs
             Label40.Visible = False
             NumericUpDownCounter.Minimum = 1
             NumericUpDownCounter.Maximum = number_vents
+            itemp = CInt(NumericUpDownCounter.Value)
             NumericUpDownCounter.Visible = True
             Label3.Visible = True
             Label3.Text = "Vent ID"
@@ -332,9 +335,9 @@ Partial Public Class frmInputs
 
             For j = 0 To IterationsCompleted - 1
                 ' Same 0-to-1 fraction as for open time. For example, 11 iterations step by 0.1,
-                ' and one iteration yields NaN.
-                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                ' and one iteration sits at 0.
+                cdftempdata(counter - 1, room - 1, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & CStr(room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
 
             Next
 

@@ -98,7 +98,6 @@ Partial Class frmInputs
                         For i = 0 To c - 1
                             ead2(i) = distLognormal.InverseCDF(tempdatain(i))
                         Next i
-                    ElseIf item.distribution = "Gamma" Then
                     Else
                         ' Fixed-value input: every realization gets varvalue, converted through
                         ' Decimal to Double.
@@ -330,9 +329,10 @@ Partial Class frmInputs
             Next
 
         Catch ex As Exception
-            ' Any failure ends sampling for the remaining variables. Tables already filled keep
-            ' their values, and only the message is shown.
+            ' Any failure ends sampling for the remaining variables. The message is shown and the
+            ' exception goes on to the caller.
             MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Exception in DFG.vb SampleSmokeDetData_LHS2")
+            Throw
         End Try
 
     End Sub

@@ -22,9 +22,11 @@ Partial Public Class frmInputs
         Try
             alen = mc_RadialDist.GetLength(0)
             ReDim tempdatain(alen - 1)
-            ' Array.Copy reads the 2-D source in row-major order, so this takes its first alen
+            ' The 2-D source is read in row-major order, so this takes its first alen
             ' elements as a flat run.
-            Array.Copy(mc_RadialDist, 0, tempdatain, 0, alen)
+            For i = 0 To alen - 1
+                tempdatain(i) = mc_RadialDist(i \ mc_RadialDist.GetLength(1), i Mod mc_RadialDist.GetLength(1))
+            Next i
 
             xtitle = " Radial Distance (m)"
             Chart1.ChartAreas("ChartArea1").AxisX.Title = xtitle
@@ -56,10 +58,10 @@ Partial Public Class frmInputs
         Dim asize, i As Integer
 
         Try
-            ' Total element count across all three dimensions. Array.Copy reads a multidimensional
+            ' Total element count across both dimensions. Array.Copy reads a multidimensional
             ' array as one flat row-major run, so tempdata_SPR must hold at least this many
             ' elements.
-            asize = mc_sat.GetLength(0) * mc_sat.GetLength(1) * mc_sat.GetLength(2)
+            asize = mc_sat.GetLength(0) * mc_sat.GetLength(1)
             Array.Copy(mc_sat, tempdata_SPR, asize)
             xtitle = " Sprinkler Activation Time (sec)"
 
@@ -127,8 +129,8 @@ Partial Public Class frmInputs
                 ' Each sorted sample is paired with its cumulative fraction i/(n-1), which runs
                 ' evenly from 0 to 1. With 5 iterations that gives 0, 0.25, 0.5, 0.75 and 1, so at
                 ' least two completed iterations are needed for the fractions to span that range.
-                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The sample's 90th percentile, shown to one decimal place in the chart title.
             Dim z As String = " " & String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))
@@ -316,8 +318,8 @@ Partial Public Class frmInputs
                     tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending) 'ascending order
                     Chart2.Series("Room " & room).Points.Clear()
                     For i = 0 To IterationsCompleted - 1
-                        cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / (IterationsCompleted - 1))
-                        Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / (IterationsCompleted - 1))
+                        cdftempdata(0, 0, i) = StatsFunctions.Percentile(tempdatain, i / Math.Max(IterationsCompleted - 1, 1))
+                        Chart2.Series("Room " & room).Points.AddXY(tempdatain(i), i / Math.Max(IterationsCompleted - 1, 1))
                     Next
                 Next
             Next
@@ -336,7 +338,9 @@ Partial Public Class frmInputs
         Try
             alen = mc_RTI.GetLength(0)
             ReDim tempdatain(alen - 1)
-            Array.Copy(mc_RTI, tempdatain, alen)
+            For i = 0 To alen - 1
+                tempdatain(i) = mc_RTI(i \ mc_RTI.GetLength(1), i Mod mc_RTI.GetLength(1))
+            Next i
 
             xtitle = " Response Time Index"
             Chart1.ChartAreas("ChartArea1").AxisX.Title = xtitle

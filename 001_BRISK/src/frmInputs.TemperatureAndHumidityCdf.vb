@@ -93,12 +93,11 @@ Partial Public Class frmInputs
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
                 ' Sorted samples are spread evenly from 0 to 1: with 5 iterations the fractions
-                ' are 0, 0.25, 0.5, 0.75 and 1. At least two iterations are needed for the
-                ' fraction to be defined.
-                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
+                ' are 0, 0.25, 0.5, 0.75 and 1. A single iteration plots at 0.
+                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
                 ' The sample curve goes into the "Room 1" series, which must already exist on
                 ' Chart2.
-                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             ' The 90th percentile is taken from the sorted sample, not from the theoretical curve.
             title = "90-percentile for sample = " & String.Format("{0:f1}", StatsFunctions.Percentile(tempdatain, 0.9))
@@ -114,7 +113,8 @@ Partial Public Class frmInputs
                                 Case "Normal"
                                     h = normalDist.InverseCDF((k / 100)) ' temperature is mapped to the percentile inversed
                                     ' The inverse normal CDF is infinite at 0 and 1, so only k = 1
-                                    ' to 99 is plotted; the other distributions are bounded and
+                                    ' to 99 is plotted; the inverse log-normal CDF is infinite at 1,
+                                    ' so k = 100 is skipped; the other distributions are bounded and
                                     ' plot all 101 points.
                                     If k > 0 And k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Uniform"
@@ -125,7 +125,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Log Normal"
                                     h = lognormalDist.InverseCDF(k / 100)
-                                    Chart2.Series("theory").Points.AddXY(h, k / 100)
+                                    If k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                             End Select
                         End If
                     Next
@@ -139,19 +139,19 @@ Partial Public Class frmInputs
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, normalDist)
                     ' Only the statistic is shown, and the statistic does not depend on the
                     ' significance level, so Alpha changes only the test decision.
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Uniform"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, unifDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Triangular"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, triangularDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
                 Case "Log Normal"
                     MyKolmogorovSmirnov1 = New OneSampleKSTest(mc_ExteriorTemp, lognormalDist)
-                    MyKolmogorovSmirnov1.Alpha = alphadist
+                    MyKolmogorovSmirnov1.Alpha = alpha
                     Chart2.Titles("Title3").Text = "Kolmogorov-Smirnov Test: statistic = " & MyKolmogorovSmirnov1.Statistic
             End Select
 
@@ -238,8 +238,8 @@ Partial Public Class frmInputs
             Next
             tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
             For j = 0 To IterationsCompleted - 1
-                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / (IterationsCompleted - 1))
-                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / (IterationsCompleted - 1))
+                cdftempdata(0, 0, j) = StatsFunctions.Percentile(tempdatain, j / Math.Max(IterationsCompleted - 1, 1))
+                Chart2.Series("Room " & (room)).Points.AddXY(tempdatain(j), j / Math.Max(IterationsCompleted - 1, 1))
             Next
             title = "90-percentile for sample = " & String.Format("{0:f2}", StatsFunctions.Percentile(tempdatain, 0.9))
             Chart2.Titles("Title2").Text = title
@@ -259,7 +259,7 @@ Partial Public Class frmInputs
                                     Chart2.Series("theory").Points.AddXY(h, k / 100)
                                 Case "Log Normal"
                                     h = lognormalDist.InverseCDF(k / 100)
-                                    Chart2.Series("theory").Points.AddXY(h, k / 100)
+                                    If k < 100 Then Chart2.Series("theory").Points.AddXY(h, k / 100)
                             End Select
                         End If
                     Next
