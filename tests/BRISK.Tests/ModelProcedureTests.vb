@@ -159,10 +159,9 @@ Public Class ModelProcedureTests
     <Fact>
     Public Sub FED_CO_counts_only_the_layer_the_occupant_breathes()
         NumberRooms = 1 : fireroom = 1 : NumberTimeSteps = 2 : Timestep = 60
-        ReDim tim(3, 1) : tim(2, 1) = 60 : tim(3, 1) = 120
+        Size_Arrays()
+        tim(2, 1) = 60 : tim(3, 1) = 120
         StartOccupied = 0 : EndOccupied = 1000 : MonitorHeight = 1.5 : FEDEndPoint = 1
-        ReDim layerheight(1, 3) : ReDim FEDSum(1, 3)
-        ReDim O2VolumeFraction(1, 3, 2) : ReDim CO2VolumeFraction(1, 3, 2) : ReDim COVolumeFraction(1, 3, 2)
         For i = 1 To 3
             O2VolumeFraction(1, i, 1) = 0.209 : O2VolumeFraction(1, i, 2) = 0.209
             layerheight(1, i) = 1 ' below the monitor: the occupant is in the upper layer
