@@ -428,13 +428,12 @@ Partial Public Class frmInputs
     Private Sub FlowRateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FlowRateToolStripMenuItem.Click
 
         Dim graphtitle As String
-        ' The Fan ID is one-based and becomes row isec - 1 below. It is read before Maximum is
-        ' updated, so it is the value shown at the moment of the click. An ID of 0 gives row -1,
-        ' which fails and is reported by the Catch.
-        Dim isec As Integer = Convert.ToInt32(NumericUpDownCounter.Value)
         ' This limits the selectable Fan ID to 1..NumFans, one per row of mc_fanflowrate.
         NumericUpDownCounter.Maximum = GLOBAL_Renamed.NumFans
-        isec = Convert.ToInt32(NumericUpDownCounter.Value)
+        ' The Fan ID is one-based and becomes row isec - 1 below. It is read once Maximum is
+        ' updated, so it is a fan of this model. An ID of 0 gives row -1, which fails and is
+        ' reported by the Catch.
+        Dim isec As Integer = Convert.ToInt32(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"

@@ -16,9 +16,7 @@ Partial Public Class frmInputs
         Dim j As Integer, fanid As Integer, histname As String
         Dim Title As String
 
-        fanid = CInt(NumericUpDownCounter.Value)
-
-        ' fanid is read again after the Maximum is set. If NumFans is
+        ' fanid is read after the Maximum is set. If NumFans is
         ' below the current Value, the control lowers Value and raises ValueChanged, which redraws
         ' this plot again.
         NumericUpDownCounter.Maximum = NumFans
@@ -65,8 +63,6 @@ Partial Public Class frmInputs
         Dim j As Integer, fanid As Integer, histname As String
         Dim Title As String
 
-
-        fanid = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = NumFans
         fanid = CInt(NumericUpDownCounter.Value)
@@ -127,7 +123,6 @@ Partial Public Class frmInputs
 
         Dim fanid As Integer
         tmin = 0.01
-        fanid = CInt(NumericUpDownCounter.Value)
         Label3.Visible = True
         Label3.Text = "Fan ID"
 
@@ -279,7 +274,6 @@ Partial Public Class frmInputs
 
         Dim fanid As Integer
         tmin = 0.01
-        fanid = CInt(NumericUpDownCounter.Value)
         Label3.Visible = True
         Label3.Text = "Fan ID"
 
@@ -364,7 +358,6 @@ Partial Public Class frmInputs
 
         Dim fanid As Integer
         tmin = 0.01
-        fanid = CInt(NumericUpDownCounter.Value)
         Label3.Visible = True
         Label3.Text = "Fan ID"
 
@@ -457,7 +450,6 @@ Partial Public Class frmInputs
 
         Dim fanid As Integer
         tmin = 0.01
-        fanid = CInt(NumericUpDownCounter.Value)
         Label3.Visible = True
         Label3.Text = "Fan ID"
 

@@ -92,10 +92,8 @@ Partial Public Class frmInputs
 #Region "Histograms: inputs"
 
     Private Sub FanReliabilityToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles FanReliabilityToolStripMenuItem1.Click
-        Dim fanid As Integer = CInt(NumericUpDownCounter.Value)
-
         NumericUpDownCounter.Maximum = NumFans
-        fanid = CInt(NumericUpDownCounter.Value)
+        Dim fanid As Integer = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Fan ID"
@@ -131,10 +129,8 @@ Partial Public Class frmInputs
 
     ''' <summary>Histogram in Chart1 of a room dimension's samples for the room in NumericUpDownCounter.</summary>
     Private Sub room_histogram(ByVal xtitle2 As String, ByVal mc_data(,) As Double)
-        Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
-
         NumericUpDownCounter.Maximum = NumberRooms
-        roomid = CInt(NumericUpDownCounter.Value)
+        Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Room ID"
@@ -248,10 +244,9 @@ Partial Public Class frmInputs
 
     ''' <summary>CDF in Chart2 of a room dimension's samples for the room in NumericUpDownCounter.</summary>
     Private Sub room_CDF(ByVal xtitle2 As String, ByVal varname As String, ByVal mc_data(,) As Double)
-        Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Minimum = 1
         NumericUpDownCounter.Maximum = Math.Max(1, NumberRooms)
-        roomid = CInt(NumericUpDownCounter.Value)
+        Dim roomid As Integer = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
         Label3.Visible = True
         Label3.Text = "Room ID"

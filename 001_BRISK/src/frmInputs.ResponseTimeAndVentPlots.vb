@@ -78,9 +78,7 @@ Partial Public Class frmInputs
         Dim itemp As Integer
 
         ' Vent ID is 1-based, so row itemp - 1 of the sample array is plotted. The value is read
-        ' before Maximum is reset just below.
-        itemp = CInt(NumericUpDownCounter.Value)
-
+        ' once Maximum is reset.
         NumericUpDownCounter.Maximum = number_vents
         itemp = CInt(NumericUpDownCounter.Value)
         NumericUpDownCounter.Visible = True
@@ -130,7 +128,6 @@ Partial Public Class frmInputs
         Dim n As Integer
         Dim itemp As Integer
 
-        itemp = CInt(NumericUpDownCounter.Value)
 
         NumericUpDownCounter.Maximum = number_vents
         itemp = CInt(NumericUpDownCounter.Value)
@@ -173,7 +170,6 @@ Partial Public Class frmInputs
         Dim iroom As Integer
         chartTitle = ""
         Dim itemp As Integer
-        itemp = CInt(NumericUpDownCounter.Value)
 
         Label3.Visible = True
         Label3.Text = "Vent ID"
@@ -269,7 +265,6 @@ Partial Public Class frmInputs
         Dim iroom As Integer
         chartTitle = ""
         Dim itemp As Integer
-        itemp = CInt(NumericUpDownCounter.Value)
 
         Label3.Visible = True
         Label3.Text = "Vent ID"
