@@ -47,14 +47,7 @@ Partial Module MAIN
 				.ChartAreas("ChartArea1").BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
 				
 				.ChartAreas("ChartArea1").AxisY.Title = Title
-				' NaN returns the X maximum to automatic scaling. This undoes the fixed maximum
-				' that Graph_Ign_Data leaves on the same shared chart.
-				.ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
-				.ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
-				.Legends("Legend1").Enabled = True
+				Reset_Plot_Axes()
 				
 				.ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -116,12 +109,7 @@ Partial Module MAIN
 				.ChartAreas("ChartArea1").BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
 				
 				.ChartAreas("ChartArea1").AxisY.Title = Title
-				.ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
-				.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
-				.ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
-				.Legends("Legend1").Enabled = True
+				Reset_Plot_Axes()
 				
 			.ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -190,12 +178,7 @@ Partial Module MAIN
                 .ChartAreas("ChartArea1").BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
 
                 .ChartAreas("ChartArea1").AxisY.Title = Title
-                .ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
-                .ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
-                .Legends("Legend1").Enabled = True
+                Reset_Plot_Axes()
                 .ChartAreas("ChartArea1").AxisX.Title = "Time (minutes)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
 
@@ -251,12 +234,7 @@ Partial Module MAIN
                 .ChartAreas("ChartArea1").BorderDashStyle = DataVisualization.Charting.ChartDashStyle.Solid
 
                 .ChartAreas("ChartArea1").AxisY.Title = Title
-                .ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
-                .ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
-                .ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
-                .Legends("Legend1").Enabled = True
+                Reset_Plot_Axes()
 
                 .ChartAreas("ChartArea1").AxisX.Title = "Time (sec)"
                 .ChartAreas("ChartArea1").AxisX.IsMarginVisible = False
@@ -495,6 +473,21 @@ EH:
         MsgBox(ErrorToString(Err.Number) & " in subroutine JET_CJmax")
 
     End Function
+    ''' <summary>
+    ''' Returns the axes of the shared frmPlot chart to automatic limits and default label formats
+    ''' and shows its legend again, undoing what Graph_Ign_Data sets on it.
+    ''' </summary>
+    Private Sub Reset_Plot_Axes()
+        With frmPlot.Chart1
+            .ChartAreas("ChartArea1").AxisX.Maximum = System.Double.NaN
+            .ChartAreas("ChartArea1").AxisY.Maximum = System.Double.NaN
+            .ChartAreas("ChartArea1").AxisY.Minimum = System.Double.NaN
+            .ChartAreas("ChartArea1").AxisX.LabelStyle.Format = ""
+            .ChartAreas("ChartArea1").AxisY.LabelStyle.Format = ""
+            .Legends("Legend1").Enabled = True
+        End With
+    End Sub
+
     Public Sub Graph_Ign_Data(ByRef label As String, ByRef [caption] As String, ByRef IgnPoints As Short, ByRef YAxisTitle As String, ByRef xdata() As Double, ByRef ydata() As Double, ByRef DataShift As Single, ByRef multiplier As Single, ByRef Style As Short)
 
         Dim i As Integer

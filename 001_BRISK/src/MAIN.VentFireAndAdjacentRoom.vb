@@ -150,16 +150,11 @@ Partial Module MAIN
                     .BackColor = Color.AliceBlue
                 End With
 
+                Reset_Plot_Axes()
                 With frmPlot.Chart1.ChartAreas("ChartArea1")
                     .BorderWidth = 1
                     .BorderDashStyle = ChartDashStyle.Solid
                     .AxisY.Title = Title
-                    ' NaN lets the chart pick the axis maximum.
-                    .AxisX.Maximum = Double.NaN
-                    .AxisY.Maximum = Double.NaN
-                    .AxisY.Minimum = Double.NaN
-                    .AxisX.LabelStyle.Format = ""
-                    .AxisY.LabelStyle.Format = ""
     
                     If timeunit = 60 Then
                         .AxisX.Title = "Time (min)"
@@ -171,7 +166,6 @@ Partial Module MAIN
                 End With
 
                 With frmPlot.Chart1.Legends("Legend1")
-                    .Enabled = True
                     .BorderWidth = 1
                     .BackColor = Color.White
                     .BorderDashStyle = ChartDashStyle.Solid
