@@ -312,9 +312,8 @@ Partial Public Class frmInputs
         Dim roomnum As Integer
         Dim iterationnum As Integer
         Dim titletext As String
-        ' Resized below once counter is recomputed, since the loops index up to the recomputed
-        ' counter.
-        Dim tempdataout(counter + 1) As Double
+        ' Sized below once counter is recomputed, since the loops index up to it.
+        Dim tempdataout() As Double
 
         Try
             roomnum = Convert.ToInt32(NumericUpDownRoom.Value)
@@ -347,8 +346,7 @@ Partial Public Class frmInputs
                     ' copy the appropriate variable into the data series
                     For j As Integer = 0 To counter
                         ' The Y-axis title must exactly match one of these strings. Otherwise
-                        ' tempdataout keeps its initial zeros and a flat line at DataShift... no,
-                        ' at zero, is drawn.
+                        ' tempdataout keeps its initial zeros and a flat line at zero is drawn.
                         Select Case Chart3.ChartAreas("ChartArea1").AxisY.Title
                             Case "Upper Layer Temperature (C)"
                                 ' For example, a multiplier of 1 and a shift of 273.15 turn
