@@ -88,6 +88,7 @@ Partial Public Class frmInputs
                 Next
 
                 ' output the data time-history percentile data
+                ReDim tempdatain(IterationsCompleted - 1)
                 For j_rows = 0 To numberTimeDataPoints
 
                     ' Only these four quantities fill tempdatain; runs are read at indices 0 to
@@ -153,10 +154,10 @@ Partial Public Class frmInputs
                 ' cycle each room
                 For spr_rr = 1 To NumberRooms
 
-                    ' FED exports name the sheet "Egress Path" instead of by room number.
-                    If Chart3.ChartAreas("ChartArea1").AxisY.Title = "FED gases (-)" _
+                    ' FED exports name the fire room's sheet "Egress Path" instead of by room number.
+                    If Chart3.ChartAreas("ChartArea1").AxisY.Title = "FED gases (-)" And spr_rr = fireroom _
                         Then objSheet.name = "Egress Path" _
-                    Else If Chart3.ChartAreas("ChartArea1").AxisY.Title = "FED thermal (-)" _
+                    Else If Chart3.ChartAreas("ChartArea1").AxisY.Title = "FED thermal (-)" And spr_rr = fireroom _
             Then objSheet.name = "Egress Path" _
             Else objSheet.name = "Room " & spr_rr.ToString
 

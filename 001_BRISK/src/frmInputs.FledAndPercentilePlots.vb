@@ -189,6 +189,7 @@ Partial Public Class frmInputs
             ' This table is Integer, so each percentile is rounded to a whole number when stored.
             ' The handlers below use Double.
             Dim Percentile(100, counter) As Integer         'arrays to use as indexers
+            ReDim tempdatain(IterationsCompleted - 1)
 
             For j = 0 To counter                                   'for each time step
                 For i = 0 To IterationsCompleted - 1                   'for each num iteration
@@ -408,6 +409,7 @@ Partial Public Class frmInputs
             ' from 0 to counter. Row n, column i holds the n-th percentile across all iterations
             ' at time i * OutputInterval.
             Dim Percentile(100, counter) As Double         'arrays to use as indexers
+            ReDim tempdatain(IterationsCompleted - 1)
             For i = 0 To counter                                   'for each time step
                 For j = 0 To IterationsCompleted - 1               'for each num iteration
                     ' Only index HRRSeries (1) of the first dimension is read, so only that room's
@@ -415,7 +417,7 @@ Partial Public Class frmInputs
                     tempdatain(j) = mc_HRR(HRRSeries, i, j)
                 Next j
                 ' tempdatain is replaced by the sorted result at each step and refilled at the
-                ' next one, so its length must stay at least IterationsCompleted.
+                ' next one; the sort keeps its length of IterationsCompleted.
                 tempdatain = StatsFunctions.Sort(tempdatain, SortingType.Ascending)
                 For n = 0 To 100
                     ' In VB, / always divides in floating point, so n / 100 steps through 0.00,
@@ -456,6 +458,7 @@ Partial Public Class frmInputs
                 counter = Math.Ceiling(SimTime / OutputInterval)
             End If
             Dim Percentile(100, counter) As Double         'arrays to use as indexers
+            ReDim tempdatain(IterationsCompleted - 1)
 
             For i = 0 To counter                                   'for each time step
                 For j = 0 To IterationsCompleted - 1               'for each num iteration
@@ -497,6 +500,7 @@ Partial Public Class frmInputs
                 counter = Math.Ceiling(SimTime / OutputInterval)
             End If
             Dim Percentile(100, counter) As Double         'arrays to use as indexers
+            ReDim tempdatain(IterationsCompleted - 1)
 
             For i = 0 To counter                                   'for each time step
                 For j = 0 To IterationsCompleted - 1               'for each num iteration
@@ -532,6 +536,7 @@ Partial Public Class frmInputs
                 counter = Math.Ceiling(SimTime / OutputInterval)
             End If
             Dim Percentile(100, counter) As Double         'arrays to use as indexers
+            ReDim tempdatain(IterationsCompleted - 1)
 
             For i = 0 To counter                                   'for each time step
                 For j = 0 To IterationsCompleted - 1               'for each num iteration

@@ -344,6 +344,7 @@ Partial Public Class frmInputs
             cdf_include_output(xtitle, chartTitle, 0, 1, 0, counter, room)
             Chart2.ChartAreas("ChartArea1").AxisX.Title = xtitle
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0.0"
+            ReDim tempdatain(IterationsCompleted - 1)
             For i As Integer = 0 To IterationsCompleted - 1
                 tempdatain(i) = timeequiv(row, i)
             Next

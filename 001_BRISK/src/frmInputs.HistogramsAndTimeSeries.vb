@@ -232,6 +232,7 @@ Partial Public Class frmInputs
             Chart2.Legends("Legend1").Enabled = False
             Chart2.Dock = DockStyle.Fill
             Chart2.Series("Room " & roomnum).Points.Clear()
+            ReDim tempdatain(IterationsCompleted - 1)
             For i As Integer = 0 To IterationsCompleted - 1
                 Select Case xtitle
                     Case " Upper Layer Temperature (C)"

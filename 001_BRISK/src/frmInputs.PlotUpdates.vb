@@ -5,9 +5,8 @@ Partial Public Class frmInputs
 
 
     Private Sub Update_timeseries_percentile(ByVal DataMultiplier As Double, ByVal DataShift As Double)
-        ' This array is sized from counter as it stands on entry, before counter is recomputed
-        ' below.
-        Dim percentile_value(counter + 1) As Double
+        ' Sized below, once counter is recomputed for this plot.
+        Dim percentile_value() As Double
         Dim room_index As Integer
         Dim i As Integer
         Dim percentile As Integer
@@ -61,6 +60,9 @@ Partial Public Class frmInputs
 
             'Next, begin to transform the output data into a data set that sorts the data for each iteration by percentile.
             ReDim tempdata2(100, counter)
+            ReDim percentile_value(counter)
+            ' One entry per completed iteration, so no value left by another plot is sorted in.
+            ReDim tempdatain(IterationsCompleted - 1)
 
             For k = 0 To counter
                 'extract the data needed for the sorting into percentiles for the particular room and defined time increment (k)
@@ -69,9 +71,6 @@ Partial Public Class frmInputs
 
                     Case "Upper Layer Temperature (C)"
 
-                        ' Only entries 0 to IterationsCompleted - 1 are overwritten. Any entries
-                        ' beyond that keep their old values and still enter the sort and the
-                        ' percentiles.
                         For i = 0 To (IterationsCompleted - 1)
                             ' The values are scaled before sorting. For example, multiplier 2 and
                             ' shift 10 map 300 to 610. A negative multiplier would reverse which
@@ -318,8 +317,6 @@ Partial Public Class frmInputs
 
         Try
             Dim numelements As Integer = mc_ExteriorTemp.GetLength(0)
-            ' Resizing here also changes the buffer length that Update_timeseries_percentile
-            ' sorts.
             ReDim tempdatain(0 To numelements - 1)
             Array.Copy(mc_ExteriorTemp, tempdatain, numelements)
 

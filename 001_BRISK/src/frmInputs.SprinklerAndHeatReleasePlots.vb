@@ -116,9 +116,8 @@ Partial Public Class frmInputs
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0"
             hack = fireroom
             j = 0
+            ReDim tempdatain(IterationsCompleted - 1)
             For i = 0 To IterationsCompleted - 1
-                ' Only the first IterationsCompleted slots are refilled, so tempdatain must
-                ' already hold at least that many elements.
                 tempdatain(i) = mc_sat(site - 1, i)
             Next
             ' Sorting first makes x rise along with the cumulative fraction, so the series draws
@@ -308,6 +307,7 @@ Partial Public Class frmInputs
             Chart2.ChartAreas("ChartArea1").AxisX.LabelStyle.Format = "0"
             ' Each pass clears and refills the same "Room 1" series; Update_cdf below then draws
             ' the room and time that the selectors name.
+            ReDim tempdatain(IterationsCompleted - 1)
             For hack = 1 To NumberRooms
                 For j = 1 To counter
                     For i = 0 To IterationsCompleted - 1

@@ -196,6 +196,10 @@ Public Class ConsoleTests
     <Fact>
     Public Sub Percentile_time_series_of_the_heat_release_rate()
         OnUi(Sub()
+                 ' An input plot of 7 samples, as when a run stops after 5 iterations, leaves 7
+                 ' values behind; the percentiles are of the 5 completed iterations alone.
+                 f.mc_FLED = {600, 200, 400, 800, 1000, 9999, 9999}
+                 f.ToolStripMenuItem9.PerformClick()
                  f.RateOfHeatReleaseToolStripMenuItem1.PerformClick()
                  Assert.Equal({0.0, 300, 600, 900}, Ys(f.Chart3.Series("1")))
                  f.PercentileUpDown.Value = 100
@@ -305,6 +309,11 @@ Public Class ConsoleTests
                  f.ToolStripMenuItem67.PerformClick()
                  Assert.Single(Dialogs(Sub() f.ExportOutputToCSVToolStripMenuItem.PerformClick()))
                  Assert.Equal({"time (sec),1,2,3,4,5", "0,10,9,8,7,6", "10,9,8,7,6,5", "20,8,7,6,5,4", "30,7,6,5,4,3"}, File.ReadAllLines(dir & "csv_Visi_t_Room 1.csv"))
+                 ' FED exports end at the fire room, whose sheet is the egress path.
+                 NumberRooms = 2 : fireroom = 2 : mc_FEDgas = New Double(2, 4, 4) {} : mc_FEDgas(2, 3, 0) = 0.3
+                 Assert.Equal({"File " & dir & "excel_FEDGases_t saved."}, Dialogs(Sub() f.FEDGasesToolStripMenuItem.PerformClick()))
+                 Assert.StartsWith("30,0.3,", File.ReadAllLines(dir & "excel_FEDGases_t_Egress Path.csv")(5))
+                 Assert.True(File.Exists(dir & "excel_FEDGases_t_Room 1.csv"))
                  End Sub)
     End Sub
 
