@@ -150,9 +150,9 @@ Partial Module MAIN
                         tsamp = tsamp + 1
 
                         ' A row is kept only when the time is a whole multiple of ExcelInterval;
-                        ' rounding the remainder to 4 decimals absorbs floating-point error in the
-                        ' stored times.
-                        If Math.Round(Int(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
+                        ' rounding the distance to the nearest multiple to 4 decimals absorbs
+                        ' floating-point error either side of it in the stored times.
+                        If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
                             ' tsamp is not reset per room, so progress runs across all rooms; with
                             ' 2 rooms of 1000 steps, tsamp 1500 shows 75%.
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait - " & Format(tsamp / (NumberRooms * NumberTimeSteps) * 100, "0") & "%"
@@ -290,7 +290,7 @@ Partial Module MAIN
             If NumberTimeSteps > 0 Then
                 nextRow = 2
                 For Tstamp = 1 To stepcount
-                    If Int(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval = 0 Then
+                    If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
                         excelresults(nextRow - 1, 0) = Format(tim(Tstamp, 1), formatstr)
                         excelresults(nextRow - 1, 1) = Format(ventfire(room, Tstamp), formatstr)
 
@@ -413,7 +413,7 @@ Partial Module MAIN
                     ' sampled time with its char depth.
                     For Tstamp = 1 To stepcount
                         tsamp = tsamp + 1
-                        If Math.Round(Int(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
+                        If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait"
 
                             excelresultschar(nextRow - 1, 0) = Format(tim(Tstamp, 1) / 60, "general number")

@@ -141,14 +141,17 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Results_to_Excel_saves_a_sheet_per_room_and_outside()
         OnUi(Sub()
+                 ' Steps of 0.1 s sum to times just off the 10 s interval.
+                 Timestep = 0.1
                  Run_Short()
                  ' With no base model loaded, the workbook is named after the input file.
                  basefile = ""
                  mdi.ExcelToolStripMenuItem.PerformClick()
                  Dim rows = File.ReadAllLines(dir & "room_fire_results_Room 1.csv")
                  Assert.StartsWith("Time (sec),Layer (m),Upper Layer Temp (C)", rows(0))
-                 Assert.StartsWith("20,", rows.Last())
-                 Assert.True(File.Exists(dir & "room_fire_results_Outside.csv"))
+                 Assert.Equal(4, rows.Length) ' the header, 0, 10 and 20 s
+                 Assert.StartsWith("20", rows.Last())
+                 Assert.Equal(rows.Length, File.ReadAllLines(dir & "room_fire_results_Outside.csv").Length)
                  Assert.Equal("", basefile)
                  End Sub)
     End Sub
