@@ -162,10 +162,14 @@ Partial Module MAIN
 
         Exit Sub
 line:
-        ' Error 75 is a path or file access error. Any other error leaves silently.
+        ' Error 75 is a path or file access error; any other error shows its description. Either
+        ' stops the run, as the derived variables are incomplete.
         If Err.Number = 75 Then
             MsgBox("Either the wall or ceiling lining material does not have a heat release rate input file. You need to select another material or supply the required data.")
+        Else
+            MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Exception in Derived_Variables")
         End If
+        flagstop = 1
         Exit Sub
     End Sub
 

@@ -91,7 +91,7 @@ ByRef UFLW2(,,) As Double, ByRef dp1m2() As Double, ByRef yelev() As Double)
         Dim ye() As Double
 ReDim ye(2)
         Dim sill As Double = VentSillHeight(i, j, m)
-        Dim vwidth As Double = VentWidth(i, j, m)
+        Dim vheight As Double = VentHeight(i, j, m)
         Dim phip As Double = 0
         Dim y0 As Double = 0
 
@@ -105,9 +105,9 @@ ReDim ye(2)
             If dz <= ylay(2) And dz >= ylay(1) Then
 
                 'bottom vent    
-                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vwidth)) * (dz - ylay(1)) / (dz - sill)
+                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vheight)) * (dz - ylay(1)) / (dz - sill)
                 ' Linear in Term2 below 1.1, fixed at 1.28 times the flow above. For example,
-                ' TL/TU 0.5, dz - sill 1, vwidth 2 and dz - ylay(1) 0.5 give Term2 0.375 and
+                ' TL/TU 0.5, dz - sill 1, vheight 2 and dz - ylay(1) 0.5 give Term2 0.375 and
                 ' ye(1) about 0.43 times UFLW2(1, 1, 1). At Term2 = 1.1 the linear form gives
                 ' 1.254 against 1.28.
                 If Term2 < 1.1 Then
@@ -135,7 +135,7 @@ ReDim ye(2)
             If dz <= ylay(1) And dz >= ylay(2) Then
 
                 'bottom vent 
-                Term2 = (TL(1) / TU(2)) * (1 + ((dz - sill) / vwidth)) * (dz - ylay(2)) / (dz - sill)
+                Term2 = (TL(1) / TU(2)) * (1 + ((dz - sill) / vheight)) * (dz - ylay(2)) / (dz - sill)
                 If Term2 < 1.1 Then
                     ye(2) = 1.14 * Term2 * (UFLW2(2, 1, 1))
                 Else
@@ -184,7 +184,7 @@ ByRef UFLW2(,,) As Double, ByRef dp1m2() As Double, ByRef yelev() As Double)
         Dim ye() As Double
 ReDim ye(2)
         Dim sill As Double = VentSillHeight(i, j, m)
-        Dim vwidth As Double = VentWidth(i, j, m)
+        Dim vheight As Double = VentHeight(i, j, m)
         Dim phip As Double = 0
         Dim y0 As Double = 0
 
@@ -200,7 +200,7 @@ ReDim ye(2)
             If dz <= ylay(2) And dz >= ylay(1) Then
 
                 'bottom vent    
-                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vwidth)) * (dz - ylay(1)) / (dz - sill)
+                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vheight)) * (dz - ylay(1)) / (dz - sill)
                 If Term2 < 1.1 Then
                     ye(1) = 1.14 * Term2 * (UFLW2(1, 1, 1))   'these are the plume entrain equations
                 Else
@@ -227,7 +227,7 @@ ReDim ye(2)
             If dz <= ylay(1) And dz >= ylay(2) Then
 
                 'bottom vent 
-                Term2 = (TL(1) / TU(2)) * (1 + ((dz - sill) / vwidth)) * (dz - ylay(2)) / (dz - sill)
+                Term2 = (TL(1) / TU(2)) * (1 + ((dz - sill) / vheight)) * (dz - ylay(2)) / (dz - sill)
                 If Term2 < 1.1 Then
                     ye(2) = 1.14 * Term2 * (UFLW2(2, 1, 1))
                 Else
@@ -255,7 +255,7 @@ ReDim ye(2)
             If dz <= ylay(2) And dz >= ylay(1) Then
 
                 'bottom vent    
-                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vwidth)) * (dz - ylay(1)) / (dz - sill)
+                Term2 = (TL(2) / TU(1)) * (1 + ((dz - sill) / vheight)) * (dz - ylay(1)) / (dz - sill)
                 If Term2 < 1.1 Then
                     ye(1) = 1.14 * Term2 * (UFLW2(1, 1, 1))
                 Else

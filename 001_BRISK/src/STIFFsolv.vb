@@ -79,7 +79,8 @@ Partial Module STIFFsolv
             Next room
             Y0 = work1
 
-            options.AbsoluteTolerance = New DoubleVector(New Double() {0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001, 0.0001})
+            ' One tolerance for each of the nvar values of every room.
+            options.AbsoluteTolerance = New DoubleVector(nvar * NumberRooms, 0.0001)
             options.RelativeTolerance = 0.001
             options.Refine = 1
             ' A maximum step of 0.0001 forces at least Timestep / 0.0001 internal steps. A
