@@ -199,10 +199,11 @@ namespace CenterSpace.NMath.Stats {
       // Each copy gets its own calculator, because the calculator may hold state from its last fit
       // such as XTXInv.
       regressionCalculator_ = (IRegressionCalculation)other.regressionCalculator_.Clone();
-      yHat_ = (DoubleVector)other.yHat_.Clone();
-      residuals_ = (DoubleVector)other.residuals_.Clone();
+      // These are unset until a fit runs: empty data, or data that failed the NaN check.
+      yHat_ = (DoubleVector)other.yHat_?.Clone();
+      residuals_ = (DoubleVector)other.residuals_?.Clone();
       depStdDev_ = other.depStdDev_;
-      indStdDev_ = (DoubleVector)other.indStdDev_.Clone();
+      indStdDev_ = (DoubleVector)other.indStdDev_?.Clone();
       CheckData = other.CheckData;
     }
     /// <summary>Set up the regression with the specified <see cref="DataFrame"/> and observations.</summary>

@@ -24,14 +24,15 @@ namespace CenterSpace.NMath.Stats
       isGood_ = other.isGood_;
       errorMessage_ = other.errorMessage_;
       // The views are rebuilt over the cloned backing data so the copy never shares storage with
-      // the source.
+      // the source. A source never fitted (empty data, or data that failed the NaN check) has no
+      // slices, and its own matrix, observations and parameters, if any, are copied.
       regressionData_ = (DoubleMatrix) other.regressionData_.Clone();
-      regMatRowSlice_ = (Slice) other.regMatRowSlice_.Clone();
-      regMatColSlice_ = (Slice) other.regMatColSlice_.Clone();
-      regressionMatrix_ = regressionData_[ other.regMatRowSlice_, other.regMatColSlice_ ];
+      regMatRowSlice_ = (Slice) other.regMatRowSlice_?.Clone();
+      regMatColSlice_ = (Slice) other.regMatColSlice_?.Clone();
+      regressionMatrix_ = regMatRowSlice_ == null ? (DoubleMatrix) other.regressionMatrix_?.Clone() : regressionData_[ other.regMatRowSlice_, other.regMatColSlice_ ];
       observationData_ = (DoubleVector) other.observationData_.Clone();
-      observations_ = observationData_[ regMatRowSlice_ ];
-      parameters_ = (DoubleVector) other.parameters_.Clone();
+      observations_ = regMatRowSlice_ == null ? (DoubleVector) other.observations_?.Clone() : observationData_[ regMatRowSlice_ ];
+      parameters_ = (DoubleVector) other.parameters_?.Clone();
       hasIntercept_ = other.hasIntercept_;
       rowResizeIncrement_ = other.rowResizeIncrement_;
       colResizeIncrement_ = other.colResizeIncrement_;

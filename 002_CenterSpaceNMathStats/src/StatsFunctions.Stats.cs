@@ -40,10 +40,9 @@ namespace CenterSpace.NMath.Stats
       for ( int j = 0; j < ranks.Length; j++ )
         ranks[j] = Ranks( data[all, j] );
 
-      // Columns are processed in parallel. Each task i writes only column i (rows j <= i), so no
-      // two tasks write the same cell, and the rank arrays are read-only by now. Only the diagonal
-      // and upper triangle are written; the lower triangle keeps the zeros from the identity
-      // start.
+      // Columns are processed in parallel. Each task i writes only column i (rows j <= i) and row
+      // i (columns j < i), so no two tasks write the same cell, and the rank arrays are read-only
+      // by now.
       System.Threading.Tasks.Parallel.For( 0, data.Cols, i =>
       {
         for ( int j = 0; j <= i; j++ )
@@ -69,8 +68,9 @@ namespace CenterSpace.NMath.Stats
           // The denominator is N(N^2 - 1) with N the number of rows (observations).
           double den = (double)data.Rows * ( (double)data.Rows * data.Rows - 1 );
 
-          // Only [j, i] with j < i is written, which places the result in the upper triangle.
+          // [j, i] with j < i is the upper triangle; [i, j] mirrors it.
           correlations[j, i] = 1.0 - ( num / den );
+          correlations[i, j] = correlations[j, i];
         }
       } );
 

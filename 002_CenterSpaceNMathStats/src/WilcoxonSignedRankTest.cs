@@ -447,13 +447,12 @@ namespace CenterSpace.NMath.Stats {
       if (ExactPValue) {
         switch (Type) {
           case HypothesisType.Left:
-            LeftProbability = ComputeExactPValue(Statistic - 1.0, N);
+            LeftProbability = ComputeExactPValue(Statistic, N);
             break;
           case HypothesisType.TwoSided:
-            // The exact and approximate branches do not handle Type the same way. In the exact
-            // branch, Left passes Statistic - 1, so LeftProbability is P(W < Statistic). Right and
-            // any other value fall to the default case, which passes Statistic unchanged, giving
-            // P(W <= Statistic). TwoSided picks between the two using the integer mean n(n+1)/4.
+            // Left passes Statistic, so P is P(W <= Statistic). Right and any other value fall to
+            // the default case, which passes Statistic - 1, so P = 1 - P(W < Statistic) is
+            // P(W >= Statistic). TwoSided picks between the two using the integer mean n(n+1)/4.
             // Because that division truncates, for n = 5 it yields 7, not 7.5.
             if (Statistic > (N * (N + 1)) / 4) // 1st & 4th quadrant
               LeftProbability = ComputeExactPValue(Statistic - 1.0, N);
@@ -461,7 +460,7 @@ namespace CenterSpace.NMath.Stats {
               LeftProbability = ComputeExactPValue(Statistic, N);
             break;
           default:
-            LeftProbability = ComputeExactPValue(Statistic, N);
+            LeftProbability = ComputeExactPValue(Statistic - 1.0, N);
             break;
         }
       } else {

@@ -88,6 +88,9 @@ namespace NMathStats.Tests
       // 10 of the 512 sign patterns reach 40 or more.
       var exact = new WilcoxonSignedRankTest(x, y, 0.05, HypothesisType.TwoSided, true);
       Assert.Equal(20.0 / 512, exact.P, 12);
+      // One-sided tails include the statistic: P(W >= 40), and P(W <= 5) with the pairs swapped.
+      Assert.Equal(10.0 / 512, new WilcoxonSignedRankTest(x, y, 0.05, HypothesisType.Right, true).P, 12);
+      Assert.Equal(10.0 / 512, new WilcoxonSignedRankTest(y, x, 0.05, HypothesisType.Left, true).P, 12);
     }
 
     [Fact]

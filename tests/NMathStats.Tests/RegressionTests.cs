@@ -57,6 +57,15 @@ namespace NMathStats.Tests
       Assert.Throws<InvalidArgumentException>( () => new QRRegressionCalculation().CalculateParameters( X, y ) );
     }
 
+    [Fact]
+    public void CloneOfARegressionNeverFitted()
+    {
+      DoubleMatrix X = new DoubleMatrix( 3, 1 );
+      X[1, 0] = double.NaN;
+      foreach ( var lr in new[] { new LinearRegression(), new LinearRegression( X, new DoubleVector( 1.0, 2.0, 3.0 ), true ) } )
+        Assert.False( ( (LinearRegression) lr.Clone() ).IsGood );
+    }
+
     private static readonly bool[] Outcomes = { false, false, true, false, true, false, true, true };
 
     private static DoubleMatrix Doses()

@@ -75,6 +75,7 @@ namespace NMathStats.Tests
         {
           Assert.Equal(expected[k], r[i, j], 12);
           Assert.Equal(StatsFunctions.Spearmans(m.Col(i), m.Col(j)), r[i, j], 12);
+          Assert.Equal(r[i, j], r[j, i], 12);
         }
     }
 
