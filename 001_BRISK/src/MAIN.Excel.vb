@@ -5,6 +5,15 @@ Partial Module MAIN
 
 
     ''' <summary>
+    ''' True when time t is a whole multiple of ExcelInterval, the rows every sheet keeps. The
+    ''' distance to the nearest multiple is rounded to 4 decimals, which absorbs floating-point
+    ''' error either side of it in the stored times.
+    ''' </summary>
+    Private Function On_Excel_Interval(ByVal t As Double) As Boolean
+        Return Math.Round(Math.Round(t / ExcelInterval) - t / ExcelInterval, 4) = 0
+    End Function
+
+    ''' <summary>
     ''' Builds a workbook with one sheet per room, an Outside vent fire sheet and, when useCLTmodel
     ''' is set, a char depth sheet, then saves it in RiskDataDirectory under the input file name
     ''' with "_results" appended.
@@ -149,10 +158,7 @@ Partial Module MAIN
 
                         tsamp = tsamp + 1
 
-                        ' A row is kept only when the time is a whole multiple of ExcelInterval;
-                        ' rounding the distance to the nearest multiple to 4 decimals absorbs
-                        ' floating-point error either side of it in the stored times.
-                        If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
+                        If On_Excel_Interval(tim(Tstamp, 1)) Then
                             ' tsamp is not reset per room, so progress runs across all rooms; with
                             ' 2 rooms of 1000 steps, tsamp 1500 shows 75%.
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait - " & Format(tsamp / (NumberRooms * NumberTimeSteps) * 100, "0") & "%"
@@ -290,7 +296,7 @@ Partial Module MAIN
             If NumberTimeSteps > 0 Then
                 nextRow = 2
                 For Tstamp = 1 To stepcount
-                    If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
+                    If On_Excel_Interval(tim(Tstamp, 1)) Then
                         excelresults(nextRow - 1, 0) = Format(tim(Tstamp, 1), formatstr)
                         excelresults(nextRow - 1, 1) = Format(ventfire(room, Tstamp), formatstr)
 
@@ -413,7 +419,7 @@ Partial Module MAIN
                     ' sampled time with its char depth.
                     For Tstamp = 1 To stepcount
                         tsamp = tsamp + 1
-                        If Math.Round(Math.Round(tim(Tstamp, 1) / ExcelInterval) - tim(Tstamp, 1) / ExcelInterval, 4) = 0 Then
+                        If On_Excel_Interval(tim(Tstamp, 1)) Then
                             MDIFrmMain.ToolStripStatusLabel3.Text = "Saving to Excel ... Please Wait"
 
                             excelresultschar(nextRow - 1, 0) = Format(tim(Tstamp, 1) / 60, "general number")

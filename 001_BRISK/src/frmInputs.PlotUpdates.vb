@@ -5,8 +5,6 @@ Partial Public Class frmInputs
 
 
     Private Sub Update_timeseries_percentile(ByVal DataMultiplier As Double, ByVal DataShift As Double)
-        ' Sized below, once counter is recomputed for this plot.
-        Dim percentile_value() As Double
         Dim room_index As Integer
         Dim i As Integer
         Dim percentile As Integer
@@ -60,7 +58,7 @@ Partial Public Class frmInputs
 
             'Next, begin to transform the output data into a data set that sorts the data for each iteration by percentile.
             ReDim tempdata2(100, counter)
-            ReDim percentile_value(counter)
+            Dim percentile_value(counter) As Double
             ' One entry per completed iteration, so no value left by another plot is sorted in.
             ReDim tempdatain(IterationsCompleted - 1)
 

@@ -150,7 +150,7 @@ Public Class MainWindowTests
                  Dim rows = File.ReadAllLines(dir & "room_fire_results_Room 1.csv")
                  Assert.StartsWith("Time (sec),Layer (m),Upper Layer Temp (C)", rows(0))
                  Assert.Equal(4, rows.Length) ' the header, 0, 10 and 20 s
-                 Assert.StartsWith("20", rows.Last())
+                 Assert.StartsWith("20,", rows.Last())
                  Assert.Equal(rows.Length, File.ReadAllLines(dir & "room_fire_results_Outside.csv").Length)
                  Assert.Equal("", basefile)
                  End Sub)
